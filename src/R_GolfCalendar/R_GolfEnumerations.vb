@@ -1,0 +1,2 @@
+Namespace R_GolfCalendar
+End Namespace

@@ -1,0 +1,3 @@
+#Region "<Interface>"
+
+#End Region

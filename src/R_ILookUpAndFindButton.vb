@@ -1,0 +1,7 @@
+Public Interface R_ILookUpAndFindButton
+
+    ''' <summary>
+    ''' The result arrives as Object, so implementers cast it to the type they expect.
+    ''' </summary>
+    Sub _ReturnLookUpAndFind(ByVal poReturnObject As Object)
+End Interface

@@ -1,0 +1,9 @@
+''' <summary>
+''' For checkin that object ini userdefine and or not 
+''' </summary>
+Friend Interface R_IUserDefineType
+    ''' <summary>
+    ''' Something to Put userdefineType
+    ''' </summary>
+    Property R_UDT() As String
+End Interface

@@ -1,0 +1,3 @@
+Partial Public Class R_Process
+
+End Class

@@ -1,0 +1,3 @@
+Public Class R_ResourceLanguangeEnumeration
+
+End Class
