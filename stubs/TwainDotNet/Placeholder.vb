@@ -1,0 +1,1 @@
+' Stand-in placeholder for TwainDotNet (see README): filled from the callers in src/.
