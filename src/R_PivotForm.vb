@@ -241,8 +241,7 @@ Public Class R_PivotForm
         Try
             ' The COM object is cast to an Excel Application, so Excel must be registered on the
             ' machine.
-            loComType = System.Type.GetTypeFromCLSID(New System.Guid("00024500-0000-0000-C000-000000000046"))
-            Dim loExcel = DirectCast(Activator.CreateInstance(loComType), Microsoft.Office.Interop.Excel.Application)
+            Dim loExcel = DirectCast(CreateObject("Excel.Application"), Microsoft.Office.Interop.Excel.Application)
             Dim lcResult As String
 
 

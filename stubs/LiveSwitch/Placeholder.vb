@@ -1,1 +1,0 @@
-' Stand-in placeholder for LiveSwitch (see README): filled from the callers in src/.
