@@ -1,1 +1,0 @@
-' Stand-in placeholder for HelperStreamExtensionLibrary (see README): filled from the callers in src/.

@@ -1,1 +1,0 @@
-' Stand-in placeholder for LanreNixResources (see README): filled from the callers in src/.

@@ -1,1 +1,0 @@
-' Stand-in placeholder for R_Common (see README): filled from the callers in src/.

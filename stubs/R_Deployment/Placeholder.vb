@@ -1,1 +1,0 @@
-' Stand-in placeholder for R_Deployment (see README): filled from the callers in src/.
