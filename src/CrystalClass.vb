@@ -353,7 +353,7 @@ Public Class CrystalClass
                 Select Case leOutput
                     Case R_eCrystalOutputOption.PDF
                         lcExtension = ".pdf"
-                    Case R_eCrystalOutputOption.RPT
+                    Case R_eCrystalOutputOption.Crystal
                         lcExtension = ".rpt"
                 End Select
 
@@ -376,7 +376,7 @@ Public Class CrystalClass
                 Select Case leOutput
                     Case R_eCrystalOutputOption.PDF
                         .ExportToDisk(ExportFormatType.PortableDocFormat, lcFileName)
-                    Case R_eCrystalOutputOption.RPT
+                    Case R_eCrystalOutputOption.Crystal
                         .ExportToDisk(ExportFormatType.CrystalReport, lcFileName)
                 End Select
             End With
@@ -600,7 +600,7 @@ Public Class CrystalClass
                                 ' kept in R_PdfFilePath.
                                 If String.IsNullOrWhiteSpace(R_UserAndFileName) Then _CrystalRptToFile(loData, loReport) Else _cPdfPath = _CrystalRptToPdf(loData, loReport)
 
-                            Case R_eCrystalOutputOption.RPT
+                            Case R_eCrystalOutputOption.Crystal
                                 If loLanguageData IsNot Nothing Then
                                     If loReport.Database.Tables.Count = 1 Then Throw New Exception(R_ExternalException.R_GetClassError("EFC011", "", "", "").ErrDescp)
                                     loReport.Database.Tables(1).SetDataSource(loLanguageData)

@@ -410,7 +410,7 @@ Public Class R_ConductorGrid
                 If _oForm IsNot Nothing Then
                     _oForm.R_IsCRUDActive = True
                 End If
-            Case R_eGridStatus.Remove
+            Case R_eGridStatus.Delete
                 lcStatus = "remove"
                 _SetCol_Add(False)
                 _SetCol_Edit(False)

@@ -122,6 +122,14 @@ Public Enum R_eFindModel
     ''' Data bisa dilihat, dan diedit (sesuai dengan akses yang diberikan)
     ''' </summary>
     Normal
+    ''' <summary>
+    ''' Find dikembalikan ke keadaan awal
+    ''' </summary>
+    Reset
+    ''' <summary>
+    ''' Nilai berubah: conductor dan anaknya mendapat akses "V"
+    ''' </summary>
+    ValueChange
 End Enum
 ''' <summary>
 ''' Model bentuk form, mode yang digunakan bisa .

@@ -5,6 +5,7 @@ Imports R_Common
 Imports System.IO
 Imports Telerik.WinControls.UI
 Imports System.Windows.Forms.Design
+Imports TallaTec.Controls.Dock
 
 ''' <summary>
 ''' common base of all R_Form
@@ -551,7 +552,7 @@ Partial Public Class R_FormBase
         End Set
     End Property
 
-    Private _OwnedForms As List(Of R_FormBase)
+    Private _OwnedForms As New List(Of R_FormBase)
     <Browsable(False)> _
     Public ReadOnly Property R_OwnedForms() As List(Of R_FormBase)
         Get

@@ -37,7 +37,7 @@ Public Class R_GolfChooseSlotTarget
                     lcPlayerStatus = "Check In"
                 Case R_GolfSlot.ePlayerStatus.Checkout
                     lcPlayerStatus = "Check Out"
-                Case R_GolfSlot.ePlayerStatus.Reserved
+                Case R_GolfSlot.ePlayerStatus.Reserve
                     lcPlayerStatus = "Reserved"
 
             End Select
@@ -94,11 +94,10 @@ Public Class R_GolfChooseSlotTarget
             End Select
 
             If lcChoose.Checked Then
-                ' PlayerSequence here is the checkbox position (1 to 4) in the sorted order, not
-                ' the player's own sequence, and PlayerName is the whole checkbox text including
-                ' status and rate code.
+                ' PlayerSequence is the ticked player's own sequence (its place in the flight),
+                ' and PlayerName is the whole checkbox text including status and rate code.
                 _oSelectedPlayers.Add(New InnerPlayer() With {
-                                      .PlayerSequence = lnIndex,
+                                      .PlayerSequence = _oSeqPlay(lnIndex - 1).PlayerSequence,
                                       .PlayerName = lcChoose.Text.Trim
                                       })
                 lnCounter += 1

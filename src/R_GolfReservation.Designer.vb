@@ -40,7 +40,7 @@ Partial Class R_GolfReservation
         Me.pnlUp = New System.Windows.Forms.Panel()
         Me.pnlDown = New System.Windows.Forms.Panel()
         Me.tmrScroll = New System.Windows.Forms.Timer(Me.components)
-        Me.pnlMain = New R_Common.R_NonFlickerFlowLayOutPanel()
+        Me.pnlMain = New TallaTec.R_NonFlickerFlowLayOutPanel()
         Me.R_TransparentPanel1 = New TallaTec.R_TransparentPanel()
         Me.pnlHeader.SuspendLayout()
         Me.Panel7.SuspendLayout()
@@ -212,6 +212,6 @@ Partial Class R_GolfReservation
     Friend WithEvents pnlUp As System.Windows.Forms.Panel
     Friend WithEvents pnlDown As System.Windows.Forms.Panel
     Friend WithEvents tmrScroll As System.Windows.Forms.Timer
-    Friend WithEvents pnlMain As R_Common.R_NonFlickerFlowLayOutPanel
+    Friend WithEvents pnlMain As TallaTec.R_NonFlickerFlowLayOutPanel
 
 End Class

@@ -155,12 +155,12 @@ Partial Public Class R_GolfReservation
             ' is taken out before the rebuild and added back after it, so the total stays right
             ' whichever way the update goes. For example, with 5 live rows, updating a live row to
             ' empty gives 5 - 1 + 0 = 4.
-            _TotalLifeFlight -= IIf(l2Course(R_Golf2Course.eWhichFlight.AllFlight) > 0, 1, 0)
+            _TotalLifeFlight -= IIf(l2Course.R_GetSlotCount(R_Golf2Course.eWhichFlight.AllFlight) > 0, 1, 0)
             ' Handlers are detached before the rebuild and attached again after it. AddHandler on
             ' a row that is already wired would run every handler twice per event.
             _Remove2CourseHandler(l2Course)
             l2Course.R_AddFlight(poDTO2Course)
-            _TotalLifeFlight += IIf(l2Course(R_Golf2Course.eWhichFlight.AllFlight) > 0, 1, 0)
+            _TotalLifeFlight += IIf(l2Course.R_GetSlotCount(R_Golf2Course.eWhichFlight.AllFlight) > 0, 1, 0)
             _Add2CourseHandler(l2Course)
         End If
 
@@ -228,7 +228,7 @@ Partial Public Class R_GolfReservation
             l2Course._IsSwapWarning = _IsSwapWarning
 
             l2Course.R_AddFlight(po2Course)
-            _TotalLifeFlight += IIf(l2Course(R_Golf2Course.eWhichFlight.AllFlight) > 0, 1, 0)
+            _TotalLifeFlight += IIf(l2Course.R_GetSlotCount(R_Golf2Course.eWhichFlight.AllFlight) > 0, 1, 0)
             _Add2CourseHandler(l2Course)
             ' The key must use the same trim and upper-case form as R_Update2Course. A tee time
             ' that appears twice makes Dictionary.Add throw an ArgumentException before the row
@@ -466,23 +466,31 @@ Partial Public Class R_GolfReservation
 
 
             Case eMenuId.NewHalfDayMorning    'Day 18 Hole only
-                For Each lo As R_CellParameter In _CellParameters
+                For lnI As Integer = 0 To _CellParameters.Count - 1
+                    Dim lo As R_CellParameter = _CellParameters(lnI)
                     lo.NumberOfHoles = R_GolfSlot.eNumberOfHoles.Holes_18
+                    _CellParameters(lnI) = lo
                 Next
                 RaiseEvent R_ReservationMenuClick(eMenuId.NewHalfDayMorning, _CellParameters)
             Case eMenuId.NewHalfDayAfternoon  'Day 18 Hole only
-                For Each lo As R_CellParameter In _CellParameters
+                For lnI As Integer = 0 To _CellParameters.Count - 1
+                    Dim lo As R_CellParameter = _CellParameters(lnI)
                     lo.NumberOfHoles = R_GolfSlot.eNumberOfHoles.Holes_18
+                    _CellParameters(lnI) = lo
                 Next
                 RaiseEvent R_ReservationMenuClick(eMenuId.NewHalfDayAfternoon, _CellParameters)
             Case eMenuId.NewHalfDayNight      'Day 18 Hole only
-                For Each lo As R_CellParameter In _CellParameters
+                For lnI As Integer = 0 To _CellParameters.Count - 1
+                    Dim lo As R_CellParameter = _CellParameters(lnI)
                     lo.NumberOfHoles = R_GolfSlot.eNumberOfHoles.Holes_18
+                    _CellParameters(lnI) = lo
                 Next
                 RaiseEvent R_ReservationMenuClick(eMenuId.NewHalfDayNight, _CellParameters)
             Case eMenuId.NewFullDay
-                For Each lo As R_CellParameter In _CellParameters
+                For lnI As Integer = 0 To _CellParameters.Count - 1
+                    Dim lo As R_CellParameter = _CellParameters(lnI)
                     lo.NumberOfHoles = R_GolfSlot.eNumberOfHoles.Holes_18
+                    _CellParameters(lnI) = lo
                 Next
                 RaiseEvent R_ReservationMenuClick(eMenuId.NewFullDay, _CellParameters)
 
@@ -502,23 +510,31 @@ Partial Public Class R_GolfReservation
 
 
             Case eMenuId.NewHalfDayMorning9  'Day 9 Hole only
-                For Each lo As R_CellParameter In _CellParameters
+                For lnI As Integer = 0 To _CellParameters.Count - 1
+                    Dim lo As R_CellParameter = _CellParameters(lnI)
                     lo.NumberOfHoles = R_GolfSlot.eNumberOfHoles.Holes_9
+                    _CellParameters(lnI) = lo
                 Next
                 RaiseEvent R_ReservationMenuClick(eMenuId.NewHalfDayMorning9, _CellParameters)
             Case eMenuId.NewHalfDayAfternoon9  'Day 9 Hole only
-                For Each lo As R_CellParameter In _CellParameters
+                For lnI As Integer = 0 To _CellParameters.Count - 1
+                    Dim lo As R_CellParameter = _CellParameters(lnI)
                     lo.NumberOfHoles = R_GolfSlot.eNumberOfHoles.Holes_9
+                    _CellParameters(lnI) = lo
                 Next
                 RaiseEvent R_ReservationMenuClick(eMenuId.NewHalfDayAfternoon9, _CellParameters)
             Case eMenuId.NewHalfDayNight9  'Day 9 Hole only
-                For Each lo As R_CellParameter In _CellParameters
+                For lnI As Integer = 0 To _CellParameters.Count - 1
+                    Dim lo As R_CellParameter = _CellParameters(lnI)
                     lo.NumberOfHoles = R_GolfSlot.eNumberOfHoles.Holes_9
+                    _CellParameters(lnI) = lo
                 Next
                 RaiseEvent R_ReservationMenuClick(eMenuId.NewHalfDayNight9, _CellParameters)
             Case eMenuId.NewFreeBlock
-                For Each lo As R_CellParameter In _CellParameters
+                For lnI As Integer = 0 To _CellParameters.Count - 1
+                    Dim lo As R_CellParameter = _CellParameters(lnI)
                     lo.NumberOfHoles = R_GolfSlot.eNumberOfHoles.Holes_18
+                    _CellParameters(lnI) = lo
                 Next
                 RaiseEvent R_ReservationMenuClick(eMenuId.NewFreeBlock, _CellParameters)
 
@@ -547,7 +563,7 @@ Partial Public Class R_GolfReservation
             _CellParameters.Clear()
         End If
         _UnselectAndClearOldSelected2Course()
-        lnScrollPosition = pnlMain.VerticalScroll.Value
+        Me.R_ScrollPosition = lnScrollPosition
     End Sub
 
     ''' <summary>

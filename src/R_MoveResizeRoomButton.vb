@@ -233,6 +233,20 @@ Partial Public Class R_MoveResizeRoomButton
 		End If
 	End Sub
 
+	''' <summary>
+	''' A left press in an edit mode starts a resize when it is on an edge (not in Move mode),
+	''' otherwise a move (not in Resize mode). The mouse is captured until StopDragOrResizing.
+	''' </summary>
+	Private Sub StartMovingOrResizing(loControl As Control, e As MouseEventArgs)
+		If R_EditType = MoveOrResize.None OrElse e.Button <> MouseButtons.Left Then Return
+		UpdateMouseEdgeProperties(loControl, New Point(e.X, e.Y))
+		_oCursorStartPoint = New Point(e.X, e.Y)
+		_oCurrentControlStartSize = loControl.Size
+		_IsResizing = _IsMouseIsInLeftEdge OrElse _IsMouseIsInRightEdge OrElse _IsMouseIsInTopEdge OrElse _IsMouseIsInBottomEdge
+		_IsMoving = Not _IsResizing AndAlso R_EditType <> MoveOrResize.Resize
+		loControl.Capture = True
+	End Sub
+
 	Private Sub StopDragOrResizing(poControl As Control, e As MouseEventArgs)
 		If R_EditType = MoveOrResize.None Then Return
 		_IsResizing = False

@@ -31,48 +31,48 @@ Partial Class R_PivotForm
         Me.DocumentContainer1 = New Telerik.WinControls.UI.Docking.DocumentContainer()
         Me.DocumentTabStrip1 = New Telerik.WinControls.UI.Docking.DocumentTabStrip()
         Me.DocumentWindow1 = New Telerik.WinControls.UI.Docking.DocumentWindow()
-        Me.btnExportPDF = New R_Common.R_RadButton(Me.components)
+        Me.btnExportPDF = New TallaTec.R_RadButton(Me.components)
         Me.rrpgPivot = New Telerik.WinControls.UI.RadPivotGrid()
-        Me.rrbExportToExcel = New R_Common.R_RadButton(Me.components)
+        Me.rrbExportToExcel = New TallaTec.R_RadButton(Me.components)
         Me.ToolTabStrip5 = New Telerik.WinControls.UI.Docking.ToolTabStrip()
         Me.ToolWindowFieldList = New Telerik.WinControls.UI.Docking.ToolWindow()
         Me.RadPivotFieldList1 = New Telerik.WinControls.UI.RadPivotFieldList()
         Me.ToolWindowTemplate = New Telerik.WinControls.UI.Docking.ToolWindow()
-        Me.rrgbUpdateTemplate = New R_Common.R_RadGroupBox(Me.components)
-        Me.rrbUpdate = New R_Common.R_RadButton(Me.components)
-        Me.rrccbBroadcast = New R_Common.R_RadCheckBox(Me.components)
-        Me.rrgbLoadTemplate = New R_Common.R_RadGroupBox(Me.components)
+        Me.rrgbUpdateTemplate = New TallaTec.R_RadGroupBox(Me.components)
+        Me.rrbUpdate = New TallaTec.R_RadButton(Me.components)
+        Me.rrccbBroadcast = New TallaTec.R_RadCheckBox(Me.components)
+        Me.rrgbLoadTemplate = New TallaTec.R_RadGroupBox(Me.components)
         Me.R_PivotTemplateDropDownListUC1 = New TallaTec.R_PivotTemplateDropDownListUC()
-        Me.rrbLoad = New R_Common.R_RadButton(Me.components)
-        Me.rrgbDeleteTemplate = New R_Common.R_RadGroupBox(Me.components)
-        Me.rrbDelete = New R_Common.R_RadButton(Me.components)
-        Me.rrgbSaveTemplate = New R_Common.R_RadGroupBox(Me.components)
-        Me.rpuSave = New R_Common.R_PopUp(Me.components)
+        Me.rrbLoad = New TallaTec.R_RadButton(Me.components)
+        Me.rrgbDeleteTemplate = New TallaTec.R_RadGroupBox(Me.components)
+        Me.rrbDelete = New TallaTec.R_RadButton(Me.components)
+        Me.rrgbSaveTemplate = New TallaTec.R_RadGroupBox(Me.components)
+        Me.rpuSave = New TallaTec.R_PopUp(Me.components)
         Me.ToolWindowOption = New Telerik.WinControls.UI.Docking.ToolWindow()
-        Me.cbSelection = New R_Common.R_RadCheckBox(Me.components)
-        Me.R_RadGroupBox4 = New R_Common.R_RadGroupBox(Me.components)
-        Me.rrrbCSTNone = New R_Common.R_RadRadioButton(Me.components)
-        Me.rrrbCSTLast = New R_Common.R_RadRadioButton(Me.components)
-        Me.rrrbCSTFirst = New R_Common.R_RadRadioButton(Me.components)
-        Me.R_RadGroupBox3 = New R_Common.R_RadGroupBox(Me.components)
-        Me.rrrbCGTNone = New R_Common.R_RadRadioButton(Me.components)
-        Me.rrrbCGTLast = New R_Common.R_RadRadioButton(Me.components)
-        Me.rrrbCGTFirst = New R_Common.R_RadRadioButton(Me.components)
-        Me.R_RadGroupBox2 = New R_Common.R_RadGroupBox(Me.components)
-        Me.rrrbRSTNone = New R_Common.R_RadRadioButton(Me.components)
-        Me.rrrbRSTLast = New R_Common.R_RadRadioButton(Me.components)
-        Me.rrrbRSTFirst = New R_Common.R_RadRadioButton(Me.components)
-        Me.R_RadGroupBox1 = New R_Common.R_RadGroupBox(Me.components)
-        Me.rrrbRGTNone = New R_Common.R_RadRadioButton(Me.components)
-        Me.rrrbRGTLast = New R_Common.R_RadRadioButton(Me.components)
-        Me.rrrbRGTFirst = New R_Common.R_RadRadioButton(Me.components)
+        Me.cbSelection = New TallaTec.R_RadCheckBox(Me.components)
+        Me.R_RadGroupBox4 = New TallaTec.R_RadGroupBox(Me.components)
+        Me.rrrbCSTNone = New TallaTec.R_RadRadioButton(Me.components)
+        Me.rrrbCSTLast = New TallaTec.R_RadRadioButton(Me.components)
+        Me.rrrbCSTFirst = New TallaTec.R_RadRadioButton(Me.components)
+        Me.R_RadGroupBox3 = New TallaTec.R_RadGroupBox(Me.components)
+        Me.rrrbCGTNone = New TallaTec.R_RadRadioButton(Me.components)
+        Me.rrrbCGTLast = New TallaTec.R_RadRadioButton(Me.components)
+        Me.rrrbCGTFirst = New TallaTec.R_RadRadioButton(Me.components)
+        Me.R_RadGroupBox2 = New TallaTec.R_RadGroupBox(Me.components)
+        Me.rrrbRSTNone = New TallaTec.R_RadRadioButton(Me.components)
+        Me.rrrbRSTLast = New TallaTec.R_RadRadioButton(Me.components)
+        Me.rrrbRSTFirst = New TallaTec.R_RadRadioButton(Me.components)
+        Me.R_RadGroupBox1 = New TallaTec.R_RadGroupBox(Me.components)
+        Me.rrrbRGTNone = New TallaTec.R_RadRadioButton(Me.components)
+        Me.rrrbRGTLast = New TallaTec.R_RadRadioButton(Me.components)
+        Me.rrrbRGTFirst = New TallaTec.R_RadRadioButton(Me.components)
         Me.ToolWindowLayout = New Telerik.WinControls.UI.Docking.ToolWindow()
-        Me.R_RadGroupBox6 = New R_Common.R_RadGroupBox(Me.components)
-        Me.rbColumnCompact = New R_Common.R_RadRadioButton(Me.components)
-        Me.rbColumnTabular = New R_Common.R_RadRadioButton(Me.components)
-        Me.R_RadGroupBox5 = New R_Common.R_RadGroupBox(Me.components)
-        Me.rbRowCompact = New R_Common.R_RadRadioButton(Me.components)
-        Me.rbRowTabular = New R_Common.R_RadRadioButton(Me.components)
+        Me.R_RadGroupBox6 = New TallaTec.R_RadGroupBox(Me.components)
+        Me.rbColumnCompact = New TallaTec.R_RadRadioButton(Me.components)
+        Me.rbColumnTabular = New TallaTec.R_RadRadioButton(Me.components)
+        Me.R_RadGroupBox5 = New TallaTec.R_RadGroupBox(Me.components)
+        Me.rbRowCompact = New TallaTec.R_RadRadioButton(Me.components)
+        Me.rbRowTabular = New TallaTec.R_RadRadioButton(Me.components)
         Me.BSPivot = New System.Windows.Forms.BindingSource(Me.components)
         Me.ToolTabStrip4 = New Telerik.WinControls.UI.Docking.ToolTabStrip()
         Me.ToolTabStrip2 = New Telerik.WinControls.UI.Docking.ToolTabStrip()
@@ -1032,32 +1032,32 @@ Partial Class R_PivotForm
     Friend WithEvents ToolTabStrip4 As Telerik.WinControls.UI.Docking.ToolTabStrip
     Friend WithEvents ToolTabStrip2 As Telerik.WinControls.UI.Docking.ToolTabStrip
     Friend WithEvents BSPivot As System.Windows.Forms.BindingSource
-    Friend WithEvents R_RadGroupBox4 As R_Common.R_RadGroupBox
-    Friend WithEvents rrrbCSTNone As R_Common.R_RadRadioButton
-    Friend WithEvents rrrbCSTLast As R_Common.R_RadRadioButton
-    Friend WithEvents rrrbCSTFirst As R_Common.R_RadRadioButton
-    Friend WithEvents R_RadGroupBox3 As R_Common.R_RadGroupBox
-    Friend WithEvents rrrbCGTNone As R_Common.R_RadRadioButton
-    Friend WithEvents rrrbCGTLast As R_Common.R_RadRadioButton
-    Friend WithEvents rrrbCGTFirst As R_Common.R_RadRadioButton
-    Friend WithEvents R_RadGroupBox2 As R_Common.R_RadGroupBox
-    Friend WithEvents rrrbRSTNone As R_Common.R_RadRadioButton
-    Friend WithEvents rrrbRSTLast As R_Common.R_RadRadioButton
-    Friend WithEvents rrrbRSTFirst As R_Common.R_RadRadioButton
-    Friend WithEvents R_RadGroupBox1 As R_Common.R_RadGroupBox
-    Friend WithEvents rrrbRGTNone As R_Common.R_RadRadioButton
-    Friend WithEvents rrrbRGTLast As R_Common.R_RadRadioButton
-    Friend WithEvents rrrbRGTFirst As R_Common.R_RadRadioButton
-    Friend WithEvents rrgbUpdateTemplate As R_Common.R_RadGroupBox
-    Friend WithEvents rrbUpdate As R_Common.R_RadButton
-    Friend WithEvents rrccbBroadcast As R_Common.R_RadCheckBox
-    Friend WithEvents rrgbLoadTemplate As R_Common.R_RadGroupBox
-    Friend WithEvents rrbLoad As R_Common.R_RadButton
-    Friend WithEvents rrgbDeleteTemplate As R_Common.R_RadGroupBox
-    Friend WithEvents rrbDelete As R_Common.R_RadButton
-    Friend WithEvents rrgbSaveTemplate As R_Common.R_RadGroupBox
-    Friend WithEvents rrbExportToExcel As R_Common.R_RadButton
-    Friend WithEvents rpuSave As R_Common.R_PopUp
+    Friend WithEvents R_RadGroupBox4 As TallaTec.R_RadGroupBox
+    Friend WithEvents rrrbCSTNone As TallaTec.R_RadRadioButton
+    Friend WithEvents rrrbCSTLast As TallaTec.R_RadRadioButton
+    Friend WithEvents rrrbCSTFirst As TallaTec.R_RadRadioButton
+    Friend WithEvents R_RadGroupBox3 As TallaTec.R_RadGroupBox
+    Friend WithEvents rrrbCGTNone As TallaTec.R_RadRadioButton
+    Friend WithEvents rrrbCGTLast As TallaTec.R_RadRadioButton
+    Friend WithEvents rrrbCGTFirst As TallaTec.R_RadRadioButton
+    Friend WithEvents R_RadGroupBox2 As TallaTec.R_RadGroupBox
+    Friend WithEvents rrrbRSTNone As TallaTec.R_RadRadioButton
+    Friend WithEvents rrrbRSTLast As TallaTec.R_RadRadioButton
+    Friend WithEvents rrrbRSTFirst As TallaTec.R_RadRadioButton
+    Friend WithEvents R_RadGroupBox1 As TallaTec.R_RadGroupBox
+    Friend WithEvents rrrbRGTNone As TallaTec.R_RadRadioButton
+    Friend WithEvents rrrbRGTLast As TallaTec.R_RadRadioButton
+    Friend WithEvents rrrbRGTFirst As TallaTec.R_RadRadioButton
+    Friend WithEvents rrgbUpdateTemplate As TallaTec.R_RadGroupBox
+    Friend WithEvents rrbUpdate As TallaTec.R_RadButton
+    Friend WithEvents rrccbBroadcast As TallaTec.R_RadCheckBox
+    Friend WithEvents rrgbLoadTemplate As TallaTec.R_RadGroupBox
+    Friend WithEvents rrbLoad As TallaTec.R_RadButton
+    Friend WithEvents rrgbDeleteTemplate As TallaTec.R_RadGroupBox
+    Friend WithEvents rrbDelete As TallaTec.R_RadButton
+    Friend WithEvents rrgbSaveTemplate As TallaTec.R_RadGroupBox
+    Friend WithEvents rrbExportToExcel As TallaTec.R_RadButton
+    Friend WithEvents rpuSave As TallaTec.R_PopUp
     Friend WithEvents BSPivotTemplateList As System.Windows.Forms.BindingSource
     Friend WithEvents R_PivotTemplateDropDownListUC1 As TallaTec.R_PivotTemplateDropDownListUC
     Friend WithEvents ToolTabStrip1 As Telerik.WinControls.UI.Docking.ToolTabStrip
@@ -1067,14 +1067,14 @@ Partial Class R_PivotForm
     Friend WithEvents rrcvPivot As Telerik.WinControls.UI.RadChartView
     Friend WithEvents rrpgPivot As Telerik.WinControls.UI.RadPivotGrid
     Friend WithEvents RadPivotFieldList1 As Telerik.WinControls.UI.RadPivotFieldList
-    Friend WithEvents cbSelection As R_Common.R_RadCheckBox
+    Friend WithEvents cbSelection As TallaTec.R_RadCheckBox
     Friend WithEvents ToolWindowLayout As Telerik.WinControls.UI.Docking.ToolWindow
     Friend WithEvents ToolTabStrip3 As Telerik.WinControls.UI.Docking.ToolTabStrip
-    Friend WithEvents R_RadGroupBox5 As R_Common.R_RadGroupBox
-    Friend WithEvents rbRowCompact As R_Common.R_RadRadioButton
-    Friend WithEvents rbRowTabular As R_Common.R_RadRadioButton
-    Friend WithEvents R_RadGroupBox6 As R_Common.R_RadGroupBox
-    Friend WithEvents rbColumnCompact As R_Common.R_RadRadioButton
-    Friend WithEvents rbColumnTabular As R_Common.R_RadRadioButton
-    Friend WithEvents btnExportPDF As R_Common.R_RadButton
+    Friend WithEvents R_RadGroupBox5 As TallaTec.R_RadGroupBox
+    Friend WithEvents rbRowCompact As TallaTec.R_RadRadioButton
+    Friend WithEvents rbRowTabular As TallaTec.R_RadRadioButton
+    Friend WithEvents R_RadGroupBox6 As TallaTec.R_RadGroupBox
+    Friend WithEvents rbColumnCompact As TallaTec.R_RadRadioButton
+    Friend WithEvents rbColumnTabular As TallaTec.R_RadRadioButton
+    Friend WithEvents btnExportPDF As TallaTec.R_RadButton
 End Class

@@ -6,7 +6,7 @@ Imports R_Common
 Imports TallaTec.AsynchSpace.EventManager
 Imports R_Common.System.Data.Common
 Imports R_Common.System.ServiceModel
-Imports R_Front_End.R_ServiceClientWrapper
+Imports TallaTec.R_ServiceClientWrapper
 Imports TallaTec.AsynchSpace
 Imports HelperStreamExtensionLibrary
 Imports R_ExceptionHandler

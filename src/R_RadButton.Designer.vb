@@ -1,4 +1,4 @@
-Partial Class R_RadButton
+Partial Public Class R_RadButton
     Inherits Telerik.WinControls.UI.RadButton
 
     <System.Diagnostics.DebuggerNonUserCode()> _

@@ -1,7 +1,7 @@
 Imports Telerik.WinControls.UI
 
 <ToolboxBitmap(GetType(RadButton))> _
-Partial Class R_RadButton
+Partial Public Class R_RadButton
     Implements R_IResourceLanguage, R_IFontType, R_IEnableConductor
 #Region "Fields"
 
@@ -241,7 +241,7 @@ Partial Class R_RadButton
     ''' <remarks></remarks>
     <System.ComponentModel.Category("Sollania Library")> _
     <System.ComponentModel.Description("Font type that will be used in current control.")> _
-    <System.ComponentModel.DefaultValue(R_FontTypeEnumeration.eFontType.Default)> _
+    <System.ComponentModel.DefaultValue(R_FontTypeEnumeration.eFontType.Reguler)> _
     Public Property R_FontType() As R_FontTypeEnumeration.eFontType Implements R_IFontType.R_FontType
         Get
             Return _FontType

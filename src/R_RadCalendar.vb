@@ -1,7 +1,7 @@
 Imports Telerik.WinControls.UI
 
 <ToolboxBitmap(GetType(RadCalendar))> _
-Partial Class R_RadCalendar
+Partial Public Class R_RadCalendar
     Implements R_IEnableConductor
 #Region "Fields"
 

@@ -208,10 +208,12 @@ Public Class R_RadCheckedDropDownList
     ''' Reporting the stock Telerik class name lets this derived control pick up the themes made for
     ''' the base control.
     ''' </summary>
-    Public Overrides ReadOnly Property ThemeClassName() As String
+    Public Overrides Property ThemeClassName() As String
         Get
             Return GetType(Telerik.WinControls.UI.RadCheckedDropDownList).FullName
         End Get
+        Set(ByVal value As String)
+        End Set
     End Property
 
     ''' <summary>

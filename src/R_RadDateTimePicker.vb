@@ -332,7 +332,7 @@ Partial Public Class R_RadDateTimePicker
         End If
     End Sub
 
-    Private Sub R_RadDateTimePicker_Opening(sender As Object, e As ComponentModel.CancelEventArgs) Handles MyBase.Opening
+    Private Sub R_RadDateTimePicker_Opening(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles MyBase.Opening
         ' An empty picker holds DateTime.MinValue, so the popup is pointed at today instead of
         ' year 1.
         If DateTime.Compare(Me.Value.Date, DateTime.MinValue) = 0 Then

@@ -956,6 +956,37 @@ Browsable(True)>
             RaiseEvent R_CheckBoxValueChanged(CBool(editor.Value), Me.CurrentColumn)
         End If
     End Sub
+
+    ''' <summary>
+    ''' Hooks the editor handlers above to each editor as it opens. Editors are reused, so each
+    ''' handler is removed before it is added.
+    ''' </summary>
+    Private Sub R_RadGridView_CellEditorInitialized(sender As Object, e As GridViewCellEventArgs)
+        Dim loTextBoxEditor As RadTextBoxEditor = TryCast(e.ActiveEditor, RadTextBoxEditor)
+        If loTextBoxEditor IsNot Nothing Then
+            Dim loElement As RadTextBoxEditorElement = DirectCast(loTextBoxEditor.EditorElement, RadTextBoxEditorElement)
+            RemoveHandler loElement.KeyDown, AddressOf tbElement_KeyDown
+            AddHandler loElement.KeyDown, AddressOf tbElement_KeyDown
+            RemoveHandler loElement.KeyPress, AddressOf tbElement_KeyPress
+            AddHandler loElement.KeyPress, AddressOf tbElement_KeyPress
+        End If
+
+        Dim loDateEditor As RadDateTimeEditor = TryCast(e.ActiveEditor, RadDateTimeEditor)
+        If loDateEditor IsNot Nothing Then
+            Dim loDateElement As RadDateTimeEditorElement = DirectCast(loDateEditor.EditorElement, RadDateTimeEditorElement)
+            Dim loTextBox As Control = loDateElement.TextBoxElement.TextBoxItem.TextBoxControl
+            RemoveHandler loTextBox.TextChanged, AddressOf TextBoxTextChanged
+            AddHandler loTextBox.TextChanged, AddressOf TextBoxTextChanged
+            RemoveHandler loDateElement.KeyDown, AddressOf tbElement_KeyDown
+            AddHandler loDateElement.KeyDown, AddressOf tbElement_KeyDown
+        End If
+
+        Dim loCheckBoxEditor As RadCheckBoxEditor = TryCast(e.ActiveEditor, RadCheckBoxEditor)
+        If loCheckBoxEditor IsNot Nothing Then
+            RemoveHandler loCheckBoxEditor.ValueChanged, AddressOf editor_ValueChanged
+            AddHandler loCheckBoxEditor.ValueChanged, AddressOf editor_ValueChanged
+        End If
+    End Sub
     Private Sub R_RadGridView_CellFormatting(ByVal sender As Object, ByVal e As Telerik.WinControls.UI.CellFormattingEventArgs) Handles Me.CellFormatting
         Dim loError As New R_Exception
         Dim loClass As Object

@@ -87,7 +87,7 @@ Public Class R_RadMenuDetailItem
 
 
             If loDetailForm Is Nothing = False Then
-                With loDetailForm
+                With CType(loDetailForm, R_IFormAccess)
                     ' Access is passed to the detail form only when the parent reports it is
                     ' already locked.
                     If Me.R_FormParent.R_AlreadyLocked Then ._SetAccess(lctmpstr)

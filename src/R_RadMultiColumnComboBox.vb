@@ -223,7 +223,7 @@ Public Class R_RadMultiColumnComboBox
         Set(value As R_FontTypeEnumeration.eFontType)
             _FontType = value
             ' setFont runs on every assignment, even when the type is unchanged.
-            Call setFont(Me, Me)
+            Call R_RadControlExt.setFont(Me, Me)
         End Set
     End Property
 

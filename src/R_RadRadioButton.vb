@@ -232,7 +232,7 @@ Public Class R_RadRadioButton
     Private _ResourceId As String
     <Category("Sollania Resource Language"), _
      Description("Resource Id that will be used to get the related language in resource file.")> _
-    Public Property R_ResourceId() As String Implements R_CommonControl.R_IResourceLanguage.R_ResourceId
+    Public Property R_ResourceId() As String Implements R_IResourceLanguage.R_ResourceId
         Get
             Return _ResourceId
         End Get
@@ -248,7 +248,7 @@ Public Class R_RadRadioButton
     Private _FontType As R_FontTypeEnumeration.eFontType
     <Category("Sollania Font Type"), _
      Description("Font type that will be used in current control.")> _
-    Public Property R_FontType() As R_FontTypeEnumeration.eFontType Implements R_CommonControl.R_IFontType.R_FontType
+    Public Property R_FontType() As R_FontTypeEnumeration.eFontType Implements R_IFontType.R_FontType
         Get
             Return _FontType
         End Get

@@ -32,7 +32,7 @@ Public Class R_RadScrollablePanel
     ''' Status names are matched without regard to case, so "Add" and "ADD" both disable the panel.
     ''' A status not listed here leaves Enabled unchanged.
     ''' </summary>
-    Public Sub NotifyStatus(pcStatus As String) Implements R_CommonControl.R_IEnableGroup.NotifyStatus
+    Public Sub NotifyStatus(pcStatus As String) Implements R_IEnableGroup.NotifyStatus
         ' Both LCase and Option Compare Text make case irrelevant in this Select.
         Select Case LCase(pcStatus)
             Case "init"
@@ -60,7 +60,7 @@ Public Class R_RadScrollablePanel
     ''' These properties have no designer Category attribute, so unlike the other controls they
     ''' appear under the default category.
     ''' </summary>
-    Public Property R_ConductorSource() As R_Conductor Implements R_CommonControl.R_IEnableConductor.R_ConductorSource
+    Public Property R_ConductorSource() As R_Conductor Implements R_IEnableConductor.R_ConductorSource
         Get
             Return _Conductor
         End Get
@@ -76,7 +76,7 @@ Public Class R_RadScrollablePanel
         End Set
     End Property
 
-    Public Property R_ConductorGridSource() As R_ConductorGrid Implements R_CommonControl.R_IEnableConductor.R_ConductorGridSource
+    Public Property R_ConductorGridSource() As R_ConductorGrid Implements R_IEnableConductor.R_ConductorGridSource
         Get
             Return _ConductorGrid
         End Get

@@ -82,8 +82,10 @@ Partial Public Class R_SaveBatch
                 Me.Enabled = True
             Case R_eGridStatus.Delete
                 Me.Enabled = True
-            Case R_eGridStatus.Normal Or (R_eGridStatus.Save And _HasAccess)
+            Case R_eGridStatus.Normal
                 Me.Enabled = True
+            Case R_eGridStatus.Save
+                If _HasAccess Then Me.Enabled = True
         End Select
     End Sub
 

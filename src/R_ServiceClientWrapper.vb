@@ -19,10 +19,10 @@ Public Class R_ServiceClientWrapper
         ' Any other client type returns Nothing.
         Dim loBinding As Binding = Nothing
         Select Case peServiceClientType
-            Case e_ServiceClientType.RegularClient
+            Case e_ServiceClientType.RegularService
                 ' Binding settings come from the named section of the application config.
                 loBinding = New BasicHttpBinding(RegularBindingConfigName)
-            Case e_ServiceClientType.StreamingClient
+            Case e_ServiceClientType.StreamingService
                 loBinding = New BasicHttpBinding(StreamingBindingConfigName)
         End Select
         Return loBinding

@@ -21,13 +21,13 @@ Partial Class R_TakingPictureForm
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
         Me.pbDisplay = New System.Windows.Forms.PictureBox()
-        Me.rrddlCameraList = New R_NETCore.R_RadDropDownList(Me.components)
+        Me.rrddlCameraList = New TallaTec.R_RadDropDownList(Me.components)
         Me.BSAvailableCamera = New System.Windows.Forms.BindingSource(Me.components)
-        Me.rrbChangeCamera = New R_NETCore.R_RadButton(Me.components)
-        Me.rrbCapture = New R_NETCore.R_RadButton(Me.components)
-        Me.rrbConfiguration = New R_NETCore.R_RadButton(Me.components)
+        Me.rrbChangeCamera = New TallaTec.R_RadButton(Me.components)
+        Me.rrbCapture = New TallaTec.R_RadButton(Me.components)
+        Me.rrbConfiguration = New TallaTec.R_RadButton(Me.components)
         Me.pbResult = New System.Windows.Forms.PictureBox()
-        Me.rrbSave = New R_NETCore.R_RadButton(Me.components)
+        Me.rrbSave = New TallaTec.R_RadButton(Me.components)
         CType(Me.pbDisplay, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.rrddlCameraList, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.BSAvailableCamera, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -57,7 +57,7 @@ Partial Class R_TakingPictureForm
         Me.rrddlCameraList.Name = "rrddlCameraList"
         Me.rrddlCameraList.R_ConductorGridSource = Nothing
         Me.rrddlCameraList.R_ConductorSource = Nothing
-        Me.rrddlCameraList.R_FontType = R_NETCore.R_FontTypeEnumeration.eFontType.Reguler
+        Me.rrddlCameraList.R_FontType = TallaTec.R_FontTypeEnumeration.eFontType.Reguler
         Me.rrddlCameraList.Size = New System.Drawing.Size(300, 20)
         Me.rrddlCameraList.TabIndex = 1
         Me.rrddlCameraList.ValueMember = "Name"
@@ -74,7 +74,7 @@ Partial Class R_TakingPictureForm
         Me.rrbChangeCamera.R_ConductorGridSource = Nothing
         Me.rrbChangeCamera.R_ConductorSource = Nothing
         Me.rrbChangeCamera.R_DescriptionId = Nothing
-        Me.rrbChangeCamera.R_FontType = R_NETCore.R_FontTypeEnumeration.eFontType.Reguler
+        Me.rrbChangeCamera.R_FontType = TallaTec.R_FontTypeEnumeration.eFontType.Reguler
         Me.rrbChangeCamera.R_ResourceId = Nothing
         Me.rrbChangeCamera.Size = New System.Drawing.Size(200, 24)
         Me.rrbChangeCamera.TabIndex = 2
@@ -88,7 +88,7 @@ Partial Class R_TakingPictureForm
         Me.rrbCapture.R_ConductorGridSource = Nothing
         Me.rrbCapture.R_ConductorSource = Nothing
         Me.rrbCapture.R_DescriptionId = Nothing
-        Me.rrbCapture.R_FontType = R_NETCore.R_FontTypeEnumeration.eFontType.Reguler
+        Me.rrbCapture.R_FontType = TallaTec.R_FontTypeEnumeration.eFontType.Reguler
         Me.rrbCapture.R_ResourceId = Nothing
         Me.rrbCapture.Size = New System.Drawing.Size(300, 64)
         Me.rrbCapture.TabIndex = 3
@@ -103,7 +103,7 @@ Partial Class R_TakingPictureForm
         Me.rrbConfiguration.R_ConductorGridSource = Nothing
         Me.rrbConfiguration.R_ConductorSource = Nothing
         Me.rrbConfiguration.R_DescriptionId = Nothing
-        Me.rrbConfiguration.R_FontType = R_NETCore.R_FontTypeEnumeration.eFontType.Reguler
+        Me.rrbConfiguration.R_FontType = TallaTec.R_FontTypeEnumeration.eFontType.Reguler
         Me.rrbConfiguration.R_ResourceId = Nothing
         Me.rrbConfiguration.Size = New System.Drawing.Size(200, 63)
         Me.rrbConfiguration.TabIndex = 4
@@ -128,7 +128,7 @@ Partial Class R_TakingPictureForm
         Me.rrbSave.R_ConductorGridSource = Nothing
         Me.rrbSave.R_ConductorSource = Nothing
         Me.rrbSave.R_DescriptionId = Nothing
-        Me.rrbSave.R_FontType = R_NETCore.R_FontTypeEnumeration.eFontType.Reguler
+        Me.rrbSave.R_FontType = TallaTec.R_FontTypeEnumeration.eFontType.Reguler
         Me.rrbSave.R_ResourceId = Nothing
         Me.rrbSave.Size = New System.Drawing.Size(200, 64)
         Me.rrbSave.TabIndex = 4
@@ -165,11 +165,11 @@ Partial Class R_TakingPictureForm
 
     End Sub
     Friend WithEvents pbDisplay As System.Windows.Forms.PictureBox
-    Friend WithEvents rrddlCameraList As R_NETCore.R_RadDropDownList
-    Friend WithEvents rrbChangeCamera As R_NETCore.R_RadButton
-    Friend WithEvents rrbCapture As R_NETCore.R_RadButton
-    Friend WithEvents rrbConfiguration As R_NETCore.R_RadButton
+    Friend WithEvents rrddlCameraList As TallaTec.R_RadDropDownList
+    Friend WithEvents rrbChangeCamera As TallaTec.R_RadButton
+    Friend WithEvents rrbCapture As TallaTec.R_RadButton
+    Friend WithEvents rrbConfiguration As TallaTec.R_RadButton
     Friend WithEvents BSAvailableCamera As System.Windows.Forms.BindingSource
     Friend WithEvents pbResult As System.Windows.Forms.PictureBox
-    Friend WithEvents rrbSave As R_NETCore.R_RadButton
+    Friend WithEvents rrbSave As TallaTec.R_RadButton
 End Class

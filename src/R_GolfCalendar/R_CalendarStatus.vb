@@ -62,6 +62,25 @@ Public Class R_CalendarStatus
     Private _Flags As List(Of R_FlagDTO)
     Private _AvailableColors As List(Of R_AvailableColorDTO)
 
+    Public Sub New()
+        InitializeComponent()
+
+        _events = New List(Of IEvent)
+        _calendarDays = New Dictionary(Of Integer, Point)
+        _calendarEvents = New List(Of CalendarEvent)
+        _Flags = New List(Of R_FlagDTO)
+        _AvailableColors = New List(Of R_AvailableColorDTO)
+        _calendarDate = Date.Today
+
+        _dayOfWeekFont = New Font("Arial", 10, FontStyle.Bold)
+        _daysFont = New Font("Arial", 10)
+        _CutOffDateFont = New Font("Arial", 10, FontStyle.Bold)
+        _dateHeaderFont = New Font("Arial", 14, FontStyle.Bold)
+
+        _eventTip = New EventToolTip
+        Me.Controls.Add(_eventTip)
+    End Sub
+
     Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
 
     End Sub
@@ -296,10 +315,10 @@ Public Class R_CalendarStatus
 
         For i As Integer = 0 To _calendarEvents.Count - 1
             Dim calendarEvent = _calendarEvents(i)
-            If (calendarEvent.EventArea.Contains(e.X, e.Y) AndAlso calendarEvent.fp.TooltipEnabled) Then
+            If (calendarEvent.EventArea.Contains(e.X, e.Y) AndAlso calendarEvent.CalendarEvent.TooltipEnabled) Then
                 _eventTip.ShouldRender = False
                 _showingToolTip = True
-                _eventTip.EventToolTipText = calendarEvent.fp.EventText
+                _eventTip.EventToolTipText = calendarEvent.CalendarEvent.EventText
                 Dim toolTipSize = _eventTip.CalculateSize()
                 Dim maxX As Integer = e.X - 5 - toolTipSize.Width
                 Dim maxY As Integer = e.Y - 5 - toolTipSize.Height
@@ -364,7 +383,7 @@ Public Class R_CalendarStatus
                 End If
 
                 'check existing event on clicked date
-                Dim eventOnClickedDate = (From calendarEvent In _calendarEvents Where calendarEvent.CalendarDate.Date = New Date(_calendarDate.Year, _calendarDate.Month, lnDate) AndAlso Not calendarEvent.fp.ReadOnlyEvent)
+                Dim eventOnClickedDate = (From calendarEvent In _calendarEvents Where calendarEvent.CalendarDate.Date = New Date(_calendarDate.Year, _calendarDate.Month, lnDate) AndAlso Not calendarEvent.CalendarEvent.ReadOnlyEvent)
                 ' Reuses the first editable event on that date. Otherwise a blank note is
                 ' prepared, and it only joins _events if the dialog returns OK.
                 If (eventOnClickedDate.Count > 0) Then
@@ -373,7 +392,7 @@ Public Class R_CalendarStatus
                     _clickedEvent = New CalendarEvent
                     _clickedEvent.CalendarDate = New Date(_calendarDate.Year, _calendarDate.Month, lnDate)
                     _clickedEvent.EventArea = New Rectangle(loFilteredCalendarDays.FirstOrDefault.Value.X, loFilteredCalendarDays.FirstOrDefault.Value.Y, _LastCellWidth, _LastCellHeight)
-                    _clickedEvent.fp = New NoteEvent With {.EventDate = _clickedEvent.CalendarDate, .EventText = "", .ReadOnlyEvent = False}
+                    _clickedEvent.CalendarEvent = New NoteEvent With {.EventDate = _clickedEvent.CalendarDate, .EventText = "", .ReadOnlyEvent = False}
                 End If
 
                 _eventTip.Visible = False
@@ -402,11 +421,11 @@ Public Class R_CalendarStatus
         If (_clickedEvent Is Nothing) Then
             Exit Sub
         End If
-        Dim loEventDetail = New R_EventDetail With {.R_Event = _clickedEvent.fp}
+        Dim loEventDetail = New R_EventDetail With {.R_Event = _clickedEvent.CalendarEvent}
         If (loEventDetail.ShowDialog(Me) = DialogResult.OK) Then
             ' Removing a blank note that was never added does nothing, so one path serves both new
             ' and edited notes.
-            _events.Remove(_clickedEvent.fp)
+            _events.Remove(_clickedEvent.CalendarEvent)
             _events.Add(loEventDetail.R_NewEvent)
             Me.Refresh()
             RaiseEvent R_NoteUpdated(loEventDetail.R_NewEvent.EventDate.ToString("yyyyMMdd"), loEventDetail.R_NewEvent.EventText.Trim)
@@ -425,9 +444,9 @@ Public Class R_CalendarStatus
         End If
     End Sub
     Public Sub R_UpdateNote(pcPeriod As String, poNote As R_NoteDTO)
-        ' Option Strict Off turns the period substrings into integers for the Date constructor.
+        ' The period substrings are converted to integers for the Date constructor.
         ' Only the first non-status event on that date is replaced.
-        Dim loRemoveEvent = From anEvent In _events Where anEvent.EventDate = New Date(pcPeriod.Substring(0, 4), pcPeriod.Substring(4, 2), poNote.NoteDate, 0, 0, 0, DateTimeKind.Unspecified) AndAlso anEvent.IsStatusEvent = False
+        Dim loRemoveEvent = From anEvent In _events Where anEvent.EventDate = New Date(CInt(pcPeriod.Substring(0, 4)), CInt(pcPeriod.Substring(4, 2)), poNote.NoteDate, 0, 0, 0, DateTimeKind.Unspecified) AndAlso anEvent.IsStatusEvent = False
         If (loRemoveEvent.Count > 0) Then
             ' RemoveEvent and AddEvent each repaint, and Me.Refresh below repaints again.
             RemoveEvent(loRemoveEvent.First)
@@ -440,7 +459,7 @@ Public Class R_CalendarStatus
     Public Sub R_UpdateAvailable(pcPeriod As String, poAvailable As R_AvailableDTO)
         ' This works like R_UpdateNote but matches the day's status event, so the note on that day
         ' is left alone.
-        Dim loStatusEvent = From anEvent In _events Where anEvent.EventDate = New Date(pcPeriod.Substring(0, 4), pcPeriod.Substring(4, 2), poAvailable.AvailableDate, 0, 0, 0, DateTimeKind.Unspecified) AndAlso anEvent.IsStatusEvent
+        Dim loStatusEvent = From anEvent In _events Where anEvent.EventDate = New Date(CInt(pcPeriod.Substring(0, 4)), CInt(pcPeriod.Substring(4, 2)), poAvailable.AvailableDate, 0, 0, 0, DateTimeKind.Unspecified) AndAlso anEvent.IsStatusEvent
         If (loStatusEvent.Count > 0) Then
             RemoveEvent(loStatusEvent.First)
         End If
@@ -731,7 +750,7 @@ Public Class R_CalendarStatus
                     ' This area drives the tooltip in CalendarMouseMove and the right-click
                     ' lookup.
                     loStatusEvent.EventArea = New Rectangle(loPoint.X + 1, lnNoteHeightRect + loPoint.Y, CInt(lnCellWidth - 1), CInt(loNoteSize.Height))
-                    loStatusEvent.fp = calendarEvent
+                    loStatusEvent.CalendarEvent = calendarEvent
                     loStatusEvent.CalendarDate = calendarEventDate
                     _calendarEvents.Add(loStatusEvent)
                 Else
@@ -761,7 +780,7 @@ Public Class R_CalendarStatus
 
                     Dim loNoteEvent As New CalendarEvent
                     loNoteEvent.EventArea = New Rectangle(loPoint.X + 1, loPoint.Y + loTextBoxHeight, lnCellWidth - 1, lnNoteHeightRect)
-                    loNoteEvent.fp = calendarEvent
+                    loNoteEvent.CalendarEvent = calendarEvent
                     loNoteEvent.CalendarDate = calendarEventDate
                     _calendarEvents.Add(loNoteEvent)
                 End If

@@ -1,0 +1,25 @@
+Option Compare Text
+''' <summary>
+''' Drop-down of mail merge templates (name and XAML bytes); R_MailMergeButton merges the one
+''' chosen.
+''' </summary>
+Public Class R_MailMergeTemplateDropDownListUC
+
+    ''' <summary>
+    ''' Rebinding replaces the whole list; the first template becomes current.
+    ''' </summary>
+    Public Sub R_LoadMailMergeTemplate(ByVal poTemplates As Dictionary(Of String, Byte()))
+        BSMailMergeTemplate.DataSource = poTemplates.ToList()
+    End Sub
+
+    ''' <summary>
+    ''' The bytes of the chosen template, or Nothing when the list is empty.
+    ''' </summary>
+    Public Function R_GetByteFromCurrentData() As Byte()
+        If BSMailMergeTemplate.Current Is Nothing Then
+            Return Nothing
+        End If
+        Return DirectCast(BSMailMergeTemplate.Current, KeyValuePair(Of String, Byte())).Value
+    End Function
+
+End Class

@@ -1,0 +1,397 @@
+' Stand-in for Telerik UI for WinForms (not the real product): RadListView with its items,
+' elements and drag-drop service, and RadTreeView, written from their callers in src/. The list
+' view hosts a ListBox; bound to an IList or BindingSource, its items follow the list.
+Imports System.ComponentModel
+Imports System.Collections.ObjectModel
+Imports Telerik.WinControls
+
+Namespace Global.Telerik.WinControls.UI
+
+    Public Enum ListViewType
+        ListView
+        IconsView
+        DetailsView
+    End Enum
+
+    ''' <summary>An item of a list view: text, value and the bound data item.</summary>
+    Public Class ListViewDataItem
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ByVal pcText As String)
+            Text = pcText
+        End Sub
+
+        Public Property Text As String = ""
+        Public Property Value As Object
+        Public Property DataBoundItem As Object
+        Public Property Tag As Object
+        Public Property Selected As Boolean
+        Public Property Owner As RadListViewElement
+
+        Public ReadOnly Property ListView As RadListViewElement
+            Get
+                Return Owner
+            End Get
+        End Property
+
+        Public Overrides Function ToString() As String
+            Return Text
+        End Function
+    End Class
+
+    Public Class ListViewDataItemCollection
+        Inherits Collection(Of ListViewDataItem)
+
+        Private ReadOnly _oOwner As RadListViewElement
+        Friend Event Changed As EventHandler
+
+        Public Sub New(ByVal poOwner As RadListViewElement)
+            _oOwner = poOwner
+        End Sub
+
+        Public Overloads Function Add(ByVal pcText As String) As ListViewDataItem
+            Dim loItem As New ListViewDataItem(pcText)
+            Add(loItem)
+            Return loItem
+        End Function
+
+        Friend Sub Fill(ByVal paItems As IEnumerable(Of ListViewDataItem))
+            Items.Clear()
+            For Each loItem As ListViewDataItem In paItems
+                loItem.Owner = _oOwner
+                Items.Add(loItem)
+            Next
+            RaiseEvent Changed(Me, EventArgs.Empty)
+        End Sub
+
+        Protected Overrides Sub InsertItem(index As Integer, item As ListViewDataItem)
+            item.Owner = _oOwner
+            MyBase.InsertItem(index, item)
+            RaiseEvent Changed(Me, EventArgs.Empty)
+        End Sub
+
+        Protected Overrides Sub RemoveItem(index As Integer)
+            MyBase.RemoveItem(index)
+            RaiseEvent Changed(Me, EventArgs.Empty)
+        End Sub
+
+        Protected Overrides Sub ClearItems()
+            MyBase.ClearItems()
+            RaiseEvent Changed(Me, EventArgs.Empty)
+        End Sub
+    End Class
+
+    Public Class ListViewDetailColumn
+        Public Sub New(ByVal pcName As String, ByVal pcHeaderText As String)
+            Name = pcName
+            HeaderText = pcHeaderText
+        End Sub
+        Public Property Name As String
+        Public Property HeaderText As String
+        Public Property Width As Single = 100.0F
+    End Class
+
+    ''' <summary>The view part of a list view; ViewElement is the list view element it belongs to.</summary>
+    Public Class BaseListViewElement
+        Inherits LightVisualElement
+
+        Public Sub New(ByVal poOwner As RadListViewElement)
+            ViewElement = poOwner
+        End Sub
+
+        Public ReadOnly Property ViewElement As RadListViewElement
+    End Class
+
+    Public Class SimpleListViewElement
+        Inherits BaseListViewElement
+        Public Sub New(ByVal poOwner As RadListViewElement)
+            MyBase.New(poOwner)
+        End Sub
+    End Class
+
+    Public Class DetailListViewElement
+        Inherits BaseListViewElement
+        Public Sub New(ByVal poOwner As RadListViewElement)
+            MyBase.New(poOwner)
+        End Sub
+    End Class
+
+    ''' <summary>The visual row of an item.</summary>
+    Public Class BaseListViewVisualItem
+        Inherits LightVisualElement
+
+        Public Sub New(ByVal poData As ListViewDataItem)
+            Data = poData
+        End Sub
+
+        Public ReadOnly Property Data As ListViewDataItem
+    End Class
+
+    Public Class DetailListViewVisualItem
+        Inherits BaseListViewVisualItem
+        Public Sub New(ByVal poData As ListViewDataItem)
+            MyBase.New(poData)
+        End Sub
+    End Class
+
+    ''' <summary>A cell of a detail row: RowElement is the visual row, Row its item.</summary>
+    Public Class DetailListViewDataCellElement
+        Inherits LightVisualElement
+
+        Public Sub New(ByVal poRowElement As DetailListViewVisualItem, ByVal poColumn As ListViewDetailColumn)
+            RowElement = poRowElement
+            Data = poColumn
+        End Sub
+
+        Public ReadOnly Property RowElement As DetailListViewVisualItem
+        Public ReadOnly Property Data As ListViewDetailColumn
+
+        Public ReadOnly Property Row As ListViewDataItem
+            Get
+                Return RowElement.Data
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>The drag-drop service of a list view; Owner is its RadListViewElement.</summary>
+    Public Class ListViewDragDropService
+        Inherits RadDragDropService
+
+        Public Sub New(ByVal poOwner As RadListViewElement)
+            MyBase.New(poOwner)
+        End Sub
+    End Class
+
+    ''' <summary>The main element of a list view: items, view element and drag-drop service.</summary>
+    Public Class RadListViewElement
+        Inherits LightVisualElement
+
+        Public Sub New()
+            Items = New ListViewDataItemCollection(Me)
+            DragDropService = New ListViewDragDropService(Me)
+            ViewElement = New SimpleListViewElement(Me)
+        End Sub
+
+        Public ReadOnly Property Items As ListViewDataItemCollection
+        Public Property DragDropService As RadDragDropService
+        Public Property ViewElement As BaseListViewElement
+    End Class
+
+    ''' <summary>A list of items (a hosted ListBox), bound or unbound, with several selected.</summary>
+    Public Class RadListView
+        Inherits RadControl
+
+        Private ReadOnly _oList As ListBox
+        Private _oDataSource As Object
+        Private _oBoundList As IBindingList
+        Private _eViewType As ListViewType = ListViewType.ListView
+        Private _lSyncing As Boolean
+
+        Public Event SelectedItemChanged As EventHandler
+        Public Event SelectedIndexChanged As EventHandler
+
+        Public Sub New()
+            ListViewElement = New RadListViewElement()
+            RootElement.Children.Add(ListViewElement)
+            _oList = New ListBox()
+            _oList.IntegralHeight = False
+            _oList.SelectionMode = SelectionMode.One
+            AddHandler ListViewElement.Items.Changed, AddressOf Items_Changed
+            AddHandler _oList.SelectedIndexChanged, AddressOf List_SelectedIndexChanged
+            HostControl(_oList)
+            Size = New Size(120, 95)
+        End Sub
+
+        Public ReadOnly Property ListViewElement As RadListViewElement
+        Public ReadOnly Property Columns As New List(Of ListViewDetailColumn)
+        Public Property AllowDragDrop As Boolean
+        Public Property AllowEdit As Boolean
+        Public Property AllowRemove As Boolean
+        Public Property ShowColumnHeaders As Boolean = True
+        Public Property DisplayMember As String
+        Public Property ValueMember As String
+
+        Public ReadOnly Property Items As ListViewDataItemCollection
+            Get
+                Return ListViewElement.Items
+            End Get
+        End Property
+
+        Public Property ViewType As ListViewType
+            Get
+                Return _eViewType
+            End Get
+            Set(value As ListViewType)
+                _eViewType = value
+                If value = ListViewType.DetailsView Then
+                    ListViewElement.ViewElement = New DetailListViewElement(ListViewElement)
+                Else
+                    ListViewElement.ViewElement = New SimpleListViewElement(ListViewElement)
+                End If
+            End Set
+        End Property
+
+        Public Property MultiSelect As Boolean
+            Get
+                Return _oList.SelectionMode = SelectionMode.MultiExtended
+            End Get
+            Set(value As Boolean)
+                _oList.SelectionMode = If(value, SelectionMode.MultiExtended, SelectionMode.One)
+            End Set
+        End Property
+
+        ''' <summary>An IList or a BindingSource; the items follow the list's changes when it reports them.</summary>
+        <AttributeProvider(GetType(IListSource))>
+        Public Property DataSource As Object
+            Get
+                Return _oDataSource
+            End Get
+            Set(value As Object)
+                If _oBoundList IsNot Nothing Then RemoveHandler _oBoundList.ListChanged, AddressOf Bound_ListChanged
+                _oDataSource = value
+                _oBoundList = TryCast(value, IBindingList)
+                If _oBoundList IsNot Nothing Then AddHandler _oBoundList.ListChanged, AddressOf Bound_ListChanged
+                Rebind()
+            End Set
+        End Property
+
+        Private Sub Bound_ListChanged(sender As Object, e As ListChangedEventArgs)
+            Rebind()
+        End Sub
+
+        ''' <summary>Rebuilds the items from the data source.</summary>
+        Public Sub Rebind()
+            If _oDataSource Is Nothing Then Return
+            Dim loList As IList = TryCast(_oDataSource, IList)
+            If loList Is Nothing AndAlso TypeOf _oDataSource Is IListSource Then loList = CType(_oDataSource, IListSource).GetList()
+            Dim laItems As New List(Of ListViewDataItem)
+            If loList IsNot Nothing Then
+                For Each loRow As Object In loList
+                    Dim loItem As New ListViewDataItem(Convert.ToString(ReadMember(loRow, DisplayMember)))
+                    loItem.DataBoundItem = loRow
+                    loItem.Value = ReadMember(loRow, ValueMember)
+                    laItems.Add(loItem)
+                Next
+            End If
+            Items.Fill(laItems)
+        End Sub
+
+        Private Shared Function ReadMember(ByVal poRow As Object, ByVal pcMember As String) As Object
+            If poRow Is Nothing OrElse String.IsNullOrEmpty(pcMember) Then Return poRow
+            Dim loProperty As PropertyDescriptor = TypeDescriptor.GetProperties(poRow).Find(pcMember, True)
+            If loProperty Is Nothing Then Return poRow
+            Return loProperty.GetValue(poRow)
+        End Function
+
+        Private Sub Items_Changed(sender As Object, e As EventArgs)
+            _lSyncing = True
+            Try
+                _oList.BeginUpdate()
+                _oList.Items.Clear()
+                For Each loItem As ListViewDataItem In Items
+                    _oList.Items.Add(loItem)
+                Next
+                _oList.EndUpdate()
+            Finally
+                _lSyncing = False
+            End Try
+        End Sub
+
+        Private Sub List_SelectedIndexChanged(sender As Object, e As EventArgs)
+            If _lSyncing Then Return
+            For Each loItem As ListViewDataItem In Items
+                loItem.Selected = _oList.SelectedItems.Contains(loItem)
+            Next
+            RaiseEvent SelectedIndexChanged(Me, EventArgs.Empty)
+            RaiseEvent SelectedItemChanged(Me, EventArgs.Empty)
+        End Sub
+
+        Public ReadOnly Property SelectedItems As List(Of ListViewDataItem)
+            Get
+                Return _oList.SelectedItems.Cast(Of ListViewDataItem)().ToList()
+            End Get
+        End Property
+
+        Public Property SelectedItem As ListViewDataItem
+            Get
+                Return TryCast(_oList.SelectedItem, ListViewDataItem)
+            End Get
+            Set(value As ListViewDataItem)
+                _oList.SelectedItem = value
+            End Set
+        End Property
+
+        Public Property SelectedIndex As Integer
+            Get
+                Return _oList.SelectedIndex
+            End Get
+            Set(value As Integer)
+                _oList.SelectedIndex = value
+            End Set
+        End Property
+
+        ''' <summary>Selects the item (adding to the selection when MultiSelect).</summary>
+        Public Sub SelectItem(ByVal poItem As ListViewDataItem)
+            Dim lnIndex As Integer = _oList.Items.IndexOf(poItem)
+            If lnIndex >= 0 Then _oList.SetSelected(lnIndex, True)
+        End Sub
+
+        Public Sub BeginUpdate()
+            _oList.BeginUpdate()
+        End Sub
+
+        Public Sub EndUpdate()
+            _oList.EndUpdate()
+        End Sub
+    End Class
+
+    ''' <summary>A tree (a hosted TreeView).</summary>
+    Public Class RadTreeView
+        Inherits RadControl
+
+        Private ReadOnly _oTree As TreeView
+
+        Public Event SelectedNodeChanged As EventHandler
+
+        Public Sub New()
+            _oTree = New TreeView()
+            AddHandler _oTree.AfterSelect, Sub(s, e) RaiseEvent SelectedNodeChanged(Me, EventArgs.Empty)
+            HostControl(_oTree)
+            Size = New Size(150, 250)
+        End Sub
+
+        Public ReadOnly Property Nodes As TreeNodeCollection
+            Get
+                Return _oTree.Nodes
+            End Get
+        End Property
+
+        Public Property SelectedNode As TreeNode
+            Get
+                Return _oTree.SelectedNode
+            End Get
+            Set(value As TreeNode)
+                _oTree.SelectedNode = value
+            End Set
+        End Property
+
+        Public Property CheckBoxes As Boolean
+            Get
+                Return _oTree.CheckBoxes
+            End Get
+            Set(value As Boolean)
+                _oTree.CheckBoxes = value
+            End Set
+        End Property
+
+        Public Sub ExpandAll()
+            _oTree.ExpandAll()
+        End Sub
+
+        Public Sub CollapseAll()
+            _oTree.CollapseAll()
+        End Sub
+    End Class
+
+End Namespace

@@ -1,0 +1,803 @@
+' Stand-in for Telerik UI for WinForms (not the real product): list items, drop-down lists,
+' checked drop-down list and list control, written from their callers in src/. The drop-down
+' element holds a real ComboBox; the list control hosts a ListBox.
+Imports System.ComponentModel
+Imports System.Collections.ObjectModel
+Imports Telerik.WinControls
+Imports Telerik.WinControls.Enumerations
+
+Namespace Global.Telerik.WinControls
+
+    Public Enum RadDropDownStyle
+        DropDown
+        DropDownList
+    End Enum
+
+    Public Enum RadEasingType
+        Linear
+        InQuad
+        OutQuad
+        InOutQuad
+    End Enum
+
+End Namespace
+
+Namespace Global.Telerik.WinControls.UI
+
+    ''' <summary>An item of a list: text and value, or a bound data item.</summary>
+    Public Class RadListDataItem
+        Inherits LightVisualElement
+
+        Private _oValue As Object
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ByVal pcText As String)
+            Text = pcText
+        End Sub
+
+        Public Sub New(ByVal pcText As String, ByVal poValue As Object)
+            Text = pcText
+            _oValue = poValue
+        End Sub
+
+        ''' <summary>The value; without one set, the text.</summary>
+        Public Property Value As Object
+            Get
+                If _oValue Is Nothing AndAlso DataBoundItem Is Nothing Then Return Text
+                Return _oValue
+            End Get
+            Set(value As Object)
+                _oValue = value
+            End Set
+        End Property
+
+        Public Property DataBoundItem As Object
+        Public Property Selected As Boolean
+        Public Property Owner As Object
+
+        Public ReadOnly Property Index As Integer
+            Get
+                Dim loList As RadListDataItemCollection = TryCast(Owner, RadListDataItemCollection)
+                If loList Is Nothing Then Return -1
+                Return loList.IndexOf(Me)
+            End Get
+        End Property
+
+        Public Overrides Function ToString() As String
+            Return Text
+        End Function
+    End Class
+
+    Public Class DescriptionTextListDataItem
+        Inherits RadListDataItem
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ByVal pcText As String, ByVal pcDescription As String)
+            MyBase.New(pcText)
+            DescriptionText = pcDescription
+        End Sub
+
+        Public Property DescriptionText As String
+    End Class
+
+    ''' <summary>An item with a check box; changing Checked tells its list.</summary>
+    Public Class RadCheckedListDataItem
+        Inherits RadListDataItem
+
+        Private _lChecked As Boolean
+
+        Public Event CheckedChanged As EventHandler
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ByVal pcText As String)
+            MyBase.New(pcText)
+        End Sub
+
+        Public Sub New(ByVal pcText As String, ByVal plChecked As Boolean)
+            MyBase.New(pcText)
+            _lChecked = plChecked
+        End Sub
+
+        Public Property Checked As Boolean
+            Get
+                Return _lChecked
+            End Get
+            Set(value As Boolean)
+                If value = _lChecked Then Return
+                _lChecked = value
+                RaiseEvent CheckedChanged(Me, EventArgs.Empty)
+            End Set
+        End Property
+
+        Public Property CheckState As ToggleState
+            Get
+                Return If(_lChecked, ToggleState.On, ToggleState.Off)
+            End Get
+            Set(value As ToggleState)
+                Checked = (value = ToggleState.On)
+            End Set
+        End Property
+    End Class
+
+    ''' <summary>The items of a list; every change is reported to the list that owns them.</summary>
+    Public Class RadListDataItemCollection
+        Inherits Collection(Of RadListDataItem)
+
+        Friend Event Changed As EventHandler
+
+        Public Overloads Sub Add(ByVal pcText As String)
+            Add(New RadListDataItem(pcText))
+        End Sub
+
+        Public Overloads Sub Add(ByVal pcText As String, ByVal plChecked As Boolean)
+            Add(New RadCheckedListDataItem(pcText, plChecked))
+        End Sub
+
+        Public Sub AddRange(ByVal paItems As IEnumerable(Of RadListDataItem))
+            For Each loItem As RadListDataItem In paItems
+                Add(loItem)
+            Next
+        End Sub
+
+        Public Sub AddRange(ByVal ParamArray paTexts As String())
+            For Each lcText As String In paTexts
+                Add(lcText)
+            Next
+        End Sub
+
+        Friend Sub Fill(ByVal paItems As IEnumerable(Of RadListDataItem))
+            Items.Clear()
+            For Each loItem As RadListDataItem In paItems
+                loItem.Owner = Me
+                Items.Add(loItem)
+            Next
+        End Sub
+
+        Protected Overrides Sub InsertItem(index As Integer, item As RadListDataItem)
+            item.Owner = Me
+            MyBase.InsertItem(index, item)
+            RaiseEvent Changed(Me, EventArgs.Empty)
+        End Sub
+
+        Protected Overrides Sub RemoveItem(index As Integer)
+            MyBase.RemoveItem(index)
+            RaiseEvent Changed(Me, EventArgs.Empty)
+        End Sub
+
+        Protected Overrides Sub SetItem(index As Integer, item As RadListDataItem)
+            item.Owner = Me
+            MyBase.SetItem(index, item)
+            RaiseEvent Changed(Me, EventArgs.Empty)
+        End Sub
+
+        Protected Overrides Sub ClearItems()
+            MyBase.ClearItems()
+            RaiseEvent Changed(Me, EventArgs.Empty)
+        End Sub
+    End Class
+
+    Public Class AutoCompleteAppendHelper
+        Public Property LimitToList As Boolean
+    End Class
+
+    Public Class AutoCompleteSuggestHelper
+        Public Property DropDownList As Object
+    End Class
+
+    ''' <summary>
+    ''' The element of a drop-down list: a real ComboBox. Unbound, the combo shows the Items;
+    ''' bound (DataSource), it binds the data itself and Items mirrors its rows.
+    ''' </summary>
+    Public Class RadDropDownListElement
+        Inherits LightVisualElement
+
+        Private _oCombo As ComboBox
+        Private _oItems As RadListDataItemCollection
+        Private _lSyncing As Boolean
+        Private _eDropDownStyle As RadDropDownStyle = RadDropDownStyle.DropDown
+
+        Public Event SelectedIndexChanged As EventHandler
+        Public Event SelectedValueChanged As EventHandler
+        Public Event PopupOpening As CancelEventHandler
+        Public Event PopupOpened As EventHandler
+
+        Public Sub New()
+            _oItems = New RadListDataItemCollection()
+            _oCombo = New ComboBox()
+            _oCombo.DropDownStyle = ComboBoxStyle.DropDown
+            AddHandler _oItems.Changed, AddressOf Items_Changed
+            AddHandler _oCombo.SelectedIndexChanged, AddressOf Combo_SelectedIndexChanged
+            AddHandler _oCombo.SelectedValueChanged, Sub(s, e) RaiseEvent SelectedValueChanged(Me, EventArgs.Empty)
+            AddHandler _oCombo.TextChanged, Sub(s, e) OnTextChanged(EventArgs.Empty)
+            AddHandler _oCombo.DropDown, Sub(s, e) RaiseEvent PopupOpened(Me, EventArgs.Empty)
+        End Sub
+
+        ''' <summary>The real ComboBox that takes the input.</summary>
+        Public ReadOnly Property HostedControl As ComboBox
+            Get
+                Return _oCombo
+            End Get
+        End Property
+
+        Public ReadOnly Property Items As RadListDataItemCollection
+            Get
+                If _oCombo.DataSource IsNot Nothing Then MirrorBoundItems()
+                Return _oItems
+            End Get
+        End Property
+
+        Private Sub Items_Changed(sender As Object, e As EventArgs)
+            If _lSyncing OrElse _oCombo.DataSource IsNot Nothing Then Return
+            Dim lnIndex As Integer = _oCombo.SelectedIndex
+            _oCombo.BeginUpdate()
+            _oCombo.Items.Clear()
+            For Each loItem As RadListDataItem In _oItems
+                _oCombo.Items.Add(loItem)
+            Next
+            _oCombo.EndUpdate()
+            If lnIndex < _oCombo.Items.Count Then _oCombo.SelectedIndex = lnIndex
+        End Sub
+
+        Private Sub MirrorBoundItems()
+            Dim laItems As New List(Of RadListDataItem)
+            For Each loRow As Object In _oCombo.Items
+                Dim loItem As New RadListDataItem(_oCombo.GetItemText(loRow))
+                loItem.DataBoundItem = loRow
+                loItem.Value = ReadMember(loRow, ValueMember)
+                laItems.Add(loItem)
+            Next
+            _lSyncing = True
+            _oItems.Fill(laItems)
+            _lSyncing = False
+            If _oCombo.SelectedIndex >= 0 AndAlso _oCombo.SelectedIndex < _oItems.Count Then _oItems(_oCombo.SelectedIndex).Selected = True
+        End Sub
+
+        Private Shared Function ReadMember(ByVal poRow As Object, ByVal pcMember As String) As Object
+            If poRow Is Nothing OrElse String.IsNullOrEmpty(pcMember) Then Return poRow
+            Dim loProperty As PropertyDescriptor = TypeDescriptor.GetProperties(poRow).Find(pcMember, True)
+            If loProperty Is Nothing Then Return poRow
+            Return loProperty.GetValue(poRow)
+        End Function
+
+        Private Sub Combo_SelectedIndexChanged(sender As Object, e As EventArgs)
+            For Each loItem As RadListDataItem In _oItems
+                loItem.Selected = False
+            Next
+            If _oCombo.DataSource Is Nothing AndAlso _oCombo.SelectedIndex >= 0 AndAlso _oCombo.SelectedIndex < _oItems.Count Then _oItems(_oCombo.SelectedIndex).Selected = True
+            OnSelectedIndexChanged(EventArgs.Empty)
+        End Sub
+
+        Protected Overridable Sub OnSelectedIndexChanged(ByVal e As EventArgs)
+            RaiseEvent SelectedIndexChanged(Me, e)
+        End Sub
+
+        Public Property DataSource As Object
+            Get
+                Return _oCombo.DataSource
+            End Get
+            Set(value As Object)
+                _oCombo.DataSource = value
+            End Set
+        End Property
+
+        Public Property DisplayMember As String
+            Get
+                Return _oCombo.DisplayMember
+            End Get
+            Set(value As String)
+                _oCombo.DisplayMember = If(value, "")
+            End Set
+        End Property
+
+        Public Property ValueMember As String
+            Get
+                Return _oCombo.ValueMember
+            End Get
+            Set(value As String)
+                _oCombo.ValueMember = If(value, "")
+            End Set
+        End Property
+
+        Public Property SelectedIndex As Integer
+            Get
+                Return _oCombo.SelectedIndex
+            End Get
+            Set(value As Integer)
+                _oCombo.SelectedIndex = value
+            End Set
+        End Property
+
+        Public Property SelectedItem As RadListDataItem
+            Get
+                Dim lnIndex As Integer = _oCombo.SelectedIndex
+                Dim loItems As RadListDataItemCollection = Items
+                If lnIndex < 0 OrElse lnIndex >= loItems.Count Then Return Nothing
+                Return loItems(lnIndex)
+            End Get
+            Set(value As RadListDataItem)
+                SelectedIndex = If(value Is Nothing, -1, Items.IndexOf(value))
+            End Set
+        End Property
+
+        Public Property SelectedValue As Object
+            Get
+                If _oCombo.DataSource IsNot Nothing Then Return _oCombo.SelectedValue
+                Dim loItem As RadListDataItem = SelectedItem
+                Return If(loItem Is Nothing, Nothing, loItem.Value)
+            End Get
+            Set(value As Object)
+                If _oCombo.DataSource IsNot Nothing Then
+                    _oCombo.SelectedValue = value
+                Else
+                    SelectedIndex = -1
+                    For lnI As Integer = 0 To _oItems.Count - 1
+                        If Object.Equals(_oItems(lnI).Value, value) Then
+                            SelectedIndex = lnI
+                            Exit For
+                        End If
+                    Next
+                End If
+            End Set
+        End Property
+
+        Public Overrides Property Text As String
+            Get
+                Return _oCombo.Text
+            End Get
+            Set(value As String)
+                _oCombo.Text = value
+            End Set
+        End Property
+
+        Public Property DropDownStyle As RadDropDownStyle
+            Get
+                Return _eDropDownStyle
+            End Get
+            Set(value As RadDropDownStyle)
+                _eDropDownStyle = value
+                _oCombo.DropDownStyle = If(value = RadDropDownStyle.DropDownList, ComboBoxStyle.DropDownList, ComboBoxStyle.DropDown)
+            End Set
+        End Property
+
+        Public Property AutoCompleteMode As AutoCompleteMode
+            Get
+                Return _oCombo.AutoCompleteMode
+            End Get
+            Set(value As AutoCompleteMode)
+                _oCombo.AutoCompleteMode = value
+                If value <> AutoCompleteMode.None Then _oCombo.AutoCompleteSource = AutoCompleteSource.ListItems
+            End Set
+        End Property
+
+        Public Property MaxLength As Integer
+            Get
+                Return _oCombo.MaxLength
+            End Get
+            Set(value As Integer)
+                _oCombo.MaxLength = value
+            End Set
+        End Property
+
+        Public Property MaxDropDownItems As Integer
+            Get
+                Return _oCombo.MaxDropDownItems
+            End Get
+            Set(value As Integer)
+                If value > 0 Then _oCombo.MaxDropDownItems = value
+            End Set
+        End Property
+
+        Public Property ItemHeight As Integer
+            Get
+                Return _oCombo.ItemHeight
+            End Get
+            Set(value As Integer)
+                If value > 0 Then _oCombo.ItemHeight = value
+            End Set
+        End Property
+
+        Public Property FormatString As String
+            Get
+                Return _oCombo.FormatString
+            End Get
+            Set(value As String)
+                _oCombo.FormatString = value
+            End Set
+        End Property
+
+        Public Property FormattingEnabled As Boolean
+            Get
+                Return _oCombo.FormattingEnabled
+            End Get
+            Set(value As Boolean)
+                _oCombo.FormattingEnabled = value
+            End Set
+        End Property
+
+        Public Property SortStyle As SortStyle
+            Get
+                Return If(_oCombo.Sorted, SortStyle.Ascending, SortStyle.None)
+            End Get
+            Set(value As SortStyle)
+                If _oCombo.DataSource Is Nothing Then _oCombo.Sorted = (value <> SortStyle.None)
+            End Set
+        End Property
+
+        Public Property NullText As String
+        Public Property AutoCompleteAppend As AutoCompleteAppendHelper = New AutoCompleteAppendHelper()
+        Public Property AutoCompleteSuggest As AutoCompleteSuggestHelper = New AutoCompleteSuggestHelper()
+        Public Property AutoCompleteDataSource As Object
+        Public Property AutoCompleteDisplayMember As String
+        Public Property AutoCompleteValueMember As String
+        Public Property DataMember As String
+        Public Property DefaultValue As Object
+        Public Property DropDownAnimationEasing As RadEasingType
+        Public Property DropDownAnimationEnabled As Boolean
+        Public Property EditableElementText As String
+        Public Property EditorElement As RadElement
+        Public Property EditorManager As Object
+        Public Property Filter As Object
+        Public Property FilterExpression As String
+        Public Property Focusable As Boolean = True
+        Public Property MaxValue As Object
+        Public Property MinValue As Object
+        Public Property NullValue As Object
+        Public Property OwnerOffset As Integer
+        Public Property ShowImageInEditorArea As Boolean
+        Public Property Value As Object
+
+        Public Sub ShowPopup()
+            Dim loArgs As New CancelEventArgs()
+            RaiseEvent PopupOpening(Me, loArgs)
+            If Not loArgs.Cancel Then _oCombo.DroppedDown = True
+        End Sub
+
+        Public Sub ClosePopup()
+            _oCombo.DroppedDown = False
+        End Sub
+    End Class
+
+    ''' <summary>A drop-down list control: hosts its element's ComboBox.</summary>
+    Public Class RadDropDownList
+        Inherits RadControl
+
+        Private ReadOnly _oElement As RadDropDownListElement
+
+        Public Event SelectedIndexChanged As EventHandler
+        Public Event SelectedValueChanged As EventHandler
+        Public Event PopupOpening As CancelEventHandler
+
+        Public Sub New()
+            _oElement = CreateDropDownListElement()
+            RootElement.Children.Add(_oElement)
+            AddHandler _oElement.SelectedIndexChanged, Sub(s, e) OnSelectedIndexChanged(e)
+            AddHandler _oElement.SelectedValueChanged, Sub(s, e) RaiseEvent SelectedValueChanged(Me, e)
+            AddHandler _oElement.PopupOpening, Sub(s, e) RaiseEvent PopupOpening(Me, e)
+            AddHandler _oElement.TextChanged, Sub(s, e) OnTextChanged(e)
+            HostControl(_oElement.HostedControl)
+            Size = New Size(125, 20)
+        End Sub
+
+        Protected Overridable Function CreateDropDownListElement() As RadDropDownListElement
+            Return New RadDropDownListElement()
+        End Function
+
+        Public ReadOnly Property DropDownListElement As RadDropDownListElement
+            Get
+                Return _oElement
+            End Get
+        End Property
+
+        Protected Overridable Sub OnSelectedIndexChanged(ByVal e As EventArgs)
+            RaiseEvent SelectedIndexChanged(Me, e)
+        End Sub
+
+        Public ReadOnly Property Items As RadListDataItemCollection
+            Get
+                Return _oElement.Items
+            End Get
+        End Property
+
+        <AttributeProvider(GetType(IListSource))>
+        Public Property DataSource As Object
+            Get
+                Return _oElement.DataSource
+            End Get
+            Set(value As Object)
+                _oElement.DataSource = value
+            End Set
+        End Property
+
+        Public Property DisplayMember As String
+            Get
+                Return _oElement.DisplayMember
+            End Get
+            Set(value As String)
+                _oElement.DisplayMember = value
+            End Set
+        End Property
+
+        Public Property ValueMember As String
+            Get
+                Return _oElement.ValueMember
+            End Get
+            Set(value As String)
+                _oElement.ValueMember = value
+            End Set
+        End Property
+
+        Public Property SelectedIndex As Integer
+            Get
+                Return _oElement.SelectedIndex
+            End Get
+            Set(value As Integer)
+                _oElement.SelectedIndex = value
+            End Set
+        End Property
+
+        Public Property SelectedItem As RadListDataItem
+            Get
+                Return _oElement.SelectedItem
+            End Get
+            Set(value As RadListDataItem)
+                _oElement.SelectedItem = value
+            End Set
+        End Property
+
+        <Bindable(True)>
+        Public Property SelectedValue As Object
+            Get
+                Return _oElement.SelectedValue
+            End Get
+            Set(value As Object)
+                _oElement.SelectedValue = value
+            End Set
+        End Property
+
+        Public Overrides Property Text As String
+            Get
+                Return _oElement.Text
+            End Get
+            Set(value As String)
+                _oElement.Text = value
+            End Set
+        End Property
+
+        Public Property DropDownStyle As RadDropDownStyle
+            Get
+                Return _oElement.DropDownStyle
+            End Get
+            Set(value As RadDropDownStyle)
+                _oElement.DropDownStyle = value
+            End Set
+        End Property
+
+        Public Property AutoCompleteMode As AutoCompleteMode
+            Get
+                Return _oElement.AutoCompleteMode
+            End Get
+            Set(value As AutoCompleteMode)
+                _oElement.AutoCompleteMode = value
+            End Set
+        End Property
+
+        Public Property AutoCompleteDisplayMember As String
+            Get
+                Return _oElement.AutoCompleteDisplayMember
+            End Get
+            Set(value As String)
+                _oElement.AutoCompleteDisplayMember = value
+            End Set
+        End Property
+
+        Public Property AutoCompleteValueMember As String
+            Get
+                Return _oElement.AutoCompleteValueMember
+            End Get
+            Set(value As String)
+                _oElement.AutoCompleteValueMember = value
+            End Set
+        End Property
+
+        Public Property NullText As String
+            Get
+                Return _oElement.NullText
+            End Get
+            Set(value As String)
+                _oElement.NullText = value
+            End Set
+        End Property
+
+        Public Property SortStyle As SortStyle
+            Get
+                Return _oElement.SortStyle
+            End Get
+            Set(value As SortStyle)
+                _oElement.SortStyle = value
+            End Set
+        End Property
+
+        Public Property MaxLength As Integer
+            Get
+                Return _oElement.MaxLength
+            End Get
+            Set(value As Integer)
+                _oElement.MaxLength = value
+            End Set
+        End Property
+
+        Public Sub ShowDropDown()
+            _oElement.ShowPopup()
+        End Sub
+
+        Public Sub CloseDropDown()
+            _oElement.ClosePopup()
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' A drop-down list of check items. Picking an item in the list toggles its check; with
+    ''' DropDownList style the text is the checked items joined by ";".
+    ''' </summary>
+    Public Class RadCheckedDropDownList
+        Inherits RadDropDownList
+
+        Public Event ItemCheckedChanged As EventHandler
+
+        Public Sub New()
+            AddHandler DropDownListElement.Items.Changed, AddressOf Items_Changed
+            AddHandler DropDownListElement.HostedControl.SelectionChangeCommitted, AddressOf Combo_SelectionChangeCommitted
+        End Sub
+
+        Private Sub Items_Changed(sender As Object, e As EventArgs)
+            For Each loItem As RadCheckedListDataItem In DropDownListElement.Items.OfType(Of RadCheckedListDataItem)()
+                RemoveHandler loItem.CheckedChanged, AddressOf Item_CheckedChanged
+                AddHandler loItem.CheckedChanged, AddressOf Item_CheckedChanged
+            Next
+        End Sub
+
+        Private Sub Item_CheckedChanged(sender As Object, e As EventArgs)
+            RaiseEvent ItemCheckedChanged(sender, e)
+            OnTextChanged(EventArgs.Empty)
+        End Sub
+
+        Private Sub Combo_SelectionChangeCommitted(sender As Object, e As EventArgs)
+            Dim loItem As RadCheckedListDataItem = TryCast(DropDownListElement.SelectedItem, RadCheckedListDataItem)
+            If loItem IsNot Nothing Then loItem.Checked = Not loItem.Checked
+        End Sub
+
+        Public ReadOnly Property CheckedItems As List(Of RadCheckedListDataItem)
+            Get
+                Return DropDownListElement.Items.OfType(Of RadCheckedListDataItem)().Where(Function(x) x.Checked).ToList()
+            End Get
+        End Property
+
+        Public Overrides Property Text As String
+            Get
+                If DropDownStyle = RadDropDownStyle.DropDownList Then
+                    Return String.Join(";", CheckedItems.Select(Function(x) x.Text))
+                End If
+                Return MyBase.Text
+            End Get
+            Set(value As String)
+                MyBase.Text = value
+            End Set
+        End Property
+    End Class
+
+    ''' <summary>A list box control (a hosted ListBox over the Items or the DataSource).</summary>
+    Public Class RadListControl
+        Inherits RadControl
+
+        Private ReadOnly _oList As ListBox
+        Private ReadOnly _oItems As New RadListDataItemCollection()
+
+        Public Event SelectedIndexChanged As EventHandler
+        Public Event SelectedValueChanged As EventHandler
+
+        Public Sub New()
+            _oList = New ListBox()
+            _oList.IntegralHeight = False
+            AddHandler _oItems.Changed, AddressOf Items_Changed
+            AddHandler _oList.SelectedIndexChanged, Sub(s, e) RaiseEvent SelectedIndexChanged(Me, e)
+            AddHandler _oList.SelectedValueChanged, Sub(s, e) RaiseEvent SelectedValueChanged(Me, e)
+            HostControl(_oList)
+            Size = New Size(120, 95)
+        End Sub
+
+        Private Sub Items_Changed(sender As Object, e As EventArgs)
+            If _oList.DataSource IsNot Nothing Then Return
+            _oList.BeginUpdate()
+            _oList.Items.Clear()
+            For Each loItem As RadListDataItem In _oItems
+                _oList.Items.Add(loItem)
+            Next
+            _oList.EndUpdate()
+        End Sub
+
+        Public ReadOnly Property Items As RadListDataItemCollection
+            Get
+                Return _oItems
+            End Get
+        End Property
+
+        Public Property DataSource As Object
+            Get
+                Return _oList.DataSource
+            End Get
+            Set(value As Object)
+                _oList.DataSource = value
+            End Set
+        End Property
+
+        Public Property DisplayMember As String
+            Get
+                Return _oList.DisplayMember
+            End Get
+            Set(value As String)
+                _oList.DisplayMember = If(value, "")
+            End Set
+        End Property
+
+        Public Property ValueMember As String
+            Get
+                Return _oList.ValueMember
+            End Get
+            Set(value As String)
+                _oList.ValueMember = If(value, "")
+            End Set
+        End Property
+
+        Public Property SelectionMode As SelectionMode
+            Get
+                Return _oList.SelectionMode
+            End Get
+            Set(value As SelectionMode)
+                _oList.SelectionMode = value
+            End Set
+        End Property
+
+        Public Property SelectedIndex As Integer
+            Get
+                Return _oList.SelectedIndex
+            End Get
+            Set(value As Integer)
+                _oList.SelectedIndex = value
+            End Set
+        End Property
+
+        Public ReadOnly Property SelectedItem As Object
+            Get
+                Return _oList.SelectedItem
+            End Get
+        End Property
+
+        Public ReadOnly Property SelectedItems As List(Of Object)
+            Get
+                Return _oList.SelectedItems.Cast(Of Object)().ToList()
+            End Get
+        End Property
+
+        Public Property SelectedValue As Object
+            Get
+                If _oList.DataSource IsNot Nothing Then Return _oList.SelectedValue
+                Dim loItem As RadListDataItem = TryCast(_oList.SelectedItem, RadListDataItem)
+                Return If(loItem Is Nothing, Nothing, loItem.Value)
+            End Get
+            Set(value As Object)
+                If _oList.DataSource IsNot Nothing Then
+                    _oList.SelectedValue = value
+                Else
+                    _oList.SelectedItem = _oItems.FirstOrDefault(Function(x) Object.Equals(x.Value, value))
+                End If
+            End Set
+        End Property
+    End Class
+
+End Namespace

@@ -1,0 +1,68 @@
+' Stand-in for Telerik UI for WinForms (not the real product): RadForm, a plain Form that
+' implements ISupportInitialize, written from its callers in src/.
+Imports System.ComponentModel
+Imports Telerik.WinControls
+
+Namespace Global.Telerik.WinControls.UI
+
+    Public Class RadFormControlBase
+        Inherits Form
+        Implements ISupportInitialize
+
+        Private _oElementTree As ComponentThemableElementTree
+        Private _nInitCount As Integer
+        Private _cThemeClassName As String
+
+        ''' <summary>Raised at EndInit (the outermost one when calls nest).</summary>
+        Public Event Initialized As EventHandler
+
+        Public ReadOnly Property ElementTree As ComponentThemableElementTree
+            Get
+                If _oElementTree Is Nothing Then _oElementTree = New ComponentThemableElementTree(Me)
+                Return _oElementTree
+            End Get
+        End Property
+
+        Public ReadOnly Property RootElement As RootRadElement
+            Get
+                Return ElementTree.RootElement
+            End Get
+        End Property
+
+        Public Property ThemeName As String
+
+        Public Overridable Property ThemeClassName As String
+            Get
+                If _cThemeClassName Is Nothing Then Return Me.GetType().FullName
+                Return _cThemeClassName
+            End Get
+            Set(value As String)
+                _cThemeClassName = value
+            End Set
+        End Property
+
+        Public ReadOnly Property IsInitializing As Boolean
+            Get
+                Return _nInitCount > 0
+            End Get
+        End Property
+
+        Public Overridable Sub BeginInit() Implements ISupportInitialize.BeginInit
+            _nInitCount += 1
+        End Sub
+
+        Public Overridable Sub EndInit() Implements ISupportInitialize.EndInit
+            If _nInitCount > 0 Then _nInitCount -= 1
+            If _nInitCount = 0 Then OnInitialized(EventArgs.Empty)
+        End Sub
+
+        Protected Overridable Sub OnInitialized(ByVal e As EventArgs)
+            RaiseEvent Initialized(Me, e)
+        End Sub
+    End Class
+
+    Public Class RadForm
+        Inherits RadFormControlBase
+    End Class
+
+End Namespace

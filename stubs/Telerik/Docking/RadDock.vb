@@ -1,0 +1,400 @@
+' Stand-in for Telerik UI for WinForms (not the real product): RadDock docking, written from its
+' callers in src/. Windows sit in tab strips, tab strips in split containers, and RadDock finds
+' its windows by walking its controls. A document added with AddDocument has the parent chain
+' DocumentWindow -> DocumentTabStrip -> DocumentContainer -> RadDock.
+Imports System.ComponentModel
+Imports Telerik.WinControls
+Imports Telerik.WinControls.UI
+
+Namespace Global.Telerik.WinControls.UI
+
+    ''' <summary>A panel shown as a tab of a tab strip.</summary>
+    Public Class TabPanel
+        Inherits Panel
+
+        ''' <summary>The tab strip that holds this panel (its parent).</summary>
+        Public ReadOnly Property TabStrip As Control
+            Get
+                Return Parent
+            End Get
+        End Property
+
+        Public Property ToolTipText As String
+    End Class
+
+End Namespace
+
+Namespace Global.Telerik.WinControls.UI.Docking
+
+    Public Enum DockState
+        Docked
+        TabbedDocument
+        Hidden
+        AutoHide
+        Floating
+    End Enum
+
+    <Flags>
+    Public Enum AllowedDockState
+        None = 0
+        Docked = 1
+        TabbedDocument = 2
+        Hidden = 4
+        AutoHide = 8
+        Floating = 16
+        All = 31
+    End Enum
+
+    Public Enum DockWindowCloseAction
+        Close
+        CloseAndDispose
+        Hide
+    End Enum
+
+    <Flags>
+    Public Enum DocumentStripButtons
+        None = 0
+        Close = 1
+        ActiveWindowList = 2
+        All = 3
+    End Enum
+
+    Public Enum DockPosition
+        Left
+        Top
+        Right
+        Bottom
+        Fill
+    End Enum
+
+    Public Class DockWindowEventArgs
+        Inherits EventArgs
+        Public Sub New(ByVal poWindow As DockWindow)
+            DockWindow = poWindow
+        End Sub
+        Public ReadOnly Property DockWindow As DockWindow
+    End Class
+
+    Public Class DockWindowCancelEventArgs
+        Inherits CancelEventArgs
+        Public Sub New(ByVal poOldWindow As DockWindow, ByVal poNewWindow As DockWindow)
+            OldWindow = poOldWindow
+            NewWindow = poNewWindow
+        End Sub
+        Public ReadOnly Property OldWindow As DockWindow
+        Public ReadOnly Property NewWindow As DockWindow
+        ''' <summary>The window the event is about (the one closing).</summary>
+        Public ReadOnly Property DockWindow As DockWindow
+            Get
+                Return If(NewWindow, OldWindow)
+            End Get
+        End Property
+    End Class
+
+    Public Delegate Sub DockWindowEventHandler(ByVal sender As Object, ByVal e As DockWindowEventArgs)
+    Public Delegate Sub DockWindowCancelEventHandler(ByVal sender As Object, ByVal e As DockWindowCancelEventArgs)
+
+    ''' <summary>A window of a RadDock: a panel holding the user's controls.</summary>
+    Public Class DockWindow
+        Inherits TabPanel
+
+        Public Property Caption As String
+        Public Property DockState As DockState = DockState.Docked
+        Public Property PreviousDockState As DockState = DockState.Docked
+        Public Property AllowedDockState As AllowedDockState = AllowedDockState.All
+        Public Property CloseAction As DockWindowCloseAction = DockWindowCloseAction.CloseAndDispose
+        Public Property DocumentButtons As DocumentStripButtons = DocumentStripButtons.All
+        Public Property DefaultFloatingSize As Size = New Size(300, 200)
+
+        ''' <summary>The RadDock above this window, Nothing when it is in none.</summary>
+        Public ReadOnly Property DockManager As RadDock
+            Get
+                Dim loParent As Control = Parent
+                While loParent IsNot Nothing AndAlso Not TypeOf loParent Is RadDock
+                    loParent = loParent.Parent
+                End While
+                Return CType(loParent, RadDock)
+            End Get
+        End Property
+
+        Public ReadOnly Property DockTabStrip As DockTabStrip
+            Get
+                Return TryCast(Parent, DockTabStrip)
+            End Get
+        End Property
+
+        Public Sub Close()
+            Dim loDock As RadDock = DockManager
+            If loDock IsNot Nothing Then loDock.CloseWindow(Me)
+        End Sub
+
+        Public Overloads Sub Show()
+            Visible = True
+            Dim loDock As RadDock = DockManager
+            If loDock IsNot Nothing Then loDock.ActiveWindow = Me
+        End Sub
+    End Class
+
+    Public Class ToolWindow
+        Inherits DockWindow
+    End Class
+
+    Public Class DocumentWindow
+        Inherits DockWindow
+
+        Public Sub New()
+            DockState = DockState.TabbedDocument
+            PreviousDockState = DockState.TabbedDocument
+        End Sub
+    End Class
+
+    ''' <summary>A strip of dock windows; only the selected one shows, filling the strip.</summary>
+    Public Class DockTabStrip
+        Inherits SplitPanel
+
+        Private _nSelectedIndex As Integer = -1
+
+        Public Property TabStripAlignment As TabStripAlignment = TabStripAlignment.Default
+        Public Property TabStripVisible As Boolean = True
+        Public Property CanUpdateChildIndex As Boolean
+
+        Public ReadOnly Property DockWindows As List(Of DockWindow)
+            Get
+                Return Controls.OfType(Of DockWindow)().ToList()
+            End Get
+        End Property
+
+        Public Property SelectedIndex As Integer
+            Get
+                Return _nSelectedIndex
+            End Get
+            Set(value As Integer)
+                _nSelectedIndex = value
+                ShowSelected()
+            End Set
+        End Property
+
+        Public Property ActiveWindow As DockWindow
+            Get
+                Dim laWindows As List(Of DockWindow) = DockWindows
+                If _nSelectedIndex >= 0 AndAlso _nSelectedIndex < laWindows.Count Then Return laWindows(_nSelectedIndex)
+                Return Nothing
+            End Get
+            Set(value As DockWindow)
+                SelectedIndex = DockWindows.IndexOf(value)
+            End Set
+        End Property
+
+        Protected Overrides Sub OnControlAdded(e As ControlEventArgs)
+            MyBase.OnControlAdded(e)
+            If TypeOf e.Control Is DockWindow Then
+                e.Control.Dock = DockStyle.Fill
+                If _nSelectedIndex < 0 Then _nSelectedIndex = 0
+                ShowSelected()
+            End If
+        End Sub
+
+        Protected Overrides Sub OnControlRemoved(e As ControlEventArgs)
+            MyBase.OnControlRemoved(e)
+            If TypeOf e.Control Is DockWindow Then
+                _nSelectedIndex = Math.Min(_nSelectedIndex, DockWindows.Count - 1)
+                ShowSelected()
+            End If
+        End Sub
+
+        Private Sub ShowSelected()
+            Dim laWindows As List(Of DockWindow) = DockWindows
+            For lnI As Integer = 0 To laWindows.Count - 1
+                laWindows(lnI).Visible = (lnI = _nSelectedIndex)
+            Next
+        End Sub
+    End Class
+
+    Public Class ToolTabStrip
+        Inherits DockTabStrip
+    End Class
+
+    Public Class DocumentTabStrip
+        Inherits DockTabStrip
+    End Class
+
+    Public Class DocumentContainer
+        Inherits RadSplitContainer
+
+        Public Sub New()
+            SizeInfo.SizeMode = SplitPanelSizeMode.Fill
+        End Sub
+    End Class
+
+    ''' <summary>The windows of a RadDock by name; an unknown name throws KeyNotFoundException.</summary>
+    Public Class DockWindowCollection
+        Implements IEnumerable(Of DockWindow)
+
+        Private ReadOnly _oDock As RadDock
+
+        Public Sub New(ByVal poDock As RadDock)
+            _oDock = poDock
+        End Sub
+
+        Private Function All() As List(Of DockWindow)
+            Dim laResult As New List(Of DockWindow)
+            Collect(_oDock, laResult)
+            Return laResult
+        End Function
+
+        ' Windows of nested RadDocks belong to those docks, not to this one.
+        Private Shared Sub Collect(ByVal poParent As Control, ByVal paResult As List(Of DockWindow))
+            For Each loChild As Control In poParent.Controls
+                If TypeOf loChild Is DockWindow Then
+                    paResult.Add(CType(loChild, DockWindow))
+                ElseIf Not TypeOf loChild Is RadDock Then
+                    Collect(loChild, paResult)
+                End If
+            Next
+        End Sub
+
+        Default Public ReadOnly Property Item(ByVal pcName As String) As DockWindow
+            Get
+                For Each loWindow As DockWindow In All()
+                    If loWindow.Name = pcName Then Return loWindow
+                Next
+                Throw New KeyNotFoundException("No dock window is named """ & pcName & """.")
+            End Get
+        End Property
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return All().Count
+            End Get
+        End Property
+
+        Public ReadOnly Property DocumentWindows As DockWindow()
+            Get
+                Return All().Where(Function(x) x.DockState = DockState.TabbedDocument).ToArray()
+            End Get
+        End Property
+
+        Public ReadOnly Property ToolWindows As DockWindow()
+            Get
+                Return All().Where(Function(x) x.DockState <> DockState.TabbedDocument).ToArray()
+            End Get
+        End Property
+
+        Public Function GetEnumerator() As IEnumerator(Of DockWindow) Implements IEnumerable(Of DockWindow).GetEnumerator
+            Return All().GetEnumerator()
+        End Function
+
+        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return GetEnumerator()
+        End Function
+    End Class
+
+    ''' <summary>Docking manager: holds tool and document windows, one active window.</summary>
+    Public Class RadDock
+        Inherits RadSplitContainer
+
+        Private _oActiveWindow As DockWindow
+        Private _oMainDocumentContainer As DocumentContainer
+        Private ReadOnly _oDockWindows As DockWindowCollection
+
+        Public Event ActiveWindowChanging As DockWindowCancelEventHandler
+        Public Event ActiveWindowChanged As DockWindowEventHandler
+        Public Event DockWindowClosing As DockWindowCancelEventHandler
+        Public Event DockWindowClosed As DockWindowEventHandler
+        Public Event DockWindowAdded As DockWindowEventHandler
+
+        Public Sub New()
+            _oDockWindows = New DockWindowCollection(Me)
+        End Sub
+
+        Public Property DocumentTabsVisible As Boolean = True
+        Public Property ToolTabsAlignment As TabStripAlignment = TabStripAlignment.Default
+        Public Property DocumentTabsAlignment As TabStripAlignment = TabStripAlignment.Top
+
+        Public ReadOnly Property DockWindows As DockWindowCollection
+            Get
+                Return _oDockWindows
+            End Get
+        End Property
+
+        ''' <summary>Where AddDocument puts documents; created as a direct child when first needed.</summary>
+        Public Property MainDocumentContainer As DocumentContainer
+            Get
+                If _oMainDocumentContainer Is Nothing Then
+                    _oMainDocumentContainer = New DocumentContainer()
+                    Controls.Add(_oMainDocumentContainer)
+                End If
+                Return _oMainDocumentContainer
+            End Get
+            Set(value As DocumentContainer)
+                _oMainDocumentContainer = value
+            End Set
+        End Property
+
+        Public Property ActiveWindow As DockWindow
+            Get
+                Return _oActiveWindow
+            End Get
+            Set(value As DockWindow)
+                If value Is _oActiveWindow Then Return
+                Dim loArgs As New DockWindowCancelEventArgs(_oActiveWindow, value)
+                RaiseEvent ActiveWindowChanging(Me, loArgs)
+                If loArgs.Cancel Then Return
+                _oActiveWindow = value
+                If value IsNot Nothing AndAlso value.DockTabStrip IsNot Nothing Then value.DockTabStrip.ActiveWindow = value
+                RaiseEvent ActiveWindowChanged(Me, New DockWindowEventArgs(value))
+            End Set
+        End Property
+
+        ''' <summary>Puts the window in the main document container's tab strip and makes it active.</summary>
+        Public Sub AddDocument(ByVal poWindow As DockWindow)
+            Dim loContainer As DocumentContainer = MainDocumentContainer
+            Dim loStrip As DocumentTabStrip = loContainer.Controls.OfType(Of DocumentTabStrip)().FirstOrDefault()
+            If loStrip Is Nothing Then
+                loStrip = New DocumentTabStrip()
+                loStrip.SizeInfo.SizeMode = SplitPanelSizeMode.Fill
+                loContainer.Controls.Add(loStrip)
+            End If
+            poWindow.PreviousDockState = poWindow.DockState
+            poWindow.DockState = DockState.TabbedDocument
+            loStrip.Controls.Add(poWindow)
+            RaiseEvent DockWindowAdded(Me, New DockWindowEventArgs(poWindow))
+            ActiveWindow = poWindow
+        End Sub
+
+        ''' <summary>Closes the window as its CloseAction says, with DockWindowClosing (cancellable) and DockWindowClosed.</summary>
+        Public Sub CloseWindow(ByVal poWindow As DockWindow)
+            If poWindow Is Nothing Then Return
+            Dim loArgs As New DockWindowCancelEventArgs(Nothing, poWindow)
+            RaiseEvent DockWindowClosing(Me, loArgs)
+            If loArgs.Cancel Then Return
+
+            Dim loStrip As DockTabStrip = poWindow.DockTabStrip
+            If poWindow.CloseAction = DockWindowCloseAction.Hide Then
+                poWindow.PreviousDockState = poWindow.DockState
+                poWindow.DockState = DockState.Hidden
+                poWindow.Visible = False
+            ElseIf poWindow.Parent IsNot Nothing Then
+                poWindow.Parent.Controls.Remove(poWindow)
+            End If
+
+            If _oActiveWindow Is poWindow Then
+                Dim loNext As DockWindow = Nothing
+                If loStrip IsNot Nothing Then loNext = loStrip.ActiveWindow
+                If loNext Is Nothing Then loNext = DockWindows.LastOrDefault(Function(x) x.DockState <> DockState.Hidden)
+                _oActiveWindow = Nothing
+                ActiveWindow = loNext
+            End If
+
+            RaiseEvent DockWindowClosed(Me, New DockWindowEventArgs(poWindow))
+            If poWindow.CloseAction = DockWindowCloseAction.CloseAndDispose Then poWindow.Dispose()
+        End Sub
+
+        Public Sub CloseAllWindows()
+            For Each loWindow As DockWindow In DockWindows.ToList()
+                CloseWindow(loWindow)
+            Next
+        End Sub
+    End Class
+
+End Namespace

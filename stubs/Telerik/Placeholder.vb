@@ -1,1 +1,0 @@
-' Stand-in placeholder for Telerik (see README): filled from the callers in src/.
