@@ -17,7 +17,6 @@ Namespace Global.Telerik.WinControls.Enumerations
     Public Enum SortStyle
         None
         Ascending
-        Descending
     End Enum
 
 End Namespace
@@ -65,18 +64,6 @@ Namespace Global.Telerik.WinControls.UI
         Public ReadOnly Property ButtonFillElement As FillPrimitive
             Get
                 Return _oFill
-            End Get
-        End Property
-
-        Public ReadOnly Property BorderElement As BorderPrimitive
-            Get
-                Return _oBorder
-            End Get
-        End Property
-
-        Public ReadOnly Property TextElement As TextPrimitive
-            Get
-                Return _oText
             End Get
         End Property
 
@@ -203,7 +190,6 @@ Namespace Global.Telerik.WinControls.UI
 
         Public Event ToggleStateChanging As StateChangingEventHandler
         Public Event ToggleStateChanged As StateChangedEventHandler
-        Public Event CheckStateChanging As EventHandler
         Public Event CheckStateChanged As EventHandler
 
         Protected Overrides Function CreateButtonElement() As RadButtonElement
@@ -250,23 +236,6 @@ Namespace Global.Telerik.WinControls.UI
             End Set
         End Property
 
-        Public Property CheckState As CheckState
-            Get
-                Select Case _eToggleState
-                    Case ToggleState.On : Return CheckState.Checked
-                    Case ToggleState.Indeterminate : Return CheckState.Indeterminate
-                End Select
-                Return CheckState.Unchecked
-            End Get
-            Set(value As CheckState)
-                Select Case value
-                    Case CheckState.Checked : ToggleState = ToggleState.On
-                    Case CheckState.Indeterminate : ToggleState = ToggleState.Indeterminate
-                    Case Else : ToggleState = ToggleState.Off
-                End Select
-            End Set
-        End Property
-
         Protected Overridable Sub OnToggleStateChanging(ByVal e As StateChangingEventArgs)
             RaiseEvent ToggleStateChanging(Me, e)
         End Sub
@@ -306,8 +275,6 @@ Namespace Global.Telerik.WinControls.UI
             Size = New Size(100, 18)
         End Sub
 
-        Public Property CheckAlignment As ContentAlignment = ContentAlignment.MiddleLeft
-
         Protected Overrides Sub PaintButton(poGraphics As Graphics, poRect As Rectangle)
             Dim lnSide As Integer = Math.Min(13, poRect.Height)
             Dim loBox As New Rectangle(poRect.Left, poRect.Top + (poRect.Height - lnSide) \ 2, lnSide, lnSide)
@@ -327,8 +294,6 @@ Namespace Global.Telerik.WinControls.UI
         Public Sub New()
             Size = New Size(110, 18)
         End Sub
-
-        Public Property RadioCheckAlignment As ContentAlignment = ContentAlignment.MiddleLeft
 
         Protected Overrides Function NextState() As ToggleState
             Return ToggleState.On

@@ -106,16 +106,7 @@ Namespace Global.Telerik.WinControls.UI
         End Sub
     End Class
 
-    Public Enum GroupBoxStyle
-        Standard
-        Office
-    End Enum
-
     Public Class GroupBoxHeader
-        Inherits LightVisualElement
-    End Class
-
-    Public Class GroupBoxContent
         Inherits LightVisualElement
     End Class
 
@@ -123,24 +114,15 @@ Namespace Global.Telerik.WinControls.UI
         Inherits LightVisualElement
 
         Private _oHeader As GroupBoxHeader
-        Private _oContent As GroupBoxContent
 
         Protected Overrides Sub CreateChildElements()
             _oHeader = New GroupBoxHeader()
-            _oContent = New GroupBoxContent()
             Children.Add(_oHeader)
-            Children.Add(_oContent)
         End Sub
 
         Public ReadOnly Property Header As GroupBoxHeader
             Get
                 Return _oHeader
-            End Get
-        End Property
-
-        Public ReadOnly Property Content As GroupBoxContent
-            Get
-                Return _oContent
             End Get
         End Property
     End Class
@@ -169,10 +151,6 @@ Namespace Global.Telerik.WinControls.UI
             End Set
         End Property
 
-        Public Property GroupBoxStyle As GroupBoxStyle = GroupBoxStyle.Standard
-        Public Property HeaderAlignment As ContentAlignment = ContentAlignment.TopLeft
-        Public Property HeaderPosition As Integer
-        Public Property HeaderImage As Image
 
         Protected Overrides Sub OnTextChanged(e As EventArgs)
             MyBase.OnTextChanged(e)
@@ -212,12 +190,6 @@ Namespace Global.Telerik.WinControls.UI
         Public ReadOnly Property PanelBorder As BorderPrimitive
             Get
                 Return _oBorder
-            End Get
-        End Property
-
-        Public ReadOnly Property PanelFill As FillPrimitive
-            Get
-                Return _oFill
             End Get
         End Property
     End Class
@@ -281,13 +253,6 @@ Namespace Global.Telerik.WinControls.UI
         End Property
     End Class
 
-    Public Enum RadDirection
-        Left
-        Right
-        Up
-        Down
-    End Enum
-
     ''' <summary>
     ''' A panel with a header that expands and collapses its content. Controls added to it go into
     ''' PanelContainer, which sits at Controls(0).Controls(0).
@@ -334,9 +299,7 @@ Namespace Global.Telerik.WinControls.UI
             End Set
         End Property
 
-        Public Property ExpandDirection As RadDirection = RadDirection.Down
         Public Property OwnerBoundsCache As Rectangle
-        Public Property EnableAnimation As Boolean
 
         Public Property AutoScroll As Boolean
             Get
@@ -409,22 +372,8 @@ Namespace Global.Telerik.WinControls.UI
         None = 0
         Scroll = 1
         Close = 2
-        ItemList = 4
-        All = 7
         Auto = 8
     End Enum
-
-    Public Enum PageViewMode
-        Strip
-        Stack
-        Outlook
-        ExplorerBar
-        Backstage
-    End Enum
-
-    Public Class RadPageViewItem
-        Inherits LightVisualElement
-    End Class
 
     Public Class RadPageViewContentAreaElement
         Inherits LightVisualElement
@@ -448,33 +397,18 @@ Namespace Global.Telerik.WinControls.UI
                 Return _oItemContainer
             End Get
         End Property
-
-        Public ReadOnly Property ContentArea As RadPageViewContentAreaElement
-            Get
-                Return _oContentArea
-            End Get
-        End Property
     End Class
 
     Public Class RadPageViewStripElement
         Inherits RadPageViewElement
         Public Property ShowItemCloseButton As Boolean = True
         Public Property StripButtons As StripViewButtons = StripViewButtons.Auto
-        Public Property StripAlignment As StripViewAlignment = StripViewAlignment.Top
     End Class
-
-    Public Enum StripViewAlignment
-        Top
-        Bottom
-        Left
-        Right
-    End Enum
 
     ''' <summary>A page of a page view: a panel with a title.</summary>
     Public Class RadPageViewPage
         Inherits Panel
         Public Property Title As String
-        Public Property ItemSize As SizeF
     End Class
 
     ''' <summary>Pages shown one at a time; the selected page fills the view.</summary>
@@ -491,7 +425,6 @@ Namespace Global.Telerik.WinControls.UI
         End Sub
 
         Public ReadOnly Property ViewElement As RadPageViewElement = New RadPageViewStripElement()
-        Public Property ViewMode As PageViewMode = PageViewMode.Strip
 
         Public ReadOnly Property Pages As List(Of RadPageViewPage)
             Get
@@ -531,7 +464,6 @@ Namespace Global.Telerik.WinControls.UI
         Inherits RadControl
 
         Private _nValue1 As Integer
-        Private _nValue2 As Integer
         Private _nMinimum As Integer
         Private _nMaximum As Integer = 100
 
@@ -545,8 +477,6 @@ Namespace Global.Telerik.WinControls.UI
         End Sub
 
         Public ReadOnly Property ProgressBarElement As New RadProgressBarElement()
-        Public Property [Step] As Integer = 10
-        Public Property ShowProgressIndicators As Boolean
 
         Public Property Minimum As Integer
             Get
@@ -581,20 +511,6 @@ Namespace Global.Telerik.WinControls.UI
             End Set
         End Property
 
-        Public Property Value2 As Integer
-            Get
-                Return _nValue2
-            End Get
-            Set(value As Integer)
-                _nValue2 = value
-                Invalidate()
-            End Set
-        End Property
-
-        Public Sub PerformStepValue1()
-            Value1 = Math.Min(_nMaximum, _nValue1 + [Step])
-        End Sub
-
         Protected Overrides Sub OnTextChanged(e As EventArgs)
             MyBase.OnTextChanged(e)
             Invalidate()
@@ -625,14 +541,6 @@ Namespace Global.Telerik.WinControls.UI
 
         Public Property Viewport As RadElement
         Public Property ShowBorder As Boolean
-        Public Property HorizontalScrollState As ScrollState = ScrollState.AutoHide
-        Public Property VerticalScrollState As ScrollState = ScrollState.AutoHide
     End Class
-
-    Public Enum ScrollState
-        AutoHide
-        AlwaysShow
-        AlwaysHide
-    End Enum
 
 End Namespace

@@ -37,29 +37,6 @@ Namespace Global.Telerik.WinControls.UI
         End Property
 
         Public Property Increment As Decimal = 1D
-        Public Property ShowUpDownButtons As Boolean = True
-        Public Property Hexadecimal As Boolean
-
-        Public Property TextAlignment As HorizontalAlignment
-            Get
-                Return TextAlign
-            End Get
-            Set(value As HorizontalAlignment)
-                TextAlign = value
-            End Set
-        End Property
-
-        Public Property Minimum As Decimal
-            Get
-                Return _nMinimum
-            End Get
-            Set(value As Decimal)
-                _nMinimum = value
-                If _nMaximum < value Then _nMaximum = value
-                If _nValue < value Then Me.Value = value
-            End Set
-        End Property
-
         Public Property Maximum As Decimal
             Get
                 Return _nMaximum
@@ -175,8 +152,6 @@ Namespace Global.Telerik.WinControls.UI
         End Sub
 
         Public Property HeaderNavigationMode As HeaderNavigationMode = HeaderNavigationMode.Zoom
-        Public Property AllowMultipleSelect As Boolean
-        Public Property ShowHeader As Boolean = True
 
         Public Property Culture As CultureInfo
             Get
@@ -199,32 +174,6 @@ Namespace Global.Telerik.WinControls.UI
             End Set
         End Property
 
-        Public Property SelectedDate As DateTime
-            Get
-                Return _oCalendar.SelectionStart
-            End Get
-            Set(value As DateTime)
-                FocusedDate = value
-            End Set
-        End Property
-
-        Public Property RangeMinDate As DateTime
-            Get
-                Return _oCalendar.MinDate
-            End Get
-            Set(value As DateTime)
-                _oCalendar.MinDate = value
-            End Set
-        End Property
-
-        Public Property RangeMaxDate As DateTime
-            Get
-                Return _oCalendar.MaxDate
-            End Get
-            Set(value As DateTime)
-                _oCalendar.MaxDate = value
-            End Set
-        End Property
     End Class
 
     ''' <summary>The part of a date picker that reads typed text and drops down a calendar.</summary>
@@ -291,11 +240,32 @@ Namespace Global.Telerik.WinControls.UI
         Public Event ValueChanging As CancelEventHandler
         Public Event ValueChanged As EventHandler
 
+        Private _lWriting As Boolean
+
         Public Sub New()
             _oTextBoxElement = New RadMaskedEditBoxElement()
             _oTextBoxElement.MaskType = MaskType.DateTime
             Children.Add(_oTextBoxElement)
             _oBehavior = New RadDateTimePickerCalendar(Me)
+            AddHandler _oTextBoxElement.TextBoxItem.TextChanged, AddressOf Item_TextChanged
+        End Sub
+
+        ' Typed text that reads as a date becomes the value at once (the text is left as typed).
+        Private Sub Item_TextChanged(sender As Object, e As EventArgs)
+            If _lWriting Then Return
+            Dim lcText As String = _oTextBoxElement.TextBoxItem.Text.Trim()
+            Dim ldDate As DateTime
+            If lcText = "" Then Return
+            If DateTime.TryParseExact(lcText, DisplayFormat, Culture, DateTimeStyles.None, ldDate) OrElse
+               DateTime.TryParse(lcText, Culture, DateTimeStyles.None, ldDate) Then
+                If Nullable.Equals(_oValue, ldDate) Then Return
+                _lWriting = True
+                Try
+                    Value = ldDate
+                Finally
+                    _lWriting = False
+                End Try
+            End If
         End Sub
 
         Public ReadOnly Property TextBoxElement As RadMaskedEditBoxElement
@@ -403,7 +373,13 @@ Namespace Global.Telerik.WinControls.UI
         End Sub
 
         Friend Sub WriteText()
-            _oTextBoxElement.TextBoxItem.Text = If(_oValue.HasValue, _oValue.Value.ToString(DisplayFormat, Culture), "")
+            If _lWriting Then Return
+            _lWriting = True
+            Try
+                _oTextBoxElement.TextBoxItem.Text = If(_oValue.HasValue, _oValue.Value.ToString(DisplayFormat, Culture), "")
+            Finally
+                _lWriting = False
+            End Try
         End Sub
     End Class
 
@@ -516,9 +492,6 @@ Namespace Global.Telerik.WinControls.UI
             End Set
         End Property
 
-        Public Property ShowUpDown As Boolean
-        Public Property ShowCheckBox As Boolean
-
         Public Overrides Property Text As String
             Get
                 Return _oElement.TextBoxElement.TextBoxItem.Text
@@ -629,7 +602,6 @@ Namespace Global.Telerik.WinControls.UI
         Public Property ShowSystemColors As Boolean = True
         Public Property ShowWebColors As Boolean = True
         Public Property ShowProfessionalColors As Boolean = True
-        Public Property ShowBasicColors As Boolean = True
         Public Property ShowCustomColors As Boolean = True
     End Class
 

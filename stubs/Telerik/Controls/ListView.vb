@@ -7,12 +7,6 @@ Imports Telerik.WinControls
 
 Namespace Global.Telerik.WinControls.UI
 
-    Public Enum ListViewType
-        ListView
-        IconsView
-        DetailsView
-    End Enum
-
     ''' <summary>An item of a list view: text, value and the bound data item.</summary>
     Public Class ListViewDataItem
         Public Sub New()
@@ -50,12 +44,6 @@ Namespace Global.Telerik.WinControls.UI
             _oOwner = poOwner
         End Sub
 
-        Public Overloads Function Add(ByVal pcText As String) As ListViewDataItem
-            Dim loItem As New ListViewDataItem(pcText)
-            Add(loItem)
-            Return loItem
-        End Function
-
         Friend Sub Fill(ByVal paItems As IEnumerable(Of ListViewDataItem))
             Items.Clear()
             For Each loItem As ListViewDataItem In paItems
@@ -89,7 +77,6 @@ Namespace Global.Telerik.WinControls.UI
         End Sub
         Public Property Name As String
         Public Property HeaderText As String
-        Public Property Width As Single = 100.0F
     End Class
 
     ''' <summary>The view part of a list view; ViewElement is the list view element it belongs to.</summary>
@@ -101,13 +88,6 @@ Namespace Global.Telerik.WinControls.UI
         End Sub
 
         Public ReadOnly Property ViewElement As RadListViewElement
-    End Class
-
-    Public Class SimpleListViewElement
-        Inherits BaseListViewElement
-        Public Sub New(ByVal poOwner As RadListViewElement)
-            MyBase.New(poOwner)
-        End Sub
     End Class
 
     Public Class DetailListViewElement
@@ -170,7 +150,7 @@ Namespace Global.Telerik.WinControls.UI
         Public Sub New()
             Items = New ListViewDataItemCollection(Me)
             DragDropService = New ListViewDragDropService(Me)
-            ViewElement = New SimpleListViewElement(Me)
+            ViewElement = New DetailListViewElement(Me)
         End Sub
 
         Public ReadOnly Property Items As ListViewDataItemCollection
@@ -185,7 +165,6 @@ Namespace Global.Telerik.WinControls.UI
         Private ReadOnly _oList As ListBox
         Private _oDataSource As Object
         Private _oBoundList As IBindingList
-        Private _eViewType As ListViewType = ListViewType.ListView
         Private _lSyncing As Boolean
 
         Public Event SelectedItemChanged As EventHandler
@@ -204,11 +183,7 @@ Namespace Global.Telerik.WinControls.UI
         End Sub
 
         Public ReadOnly Property ListViewElement As RadListViewElement
-        Public ReadOnly Property Columns As New List(Of ListViewDetailColumn)
         Public Property AllowDragDrop As Boolean
-        Public Property AllowEdit As Boolean
-        Public Property AllowRemove As Boolean
-        Public Property ShowColumnHeaders As Boolean = True
         Public Property DisplayMember As String
         Public Property ValueMember As String
 
@@ -216,20 +191,6 @@ Namespace Global.Telerik.WinControls.UI
             Get
                 Return ListViewElement.Items
             End Get
-        End Property
-
-        Public Property ViewType As ListViewType
-            Get
-                Return _eViewType
-            End Get
-            Set(value As ListViewType)
-                _eViewType = value
-                If value = ListViewType.DetailsView Then
-                    ListViewElement.ViewElement = New DetailListViewElement(ListViewElement)
-                Else
-                    ListViewElement.ViewElement = New SimpleListViewElement(ListViewElement)
-                End If
-            End Set
         End Property
 
         Public Property MultiSelect As Boolean
@@ -313,15 +274,6 @@ Namespace Global.Telerik.WinControls.UI
             End Get
         End Property
 
-        Public Property SelectedItem As ListViewDataItem
-            Get
-                Return TryCast(_oList.SelectedItem, ListViewDataItem)
-            End Get
-            Set(value As ListViewDataItem)
-                _oList.SelectedItem = value
-            End Set
-        End Property
-
         Public Property SelectedIndex As Integer
             Get
                 Return _oList.SelectedIndex
@@ -330,12 +282,6 @@ Namespace Global.Telerik.WinControls.UI
                 _oList.SelectedIndex = value
             End Set
         End Property
-
-        ''' <summary>Selects the item (adding to the selection when MultiSelect).</summary>
-        Public Sub SelectItem(ByVal poItem As ListViewDataItem)
-            Dim lnIndex As Integer = _oList.Items.IndexOf(poItem)
-            If lnIndex >= 0 Then _oList.SetSelected(lnIndex, True)
-        End Sub
 
         Public Sub BeginUpdate()
             _oList.BeginUpdate()
@@ -361,37 +307,6 @@ Namespace Global.Telerik.WinControls.UI
             Size = New Size(150, 250)
         End Sub
 
-        Public ReadOnly Property Nodes As TreeNodeCollection
-            Get
-                Return _oTree.Nodes
-            End Get
-        End Property
-
-        Public Property SelectedNode As TreeNode
-            Get
-                Return _oTree.SelectedNode
-            End Get
-            Set(value As TreeNode)
-                _oTree.SelectedNode = value
-            End Set
-        End Property
-
-        Public Property CheckBoxes As Boolean
-            Get
-                Return _oTree.CheckBoxes
-            End Get
-            Set(value As Boolean)
-                _oTree.CheckBoxes = value
-            End Set
-        End Property
-
-        Public Sub ExpandAll()
-            _oTree.ExpandAll()
-        End Sub
-
-        Public Sub CollapseAll()
-            _oTree.CollapseAll()
-        End Sub
     End Class
 
 End Namespace

@@ -16,8 +16,6 @@ Namespace Global.Telerik.WinControls
     Public Enum RadEasingType
         Linear
         InQuad
-        OutQuad
-        InOutQuad
     End Enum
 
 End Namespace
@@ -35,11 +33,6 @@ Namespace Global.Telerik.WinControls.UI
 
         Public Sub New(ByVal pcText As String)
             Text = pcText
-        End Sub
-
-        Public Sub New(ByVal pcText As String, ByVal poValue As Object)
-            Text = pcText
-            _oValue = poValue
         End Sub
 
         ''' <summary>The value; without one set, the text.</summary>
@@ -73,15 +66,6 @@ Namespace Global.Telerik.WinControls.UI
     Public Class DescriptionTextListDataItem
         Inherits RadListDataItem
 
-        Public Sub New()
-        End Sub
-
-        Public Sub New(ByVal pcText As String, ByVal pcDescription As String)
-            MyBase.New(pcText)
-            DescriptionText = pcDescription
-        End Sub
-
-        Public Property DescriptionText As String
     End Class
 
     ''' <summary>An item with a check box; changing Checked tells its list.</summary>
@@ -114,15 +98,6 @@ Namespace Global.Telerik.WinControls.UI
                 RaiseEvent CheckedChanged(Me, EventArgs.Empty)
             End Set
         End Property
-
-        Public Property CheckState As ToggleState
-            Get
-                Return If(_lChecked, ToggleState.On, ToggleState.Off)
-            End Get
-            Set(value As ToggleState)
-                Checked = (value = ToggleState.On)
-            End Set
-        End Property
     End Class
 
     ''' <summary>The items of a list; every change is reported to the list that owns them.</summary>
@@ -131,24 +106,8 @@ Namespace Global.Telerik.WinControls.UI
 
         Friend Event Changed As EventHandler
 
-        Public Overloads Sub Add(ByVal pcText As String)
-            Add(New RadListDataItem(pcText))
-        End Sub
-
         Public Overloads Sub Add(ByVal pcText As String, ByVal plChecked As Boolean)
             Add(New RadCheckedListDataItem(pcText, plChecked))
-        End Sub
-
-        Public Sub AddRange(ByVal paItems As IEnumerable(Of RadListDataItem))
-            For Each loItem As RadListDataItem In paItems
-                Add(loItem)
-            Next
-        End Sub
-
-        Public Sub AddRange(ByVal ParamArray paTexts As String())
-            For Each lcText As String In paTexts
-                Add(lcText)
-            Next
         End Sub
 
         Friend Sub Fill(ByVal paItems As IEnumerable(Of RadListDataItem))
@@ -187,7 +146,6 @@ Namespace Global.Telerik.WinControls.UI
     End Class
 
     Public Class AutoCompleteSuggestHelper
-        Public Property DropDownList As Object
     End Class
 
     ''' <summary>
@@ -642,8 +600,8 @@ Namespace Global.Telerik.WinControls.UI
     End Class
 
     ''' <summary>
-    ''' A drop-down list of check items. Picking an item in the list toggles its check; with
-    ''' DropDownList style the text is the checked items joined by ";".
+    ''' A drop-down list of check items. Picking an item in the list toggles its check. The text
+    ''' is the checked items joined by ";" (with DropDown style the user may type more after them).
     ''' </summary>
     Public Class RadCheckedDropDownList
         Inherits RadDropDownList
@@ -660,11 +618,19 @@ Namespace Global.Telerik.WinControls.UI
                 RemoveHandler loItem.CheckedChanged, AddressOf Item_CheckedChanged
                 AddHandler loItem.CheckedChanged, AddressOf Item_CheckedChanged
             Next
+            WriteCheckedText()
         End Sub
 
         Private Sub Item_CheckedChanged(sender As Object, e As EventArgs)
             RaiseEvent ItemCheckedChanged(sender, e)
+            WriteCheckedText()
             OnTextChanged(EventArgs.Empty)
+        End Sub
+
+        Private Sub WriteCheckedText()
+            If DropDownStyle = RadDropDownStyle.DropDown Then
+                DropDownListElement.HostedControl.Text = String.Join(";", CheckedItems.Select(Function(x) x.Text))
+            End If
         End Sub
 
         Private Sub Combo_SelectionChangeCommitted(sender As Object, e As EventArgs)
@@ -754,15 +720,6 @@ Namespace Global.Telerik.WinControls.UI
             End Set
         End Property
 
-        Public Property SelectionMode As SelectionMode
-            Get
-                Return _oList.SelectionMode
-            End Get
-            Set(value As SelectionMode)
-                _oList.SelectionMode = value
-            End Set
-        End Property
-
         Public Property SelectedIndex As Integer
             Get
                 Return _oList.SelectedIndex
@@ -775,12 +732,6 @@ Namespace Global.Telerik.WinControls.UI
         Public ReadOnly Property SelectedItem As Object
             Get
                 Return _oList.SelectedItem
-            End Get
-        End Property
-
-        Public ReadOnly Property SelectedItems As List(Of Object)
-            Get
-                Return _oList.SelectedItems.Cast(Of Object)().ToList()
             End Get
         End Property
 

@@ -12,11 +12,8 @@ Namespace Global.Telerik.WinControls.UI
         Standard
         Numeric
         DateTime
-        IP
-        Regex
         EMail
         FreeFormDateTime
-        TimeSpan
     End Enum
 
     ''' <summary>What a masked box asks of its mask: typed keys, the value, and validation of the text.</summary>
@@ -343,8 +340,6 @@ Namespace Global.Telerik.WinControls.UI
                 MaskedEditBoxElement.Value = value
             End Set
         End Property
-
-        Public Property PromptChar As Char = "_"c
 
         Protected Overridable Sub OnValueChanged(ByVal e As EventArgs)
             RaiseEvent ValueChanged(Me, e)

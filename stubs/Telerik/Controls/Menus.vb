@@ -18,11 +18,6 @@ Namespace Global.Telerik.WinControls
             Next
         End Sub
 
-        Public Sub AddRange(ByVal paItems As IEnumerable(Of RadItem))
-            For Each loItem As RadItem In paItems
-                Add(loItem)
-            Next
-        End Sub
     End Class
 
 End Namespace
@@ -31,10 +26,7 @@ Namespace Global.Telerik.WinControls.UI
 
     Public Enum RadPopupCloseReason
         Mouse
-        Keyboard
-        AppFocusChange
         CloseCalled
-        ParentClosed
     End Enum
 
     Public Class PopupCloseInfo
@@ -54,7 +46,6 @@ Namespace Global.Telerik.WinControls.UI
         Public ReadOnly Property Items As New RadItemOwnerCollection()
         Public Property IsChecked As Boolean
         Public Property CheckOnClick As Boolean
-        Public Property HintText As String
 
         ''' <summary>The menu this item is shown in while open.</summary>
         Public Property OwnerMenu As RadDropDownMenu
@@ -79,11 +70,6 @@ Namespace Global.Telerik.WinControls.UI
             Text = pcText
         End Sub
 
-        Public Sub New(ByVal pcText As String, ByVal poTag As Object)
-            Text = pcText
-            Tag = poTag
-        End Sub
-
         Protected Overrides Sub CreateChildElements()
             _oFill = New FillPrimitive()
             _oLayout = New LightVisualElement()
@@ -98,20 +84,6 @@ Namespace Global.Telerik.WinControls.UI
                 Return _oLayout
             End Get
         End Property
-
-        Public ReadOnly Property FillPrimitive As FillPrimitive
-            Get
-                Return _oFill
-            End Get
-        End Property
-
-        Public ReadOnly Property BorderPrimitive As BorderPrimitive
-            Get
-                Return _oBorder
-            End Get
-        End Property
-
-        Public Property Shortcut As String
     End Class
 
     Public Class RadMenuHeaderItem
@@ -206,19 +178,6 @@ Namespace Global.Telerik.WinControls.UI
 
         Public ReadOnly Property Items As New RadItemOwnerCollection()
 
-        Public ReadOnly Property IsVisible As Boolean
-            Get
-                Return _oStrip IsNot Nothing AndAlso _oStrip.Visible
-            End Get
-        End Property
-
-        ''' <summary>The strip last shown (Nothing before the first Show).</summary>
-        Public ReadOnly Property Strip As ContextMenuStrip
-            Get
-                Return _oStrip
-            End Get
-        End Property
-
         Public Sub Show(ByVal poControl As Control, ByVal poLocation As Point)
             Dim loArgs As New CancelEventArgs()
             RaiseEvent PopupOpening(Me, loArgs)
@@ -231,10 +190,6 @@ Namespace Global.Telerik.WinControls.UI
             FillStrip(_oStrip.Items, Items)
             If poControl Is Nothing Then _oStrip.Show(poLocation) Else _oStrip.Show(poControl, poLocation)
             RaiseEvent PopupOpened(Me, EventArgs.Empty)
-        End Sub
-
-        Public Sub Show(ByVal poLocation As Point)
-            Show(Nothing, poLocation)
         End Sub
 
         Public Sub ClosePopup(ByVal poInfo As PopupCloseInfo)
@@ -311,17 +266,6 @@ Namespace Global.Telerik.WinControls.UI
             DropDown.Show(poControl, poLocation)
         End Sub
 
-        Public Sub Show(ByVal poControl As Control, ByVal pnX As Integer, ByVal pnY As Integer)
-            DropDown.Show(poControl, New Point(pnX, pnY))
-        End Sub
-
-        Public Sub Show(ByVal poScreenLocation As Point)
-            DropDown.Show(poScreenLocation)
-        End Sub
-
-        Public Sub Show(ByVal pnX As Integer, ByVal pnY As Integer)
-            DropDown.Show(New Point(pnX, pnY))
-        End Sub
     End Class
 
     Public Class RadDropDownButtonElement
@@ -356,12 +300,6 @@ Namespace Global.Telerik.WinControls.UI
         Public ReadOnly Property Items As RadItemOwnerCollection
             Get
                 Return DropDownMenu.Items
-            End Get
-        End Property
-
-        Public ReadOnly Property IsDropDownShown As Boolean
-            Get
-                Return DropDownMenu.IsVisible
             End Get
         End Property
 

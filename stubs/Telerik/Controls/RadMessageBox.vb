@@ -4,14 +4,6 @@
 
 Namespace Global.Telerik.WinControls
 
-    Public Enum RadMessageIcon
-        None
-        Info
-        Question
-        Exclamation
-        [Error]
-    End Enum
-
     ''' <summary>Ids of the message box texts.</summary>
     Public NotInheritable Class RadMessageStringID
         Public Const OKButton As String = "OKButton"
@@ -96,12 +88,6 @@ Namespace Global.Telerik.WinControls
             End Get
         End Property
 
-        Public ReadOnly Property MessageText As String
-            Get
-                Return _oText.Text
-            End Get
-        End Property
-
         Private Shared Function ButtonText(ByVal peResult As DialogResult) As String
             Dim lcId As String = RadMessageStringID.OKButton
             Select Case peResult
@@ -121,35 +107,13 @@ Namespace Global.Telerik.WinControls
         Private Sub New()
         End Sub
 
-        Public Shared Property ThemeName As String
-
-        Public Shared Sub SetThemeName(ByVal pcThemeName As String)
-            ThemeName = pcThemeName
-        End Sub
-
         Public Shared Function Show(ByVal pcText As String) As DialogResult
-            Return Show(Nothing, pcText, "", MessageBoxButtons.OK, RadMessageIcon.None)
-        End Function
-
-        Public Shared Function Show(ByVal pcText As String, ByVal pcCaption As String) As DialogResult
-            Return Show(Nothing, pcText, pcCaption, MessageBoxButtons.OK, RadMessageIcon.None)
+            Return Show(pcText, "", MessageBoxButtons.OK)
         End Function
 
         Public Shared Function Show(ByVal pcText As String, ByVal pcCaption As String, ByVal peButtons As MessageBoxButtons) As DialogResult
-            Return Show(Nothing, pcText, pcCaption, peButtons, RadMessageIcon.None)
-        End Function
-
-        Public Shared Function Show(ByVal pcText As String, ByVal pcCaption As String, ByVal peButtons As MessageBoxButtons, ByVal peIcon As RadMessageIcon) As DialogResult
-            Return Show(Nothing, pcText, pcCaption, peButtons, peIcon)
-        End Function
-
-        Public Shared Function Show(ByVal poOwner As IWin32Window, ByVal pcText As String, ByVal pcCaption As String, ByVal peButtons As MessageBoxButtons) As DialogResult
-            Return Show(poOwner, pcText, pcCaption, peButtons, RadMessageIcon.None)
-        End Function
-
-        Public Shared Function Show(ByVal poOwner As IWin32Window, ByVal pcText As String, ByVal pcCaption As String, ByVal peButtons As MessageBoxButtons, ByVal peIcon As RadMessageIcon) As DialogResult
             Using loForm As New RadMessageBoxForm(pcText, pcCaption, peButtons)
-                Return loForm.ShowDialog(poOwner)
+                Return loForm.ShowDialog()
             End Using
         End Function
     End Class

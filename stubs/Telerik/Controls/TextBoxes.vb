@@ -23,7 +23,7 @@ Namespace Global.Telerik.WinControls.UI
 
         Public Sub New()
             _oBox = New TextBox()
-            _oBox.BorderStyle = BorderStyle.None
+            _oBox.BorderStyle = BorderStyle.FixedSingle
             AddHandler _oBox.TextChanged, AddressOf Box_TextChanged
             AddHandler _oBox.KeyDown, Sub(s, e) RaiseEvent KeyDown(Me, e)
             AddHandler _oBox.KeyPress, Sub(s, e) RaiseEvent KeyPress(Me, e)
@@ -211,22 +211,8 @@ Namespace Global.Telerik.WinControls.UI
             End Set
         End Property
 
-        Public ReadOnly Property TextLength As Integer
-            Get
-                Return _oBox.TextLength
-            End Get
-        End Property
-
         Public Sub SelectAll()
             _oBox.SelectAll()
-        End Sub
-
-        Public Sub [Select](ByVal pnStart As Integer, ByVal pnLength As Integer)
-            _oBox.Select(pnStart, pnLength)
-        End Sub
-
-        Public Sub Focus()
-            _oBox.Focus()
         End Sub
 
         Public Overrides Property Font As Font
@@ -494,10 +480,6 @@ Namespace Global.Telerik.WinControls.UI
             _oElement.TextBoxItem.SelectAll()
         End Sub
 
-        Public Overloads Sub [Select](ByVal pnStart As Integer, ByVal pnLength As Integer)
-            _oElement.TextBoxItem.Select(pnStart, pnLength)
-        End Sub
-
         Public Sub Clear()
             Text = ""
         End Sub
@@ -595,7 +577,6 @@ Namespace Global.Telerik.WinControls.UI
         Public Property AutoCompleteDataSource As Object
         Public Property AutoCompleteDisplayMember As String
         Public Property AutoCompleteValueMember As String
-        Public Property Delimiter As Char = ";"c
     End Class
 
 End Namespace

@@ -7,16 +7,9 @@ Namespace Global.Telerik.WinControls.UI
     Public Class LightVisualElement
         Inherits Telerik.WinControls.RadItem
         Public Property BorderWidth As Single = 1.0F
-        Public Property BorderColor As Color
         Public Property DrawBorder As Boolean
-        Public Property DrawFill As Boolean
-        Public Property DrawText As Boolean = True
-        Public Property BackColor2 As Color
-        Public Property BackColor3 As Color
-        Public Property BackColor4 As Color
         Public Property GradientStyle As Telerik.WinControls.GradientStyles = Telerik.WinControls.GradientStyles.Solid
         Public Property TextWrap As Boolean
-        Public Property ImageLayout As ImageLayout
     End Class
 
 End Namespace
@@ -26,11 +19,6 @@ Namespace Global.Telerik.WinControls
     Public Enum GradientStyles
         Solid
         Linear
-        Radial
-        Glass
-        OfficeGlass
-        Gel
-        Vista
     End Enum
 
 End Namespace
@@ -40,8 +28,6 @@ Namespace Global.Telerik.WinControls.Primitives
     ''' <summary>The border drawn around an element.</summary>
     Public Class BorderPrimitive
         Inherits Telerik.WinControls.RadElement
-        Public Property Width As Single = 1.0F
-        Public Property ForeColor2 As Color
         Public Property GradientStyle As Telerik.WinControls.GradientStyles
     End Class
 
@@ -49,7 +35,6 @@ Namespace Global.Telerik.WinControls.Primitives
     Public Class FillPrimitive
         Inherits Telerik.WinControls.RadElement
         Public Property NumberOfColors As Integer = 2
-        Public Property BackColor2 As Color
         Public Property GradientStyle As Telerik.WinControls.GradientStyles
     End Class
 
@@ -69,24 +54,13 @@ Namespace Global.Telerik.WinControls.Layouts
         Bottom
     End Enum
 
-    ''' <summary>An element that docks its children to its sides (the last one fills).</summary>
+    ''' <summary>An element that docks its children to its sides.</summary>
     Public Class DockLayoutPanel
         Inherits Telerik.WinControls.RadElement
 
-        Private Shared ReadOnly _oDocks As New System.Runtime.CompilerServices.ConditionalWeakTable(Of Telerik.WinControls.RadElement, Object)
-
-        Public Property LastChildFill As Boolean = True
-
+        ' Elements are not laid out by the stand-in (their controls are), so the side is not kept.
         Public Shared Sub SetDock(ByVal poElement As Telerik.WinControls.RadElement, ByVal peDock As Dock)
-            _oDocks.Remove(poElement)
-            _oDocks.Add(poElement, peDock)
         End Sub
-
-        Public Shared Function GetDock(ByVal poElement As Telerik.WinControls.RadElement) As Dock
-            Dim loDock As Object = Nothing
-            If _oDocks.TryGetValue(poElement, loDock) Then Return CType(loDock, Dock)
-            Return Dock.Left
-        End Function
     End Class
 
 End Namespace

@@ -53,7 +53,6 @@ Namespace Global.Telerik.WinControls
         Public Event MouseDown As MouseEventHandler
         Public Event MouseUp As MouseEventHandler
         Public Event MouseMove As MouseEventHandler
-        Public Event MouseEnter As EventHandler
         Public Event MouseLeave As EventHandler
         Public Event TextChanged As EventHandler
 
@@ -105,16 +104,9 @@ Namespace Global.Telerik.WinControls
         Public Overridable Property Size As Size
         Public Property MinSize As Size
         Public Property MaxSize As Size
-        Public Property Padding As Padding
         Public Property Margin As Padding
         Public Property ToolTipText As String
-        Public Property AutoSize As Boolean = True
-        Public Property StretchHorizontally As Boolean
-        Public Property StretchVertically As Boolean
         Public Property ShouldPaint As Boolean = True
-        Public Property Location As Point
-        Public Property IsMouseOver As Boolean
-        Public Property ZIndex As Integer
 
         Public Overridable Property Text As String
             Get
@@ -138,24 +130,6 @@ Namespace Global.Telerik.WinControls
             End Get
         End Property
 
-        Public ReadOnly Property IsInValidState(ByVal plCheckElementTree As Boolean) As Boolean
-            Get
-                Return ElementTree IsNot Nothing
-            End Get
-        End Property
-
-        Public ReadOnly Property BoundingRectangle As Rectangle
-            Get
-                Return New Rectangle(Location, Size)
-            End Get
-        End Property
-
-        Public ReadOnly Property ControlBoundingRectangle As Rectangle
-            Get
-                Return New Rectangle(Location, Size)
-            End Get
-        End Property
-
         Public Property ElementTree As ComponentThemableElementTree
             Get
                 If _oElementTree Is Nothing AndAlso _oParent IsNot Nothing Then Return _oParent.ElementTree
@@ -176,20 +150,7 @@ Namespace Global.Telerik.WinControls
             _oParent = poParent
         End Sub
 
-        Public Sub AddChild(ByVal poChild As RadElement)
-            Children.Add(poChild)
-        End Sub
-
         Public Overridable Sub Invalidate()
-        End Sub
-
-        Public Sub SetValue(ByVal poProperty As Object, ByVal poValue As Object)
-        End Sub
-
-        Public Sub ResetValue(ByVal poProperty As Object)
-        End Sub
-
-        Public Sub ResetValue(ByVal poProperty As Object, ByVal poValueResetFlags As Object)
         End Sub
 
         Protected Overridable Sub OnPropertyChanged(ByVal e As RadPropertyChangedEventArgs)
@@ -386,10 +347,7 @@ Namespace Global.Telerik.WinControls
             End Get
         End Property
 
-        Public Property EnableAnalytics As Boolean
-        Public Property EnableGestures As Boolean
         Public Property AllowShowFocusCues As Boolean
-        Public Property UseCompatibleTextRendering As Boolean
 
         Public Overridable Sub BeginInit() Implements ISupportInitialize.BeginInit
             _nInitCount += 1
@@ -424,6 +382,8 @@ Namespace Global.Telerik.WinControls
 
         Protected Sub HostControl(ByVal poInner As Control)
             _oHosted = poInner
+            ' Tab moves into the hosted control, never stops on this one.
+            SetStyle(ControlStyles.Selectable, False)
             poInner.Dock = DockStyle.Fill
             Controls.Add(poInner)
             AddHandler poInner.KeyDown, AddressOf Hosted_KeyDown
@@ -525,6 +485,14 @@ Namespace Global.Telerik.WinControls
         Protected Overrides Sub OnValidated(e As EventArgs)
             If _oHosted IsNot Nothing AndAlso Not _lForwarding Then Return
             MyBase.OnValidated(e)
+        End Sub
+
+        Protected Overrides Sub [Select](directed As Boolean, forward As Boolean)
+            If _oHosted IsNot Nothing Then
+                _oHosted.Select()
+                Return
+            End If
+            MyBase.Select(directed, forward)
         End Sub
 
         Public Overrides ReadOnly Property Focused As Boolean

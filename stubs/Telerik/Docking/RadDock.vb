@@ -30,8 +30,6 @@ Namespace Global.Telerik.WinControls.UI.Docking
         Docked
         TabbedDocument
         Hidden
-        AutoHide
-        Floating
     End Enum
 
     <Flags>
@@ -40,9 +38,7 @@ Namespace Global.Telerik.WinControls.UI.Docking
         Docked = 1
         TabbedDocument = 2
         Hidden = 4
-        AutoHide = 8
-        Floating = 16
-        All = 31
+        All = 7
     End Enum
 
     Public Enum DockWindowCloseAction
@@ -55,16 +51,7 @@ Namespace Global.Telerik.WinControls.UI.Docking
     Public Enum DocumentStripButtons
         None = 0
         Close = 1
-        ActiveWindowList = 2
-        All = 3
-    End Enum
-
-    Public Enum DockPosition
-        Left
-        Top
-        Right
-        Bottom
-        Fill
+        All = 1
     End Enum
 
     Public Class DockWindowEventArgs
@@ -104,7 +91,6 @@ Namespace Global.Telerik.WinControls.UI.Docking
         Public Property AllowedDockState As AllowedDockState = AllowedDockState.All
         Public Property CloseAction As DockWindowCloseAction = DockWindowCloseAction.CloseAndDispose
         Public Property DocumentButtons As DocumentStripButtons = DocumentStripButtons.All
-        Public Property DefaultFloatingSize As Size = New Size(300, 200)
 
         ''' <summary>The RadDock above this window, Nothing when it is in none.</summary>
         Public ReadOnly Property DockManager As RadDock
@@ -148,15 +134,63 @@ Namespace Global.Telerik.WinControls.UI.Docking
         End Sub
     End Class
 
-    ''' <summary>A strip of dock windows; only the selected one shows, filling the strip.</summary>
+    ''' <summary>
+    ''' A strip of dock windows; only the selected one shows, filling the strip. A row of tab
+    ''' buttons (one per window) selects the window shown.
+    ''' </summary>
     Public Class DockTabStrip
         Inherits SplitPanel
 
         Private _nSelectedIndex As Integer = -1
+        Private ReadOnly _oTabs As ToolStrip
+        Private _eAlignment As TabStripAlignment = TabStripAlignment.Default
+        Private _lTabStripVisible As Boolean = True
 
-        Public Property TabStripAlignment As TabStripAlignment = TabStripAlignment.Default
-        Public Property TabStripVisible As Boolean = True
+        Public Sub New()
+            _oTabs = New ToolStrip()
+            _oTabs.GripStyle = ToolStripGripStyle.Hidden
+            _oTabs.Dock = DockStyle.Top
+            Controls.Add(_oTabs)
+        End Sub
+
         Public Property CanUpdateChildIndex As Boolean
+
+        Public Property TabStripAlignment As TabStripAlignment
+            Get
+                Return _eAlignment
+            End Get
+            Set(value As TabStripAlignment)
+                _eAlignment = value
+                _oTabs.Dock = If(value = TabStripAlignment.Bottom, DockStyle.Bottom, DockStyle.Top)
+            End Set
+        End Property
+
+        Public Property TabStripVisible As Boolean
+            Get
+                Return _lTabStripVisible
+            End Get
+            Set(value As Boolean)
+                _lTabStripVisible = value
+                _oTabs.Visible = value
+            End Set
+        End Property
+
+        Private Sub RebuildTabs()
+            _oTabs.Items.Clear()
+            Dim laWindows As List(Of DockWindow) = DockWindows
+            For lnI As Integer = 0 To laWindows.Count - 1
+                Dim loWindow As DockWindow = laWindows(lnI)
+                If loWindow.DockState = DockState.Hidden Then Continue For
+                Dim loTab As New ToolStripButton(If(String.IsNullOrEmpty(loWindow.Text), loWindow.Name, loWindow.Text))
+                loTab.Checked = (lnI = _nSelectedIndex)
+                loTab.ToolTipText = loWindow.ToolTipText
+                AddHandler loTab.Click, Sub(s, e)
+                                            Dim loDock As RadDock = loWindow.DockManager
+                                            If loDock IsNot Nothing Then loDock.ActiveWindow = loWindow Else ActiveWindow = loWindow
+                                        End Sub
+                _oTabs.Items.Add(loTab)
+            Next
+        End Sub
 
         Public ReadOnly Property DockWindows As List(Of DockWindow)
             Get
@@ -189,6 +223,9 @@ Namespace Global.Telerik.WinControls.UI.Docking
             MyBase.OnControlAdded(e)
             If TypeOf e.Control Is DockWindow Then
                 e.Control.Dock = DockStyle.Fill
+                ' The tab row is docked before the filling windows.
+                _oTabs.SendToBack()
+                AddHandler e.Control.TextChanged, AddressOf Window_TextChanged
                 If _nSelectedIndex < 0 Then _nSelectedIndex = 0
                 ShowSelected()
             End If
@@ -197,9 +234,14 @@ Namespace Global.Telerik.WinControls.UI.Docking
         Protected Overrides Sub OnControlRemoved(e As ControlEventArgs)
             MyBase.OnControlRemoved(e)
             If TypeOf e.Control Is DockWindow Then
+                RemoveHandler e.Control.TextChanged, AddressOf Window_TextChanged
                 _nSelectedIndex = Math.Min(_nSelectedIndex, DockWindows.Count - 1)
                 ShowSelected()
             End If
+        End Sub
+
+        Private Sub Window_TextChanged(sender As Object, e As EventArgs)
+            RebuildTabs()
         End Sub
 
         Private Sub ShowSelected()
@@ -207,6 +249,7 @@ Namespace Global.Telerik.WinControls.UI.Docking
             For lnI As Integer = 0 To laWindows.Count - 1
                 laWindows(lnI).Visible = (lnI = _nSelectedIndex)
             Next
+            RebuildTabs()
         End Sub
     End Class
 
@@ -268,18 +311,6 @@ Namespace Global.Telerik.WinControls.UI.Docking
             End Get
         End Property
 
-        Public ReadOnly Property DocumentWindows As DockWindow()
-            Get
-                Return All().Where(Function(x) x.DockState = DockState.TabbedDocument).ToArray()
-            End Get
-        End Property
-
-        Public ReadOnly Property ToolWindows As DockWindow()
-            Get
-                Return All().Where(Function(x) x.DockState <> DockState.TabbedDocument).ToArray()
-            End Get
-        End Property
-
         Public Function GetEnumerator() As IEnumerator(Of DockWindow) Implements IEnumerable(Of DockWindow).GetEnumerator
             Return All().GetEnumerator()
         End Function
@@ -309,7 +340,6 @@ Namespace Global.Telerik.WinControls.UI.Docking
 
         Public Property DocumentTabsVisible As Boolean = True
         Public Property ToolTabsAlignment As TabStripAlignment = TabStripAlignment.Default
-        Public Property DocumentTabsAlignment As TabStripAlignment = TabStripAlignment.Top
 
         Public ReadOnly Property DockWindows As DockWindowCollection
             Get
@@ -388,12 +418,6 @@ Namespace Global.Telerik.WinControls.UI.Docking
 
             RaiseEvent DockWindowClosed(Me, New DockWindowEventArgs(poWindow))
             If poWindow.CloseAction = DockWindowCloseAction.CloseAndDispose Then poWindow.Dispose()
-        End Sub
-
-        Public Sub CloseAllWindows()
-            For Each loWindow As DockWindow In DockWindows.ToList()
-                CloseWindow(loWindow)
-            Next
         End Sub
     End Class
 

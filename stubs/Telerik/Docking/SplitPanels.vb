@@ -19,9 +19,6 @@ Namespace Global.Telerik.WinControls.UI
         Public Property AbsoluteSize As Size = New Size(200, 200)
         Public Property SplitterCorrection As Size
         Public Property SizeMode As SplitPanelSizeMode = SplitPanelSizeMode.Auto
-        Public Property RelativeRatio As SizeF
-        Public Property MinimumSize As Size
-        Public Property MaximumSize As Size
     End Class
 
     ''' <summary>A panel of a split container.</summary>
@@ -29,7 +26,6 @@ Namespace Global.Telerik.WinControls.UI
         Inherits RadControl
 
         Public ReadOnly Property SizeInfo As New SplitPanelSizeInfo()
-        Public Property Collapsed As Boolean
         Public Property IsCleanUpTarget As Boolean
     End Class
 
@@ -93,8 +89,6 @@ Namespace Global.Telerik.WinControls.UI.Docking
 
     Public Enum SplitPanelSizeMode
         Auto
-        Absolute
-        Relative
         Fill
     End Enum
 

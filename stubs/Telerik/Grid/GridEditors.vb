@@ -187,7 +187,6 @@ Namespace Telerik.WinControls.UI
         Private _oValue As Object
 
         Public Event ValueChanged As EventHandler Implements IInputEditor.ValueChanged
-        Public Event ValueChanging As CancelEventHandler
 
         Public ReadOnly Property EditorElement As Telerik.WinControls.RadElement
             Get
@@ -357,11 +356,6 @@ Namespace Telerik.WinControls.UI
             GridViewElement = poGrid.GridViewElement
         End Sub
         Public ReadOnly Property GridViewElement As RadGridViewElement
-        Public ReadOnly Property ActiveEditor As IInputEditor
-            Get
-                Return GridViewElement.GridControl.ActiveEditor
-            End Get
-        End Property
     End Class
 
 End Namespace

@@ -20,17 +20,6 @@ Namespace Telerik.WinControls.UI
             End Get
         End Property
 
-        Public ReadOnly Property CurrentRow As GridViewRowInfo
-            Get
-                Return GridControl.CurrentRow
-            End Get
-        End Property
-
-        Public ReadOnly Property TableElement As GridTableElement
-            Get
-                Return GridControl.TableElement
-            End Get
-        End Property
 
         ''' <summary>The grid's service of that type (the drag and drop service).</summary>
         Public Function GetService(Of T As Class)() As T
@@ -90,8 +79,8 @@ Namespace Telerik.WinControls.UI
 
         ''' <summary>Scrolls so that the row is shown.</summary>
         Public Sub ScrollToRow(ByVal poRow As GridViewRowInfo)
-            If poRow Is Nothing Then Return
-            Dim lnIndex As Integer = poRow.Index
+            If poRow Is Nothing OrElse Not GridControl.IsHandleCreated OrElse GridControl.ClientSize.Height <= 0 Then Return
+            Dim lnIndex As Integer = GridControl.DisplayLineOf(poRow)
             If lnIndex < 0 Then Return
             Dim lnVisible As Integer = GridControl.VisibleRowCapacity
             If lnIndex < VScrollBar.Value Then
@@ -111,12 +100,6 @@ Namespace Telerik.WinControls.UI
 
         Public Property RowInfo As GridViewRowInfo
 
-        Public ReadOnly Property Data As GridViewRowInfo
-            Get
-                Return RowInfo
-            End Get
-        End Property
-
         Public ReadOnly Property GridControl As RadGridView
             Get
                 If RowInfo Is Nothing Then Return Nothing
@@ -124,12 +107,6 @@ Namespace Telerik.WinControls.UI
             End Get
         End Property
 
-        Public ReadOnly Property ViewTemplate As GridViewTemplate
-            Get
-                If RowInfo Is Nothing Then Return Nothing
-                Return RowInfo.ViewTemplate
-            End Get
-        End Property
     End Class
 
     Public Class GridDataRowElement
@@ -206,8 +183,6 @@ Namespace Telerik.WinControls.UI
             End Set
         End Property
 
-        Public Property IsCurrent As Boolean
-
         ''' <summary>Shows the value: sets the content of the element.</summary>
         Public Sub SetContent()
             SetContentCore(Value)
@@ -282,20 +257,9 @@ Namespace Telerik.WinControls.UI
             Return poRow.Index = _oGrid.Rows.Count - 1
         End Function
 
-        Public Function IsFirstRow(ByVal poRow As GridViewRowInfo) As Boolean
-            If poRow Is Nothing Then Return False
-            Dim loRows As List(Of GridViewRowInfo) = _oGrid.NavigableRows()
-            Return loRows.Count > 0 AndAlso loRows(0) Is poRow
-        End Function
-
         Public Function IsLastColumn(ByVal poColumn As GridViewColumn) As Boolean
             Dim loColumns As List(Of GridViewColumn) = _oGrid.VisibleColumns()
             Return poColumn IsNot Nothing AndAlso loColumns.Count > 0 AndAlso loColumns(loColumns.Count - 1) Is poColumn
-        End Function
-
-        Public Function IsFirstColumn(ByVal poColumn As GridViewColumn) As Boolean
-            Dim loColumns As List(Of GridViewColumn) = _oGrid.VisibleColumns()
-            Return poColumn IsNot Nothing AndAlso loColumns.Count > 0 AndAlso loColumns(0) Is poColumn
         End Function
 
         Public Function [Select](ByVal poRow As GridViewRowInfo, ByVal poColumn As GridViewColumn) As Boolean
@@ -310,12 +274,6 @@ Namespace Telerik.WinControls.UI
             Return [Select](_oGrid.Rows(_oGrid.Rows.Count - 1), Nothing)
         End Function
 
-        Public Function SelectFirstRow() As Boolean
-            Dim loRows As List(Of GridViewRowInfo) = _oGrid.NavigableRows()
-            If loRows.Count = 0 Then Return False
-            Return [Select](loRows(0), Nothing)
-        End Function
-
         Public Function SelectFirstColumn() As Boolean
             Dim loColumns As List(Of GridViewColumn) = _oGrid.VisibleColumns()
             If loColumns.Count = 0 Then Return False
@@ -323,19 +281,19 @@ Namespace Telerik.WinControls.UI
             Return True
         End Function
 
-        Public Function SelectNextRow(ByVal pnStep As Integer) As Boolean
+        Friend Function SelectNextRow(ByVal pnStep As Integer) As Boolean
             Return MoveRow(pnStep)
         End Function
 
-        Public Function SelectPreviousRow(ByVal pnStep As Integer) As Boolean
+        Friend Function SelectPreviousRow(ByVal pnStep As Integer) As Boolean
             Return MoveRow(-pnStep)
         End Function
 
-        Public Function SelectNextColumn() As Boolean
+        Friend Function SelectNextColumn() As Boolean
             Return MoveColumn(1)
         End Function
 
-        Public Function SelectPreviousColumn() As Boolean
+        Friend Function SelectPreviousColumn() As Boolean
             Return MoveColumn(-1)
         End Function
 

@@ -30,8 +30,6 @@ Namespace Telerik.WinControls.UI
 
         Public Property Tag As Object
         Public Property ErrorText As String = ""
-        Public Property Height As Integer = 20
-        Public Property IsVisible As Boolean = True
 
         Public ReadOnly Property Cells As GridViewCellInfoCollection
             Get
@@ -114,19 +112,25 @@ Namespace Telerik.WinControls.UI
         Friend Overridable Sub SetValue(ByVal poColumn As GridViewColumn, ByVal poValue As Object)
             Dim loProp As PropertyDescriptor = GetBoundProperty(poColumn)
             If loProp IsNot Nothing Then
-                If poValue IsNot Nothing AndAlso poValue IsNot DBNull.Value Then
-                    Dim loType As Type = If(Nullable.GetUnderlyingType(loProp.PropertyType), loProp.PropertyType)
-                    If Not loType.IsInstanceOfType(poValue) AndAlso TypeOf poValue Is IConvertible Then
-                        poValue = Convert.ChangeType(poValue, loType, Globalization.CultureInfo.CurrentCulture)
-                    End If
-                ElseIf poValue Is Nothing AndAlso loProp.PropertyType.IsValueType AndAlso Nullable.GetUnderlyingType(loProp.PropertyType) Is Nothing Then
+                If poValue Is Nothing AndAlso loProp.PropertyType.IsValueType AndAlso Nullable.GetUnderlyingType(loProp.PropertyType) Is Nothing Then
                     poValue = Activator.CreateInstance(loProp.PropertyType)
                 End If
-                loProp.SetValue(_oDataBoundItem, poValue)
+                loProp.SetValue(_oDataBoundItem, ConvertTo(loProp.PropertyType, poValue))
             Else
-                _oValues(poColumn) = poValue
+                Dim loGrid As RadGridView = Grid
+                Dim loType As Type = If(loGrid Is Nothing, Nothing, loGrid.FieldType(poColumn))
+                _oValues(poColumn) = If(loType Is Nothing, poValue, ConvertTo(loType, poValue))
             End If
         End Sub
+
+        ''' <summary>The value as the type of a field (text typed for a number becomes the number).</summary>
+        Friend Shared Function ConvertTo(ByVal poType As Type, ByVal poValue As Object) As Object
+            If poValue Is Nothing OrElse poValue Is DBNull.Value Then Return poValue
+            Dim loType As Type = If(Nullable.GetUnderlyingType(poType), poType)
+            If loType.IsInstanceOfType(poValue) OrElse Not TypeOf poValue Is IConvertible Then Return poValue
+            If TypeOf poValue Is String AndAlso String.IsNullOrWhiteSpace(CStr(poValue)) AndAlso loType IsNot GetType(String) Then Return Nothing
+            Return Convert.ChangeType(poValue, loType, Globalization.CultureInfo.CurrentCulture)
+        End Function
 
         Friend Sub ClearValues()
             _oValues.Clear()
@@ -149,7 +153,6 @@ Namespace Telerik.WinControls.UI
         Public Sub New(ByVal poTemplate As GridViewTemplate)
             MyBase.New(poTemplate)
         End Sub
-        Public Property IsExpanded As Boolean = True
     End Class
 
     Public Class GridViewSummaryRowInfo
@@ -219,7 +222,6 @@ Namespace Telerik.WinControls.UI
         Public ReadOnly Property ColumnInfo As GridViewColumn
         Public Property Tag As Object
         Public Property [ReadOnly] As Boolean
-        Public Property ErrorText As String = ""
 
         ''' <summary>The cell value; setting it writes the bound item and raises CellValueChanged.</summary>
         Public Property Value As Object

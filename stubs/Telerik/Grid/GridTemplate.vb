@@ -85,7 +85,6 @@ Namespace Telerik.WinControls.UI
         Public Property ShowGroupedColumns As Boolean
         Public Property AllowRowReorder As Boolean
         Public Property NewRowText As String
-        Public Property Caption As String
 
         Friend ReadOnly Property IsInitializing As Boolean
             Get
@@ -197,12 +196,6 @@ Namespace Telerik.WinControls.UI
 
         Public ReadOnly Property ViewTemplate As GridViewTemplate
         Public ReadOnly Property TableAddNewRow As GridViewNewRowInfo
-
-        Public ReadOnly Property Rows As GridViewRowCollection
-            Get
-                Return ViewTemplate.Rows
-            End Get
-        End Property
     End Class
 
 End Namespace

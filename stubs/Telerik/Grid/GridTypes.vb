@@ -61,12 +61,6 @@ Namespace Telerik.WinControls.UI
                 Return Column.Index
             End Get
         End Property
-        Public ReadOnly Property RowIndex As Integer
-            Get
-                If Row Is Nothing Then Return -1
-                Return Row.Index
-            End Get
-        End Property
         Public ReadOnly Property Value As Object
             Get
                 If Row Is Nothing OrElse Column Is Nothing Then Return Nothing

@@ -78,7 +78,7 @@ Namespace Telerik.WinControls.UI
             _oDragDrop = New RadGridViewDragDropService(_oElement)
             Relations = New GridViewRelationCollection()
             GridBehavior = New BaseGridBehavior()
-            SetStyle(ControlStyles.Selectable Or ControlStyles.UserPaint Or ControlStyles.AllPaintingInWmPaint Or ControlStyles.OptimizedDoubleBuffer Or ControlStyles.ResizeRedraw, True)
+            SetStyle(ControlStyles.Selectable Or ControlStyles.UserPaint Or ControlStyles.AllPaintingInWmPaint Or ControlStyles.ResizeRedraw, True)
             BackColor = SystemColors.Window
             TabStop = True
             Size = New Size(240, 150)
@@ -438,6 +438,7 @@ Namespace Telerik.WinControls.UI
             If IsInEditMode Then CloseEditor()
             Dim loOld As GridViewRowInfo = _oCurrentRow
             _oCurrentRow = poTarget
+            If _oView.TableAddNewRow IsNot poTarget Then _oView.TableAddNewRow.IsSelected = False
             Dim llKeep As Boolean = MultiSelect AndAlso (Control.ModifierKeys And Keys.Control) = Keys.Control
             If Not llKeep Then
                 For Each loRow As GridViewRowInfo In Rows.Items
@@ -771,6 +772,16 @@ Namespace Telerik.WinControls.UI
             Return New GridViewDataRowInfo(_oMaster)
         End Function
 
+        ''' <summary>The type of the list items' property that the column shows (Nothing when none).</summary>
+        Friend Function FieldType(ByVal poColumn As GridViewColumn) As Type
+            If _oList Is Nothing OrElse poColumn.OwnerTemplate IsNot _oMaster OrElse String.IsNullOrEmpty(poColumn.FieldName) Then Return Nothing
+            Dim loProps As PropertyDescriptorCollection = ListBindingHelper.GetListItemProperties(_oList)
+            If loProps Is Nothing Then Return Nothing
+            Dim loProp As PropertyDescriptor = loProps.Find(poColumn.FieldName, True)
+            If loProp Is Nothing Then Return Nothing
+            Return loProp.PropertyType
+        End Function
+
         Private Function FindRow(ByVal poItem As Object) As GridViewRowInfo
             If poItem Is Nothing Then Return Nothing
             For Each loRow As GridViewRowInfo In Rows.Items
@@ -905,6 +916,7 @@ Namespace Telerik.WinControls.UI
                     Rows.Items.Add(loRow)
                 Next
             End If
+            If _oTable.VScrollBar.Value > Rows.Items.Count Then _oTable.VScrollBar.Value = 0
             For Each loRow As GridViewRowInfo In _oRowElements.Keys.ToList()
                 If Not TypeOf loRow Is GridViewNewRowInfo AndAlso Not Rows.Items.Contains(loRow) Then
                     _oRowElements.Remove(loRow)
@@ -1081,12 +1093,19 @@ Namespace Telerik.WinControls.UI
             Return Nothing
         End Function
 
-        Private Function RowTop(ByVal poRow As GridViewRowInfo) As Integer
+        ''' <summary>The painted line of the row (-1 when not shown).</summary>
+        Friend Function DisplayLineOf(ByVal poRow As GridViewRowInfo) As Integer
             Dim loLines As List(Of DisplayLine) = DisplayLines()
             For i As Integer = 0 To loLines.Count - 1
-                If loLines(i).Row Is poRow Then Return HEADER_HEIGHT + (i - _oTable.VScrollBar.Value) * _oTable.RowHeight
+                If loLines(i).Row Is poRow Then Return i
             Next
             Return -1
+        End Function
+
+        Private Function RowTop(ByVal poRow As GridViewRowInfo) As Integer
+            Dim lnLine As Integer = DisplayLineOf(poRow)
+            If lnLine < 0 Then Return -1
+            Return HEADER_HEIGHT + (lnLine - _oTable.VScrollBar.Value) * _oTable.RowHeight
         End Function
 
         Public Sub BeginUpdate()
@@ -1153,6 +1172,11 @@ Namespace Telerik.WinControls.UI
             ElseIf EnableAlternatingRowColor AndAlso pnLine Mod 2 = 1 Then
                 Using loBrush As New SolidBrush(Color.FromArgb(245, 245, 245))
                     poG.FillRectangle(loBrush, loRowRect)
+                End Using
+            End If
+            If Not String.IsNullOrEmpty(poRow.ErrorText) Then
+                Using loError As New Pen(Color.Red, 2)
+                    poG.DrawRectangle(loError, Rectangle.Inflate(loRowRect, -1, -1))
                 End Using
             End If
             Dim loNewRow As GridViewNewRowInfo = TryCast(poRow, GridViewNewRowInfo)
@@ -1369,6 +1393,12 @@ Namespace Telerik.WinControls.UI
             Next
             Return Nothing
         End Function
+
+        Protected Overrides Sub OnMouseWheel(ByVal e As MouseEventArgs)
+            MyBase.OnMouseWheel(e)
+            Dim lnMax As Integer = Math.Max(0, DisplayLines().Count - VisibleRowCapacity)
+            _oTable.VScrollBar.Value = Math.Min(lnMax, Math.Max(0, _oTable.VScrollBar.Value - Math.Sign(e.Delta) * 3))
+        End Sub
 
         Protected Overrides Sub OnGotFocus(ByVal e As EventArgs)
             MyBase.OnGotFocus(e)

@@ -196,7 +196,11 @@ Namespace Telerik.WinControls.UI
         Public Sub ShowDropDown()
             If _oPopup Is Nothing Then
                 _oPopup = New ToolStripDropDown() With {.Padding = Padding.Empty}
-                _oPopup.Items.Add(New ToolStripControlHost(_oGrid) With {.Margin = Padding.Empty, .AutoSize = False, .Size = _oGrid.Size})
+                Dim loHost As New ToolStripControlHost(_oGrid) With {.Margin = Padding.Empty, .AutoSize = False, .Size = _oGrid.Size}
+                _oPopup.Items.Add(loHost)
+                ' Mono's finalizers of these fail at process exit; they hold nothing unmanaged of ours.
+                GC.SuppressFinalize(loHost)
+                GC.SuppressFinalize(_oPopup)
             End If
             _oPopup.Show(Me, New Point(0, Height))
         End Sub
