@@ -20,8 +20,16 @@ Namespace Global.TallaTec.StubServices
             Dim lcAppDir As String = AppDomain.CurrentDomain.BaseDirectory
             Dim lcOutFolder As String = If(args.Length > 1, args(1), Path.Combine(lcAppDir, "out"))
             Dim lcUsersFile As String = If(args.Length > 2, args(2), Path.Combine(lcAppDir, "users.xml"))
-            Directory.CreateDirectory(lcOutFolder)
+            Start(lnPort, lcOutFolder, lcUsersFile)
+            ' Runs until the process is stopped.
+            Threading.Thread.Sleep(Threading.Timeout.Infinite)
+            Return 0
+        End Function
 
+
+        ''' <summary>Opens every service at http://127.0.0.1:port/Helper/ (also used in-process by the tests).</summary>
+        Public Function Start(ByVal lnPort As Integer, ByVal lcOutFolder As String, ByVal lcUsersFile As String) As List(Of ServiceHost)
+            Directory.CreateDirectory(lcOutFolder)
             Dim lcBase As String = "http://127.0.0.1:" & lnPort.ToString & "/Helper/"
             Dim laHosts As New List(Of ServiceHost)
             laHosts.Add(Open(New LockingService(), GetType(R_Common.IR_LockingService), lcBase & "R_LockingService.svc"))
@@ -32,9 +40,7 @@ Namespace Global.TallaTec.StubServices
             laHosts.Add(Open(New EmailEngineService(lcOutFolder), GetType(R_Common.IR_EmailEngineService), lcBase & "R_EmailEngineService.svc"))
 
             Console.WriteLine("Stand-in services listening at " & lcBase & " (out folder " & lcOutFolder & ")")
-            ' Runs until the process is stopped.
-            Threading.Thread.Sleep(Threading.Timeout.Infinite)
-            Return 0
+            Return laHosts
         End Function
 
         ' One host per service, on a single shared instance (the services keep their state in it).
