@@ -132,7 +132,7 @@ Partial Public Class R_MoveResizeRoomButton
 		Return _oRoomButtonsCollection.Values.ToList()
 	End Function
 
-	Private Sub RoomButtonMouseClick(loControl As Control, e As MouseEventArgs)
+	Private Sub RoomButtonMouseClick(loControl As Object, e As MouseEventArgs)
 		Select Case e.Button
 			Case MouseButtons.Left
 				RaiseEvent R_RoomButtonMouseClick(CType(loControl, R_RoomButton))
@@ -170,7 +170,7 @@ Partial Public Class R_MoveResizeRoomButton
 		R_ShowingCustomMenu = False
 	End Sub
 
-	Private Sub MoveControl(loControl As Control, e As MouseEventArgs)
+	Private Sub MoveControl(loControl As Object, e As MouseEventArgs)
 		If R_EditType = MoveOrResize.None Then Return
 		' Edge flags and cursor refresh only between drags, so the edge picked at grab time holds
 		' for the whole drag.
@@ -237,7 +237,7 @@ Partial Public Class R_MoveResizeRoomButton
 	''' A left press in an edit mode starts a resize when it is on an edge (not in Move mode),
 	''' otherwise a move (not in Resize mode). The mouse is captured until StopDragOrResizing.
 	''' </summary>
-	Private Sub StartMovingOrResizing(loControl As Control, e As MouseEventArgs)
+	Private Sub StartMovingOrResizing(loControl As Object, e As MouseEventArgs)
 		If R_EditType = MoveOrResize.None OrElse e.Button <> MouseButtons.Left Then Return
 		UpdateMouseEdgeProperties(loControl, New Point(e.X, e.Y))
 		_oCursorStartPoint = New Point(e.X, e.Y)
@@ -247,7 +247,7 @@ Partial Public Class R_MoveResizeRoomButton
 		loControl.Capture = True
 	End Sub
 
-	Private Sub StopDragOrResizing(poControl As Control, e As MouseEventArgs)
+	Private Sub StopDragOrResizing(poControl As Object, e As MouseEventArgs)
 		If R_EditType = MoveOrResize.None Then Return
 		_IsResizing = False
 		_IsMoving = False
@@ -314,7 +314,7 @@ Partial Public Class R_MoveResizeRoomButton
 		_IsMouseIsInTopEdge = False
 		_IsMouseIsInBottomEdge = False
 		' Handlers are detached before Clear so buttons still held elsewhere no longer drive this
-		' helper.
+		' helper. The handlers take the sender As Object, so no relaxed delegate stands in the way.
 		For Each loControl As R_RoomButton In _oRoomButtonsCollection.Values
 			RemoveHandler loControl.MouseClick, AddressOf RoomButtonMouseClick
 			RemoveHandler loControl.MouseDown, AddressOf StartMovingOrResizing

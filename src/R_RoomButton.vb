@@ -181,8 +181,9 @@ Public Class R_RoomButton
 
     Public Sub SetSizeAndLocation(ByVal poRoomProperties As R_RoomProperties)
 
-        ' The size is restored before the direction. It is therefore checked against the minimum
-        ' of the direction in effect before this call.
+        ' The direction is restored first, so the size is checked against its own minimum (a
+        ' top-to-down tile may be narrower than a left-to-right one).
+        R_RoomStatusDirection = CInt(poRoomProperties.RoomDirection)
         Me.Left = Integer.Parse(poRoomProperties.Left, _EnCultureInfo)
         Me.Top = Integer.Parse(poRoomProperties.Top, _EnCultureInfo)
         Me.Width = Integer.Parse(poRoomProperties.Width, _EnCultureInfo)
@@ -191,9 +192,6 @@ Public Class R_RoomButton
         ' This parse uses the current culture, and the result goes back into a String property. A
         ' saved "0101" comes back as "101", and empty or non-numeric text throws FormatException.
         R_RoomNumber = Integer.Parse(poRoomProperties.RoomNumber)
-        ' Only 0 (LeftToRight) and 1 (TopToDown) match a case in the setter. Any other number is
-        ' stored, but the layout and minimum size stay as they were.
-        R_RoomStatusDirection = CInt(poRoomProperties.RoomDirection)
 
     End Sub
 

@@ -242,8 +242,9 @@ Public Class R_CalendarStatus
             _Notes.Clear()
         End If
         If (Not Me.DesignMode) Then
-            ' Handlers fill the passed lists in place. _Flags is passed as it stands and is not
-            ' created or cleared here.
+            ' Handlers fill the passed lists in place. Flags hold only a day number, so the last
+            ' month's flags are cleared too.
+            _Flags.Clear()
             RaiseEvent R_LoadData(pcPeriod, _Holidays, _Availables, _Notes, _Flags)
         End If
 
