@@ -708,8 +708,8 @@ Public Class R_Conductor
             ' when the new row is bound.
             _R_NotifyALL("add")
 
-            _oBindingSource.AddNew()
-            Dim ploSender As Object = R_GetCurrentData()
+            ' The new row is taken from AddNew itself: Mono's BindingSource does not move Current to it.
+            Dim ploSender As Object = _oBindingSource.AddNew()
             RaiseEvent R_AfterAdd(ploSender)
             ' R_AfterAdd receives the new row by reference, and whatever it leaves there becomes
             ' the bound entity.
@@ -794,12 +794,12 @@ Public Class R_Conductor
 
                         loFormB.R_LockUnlockSub(loLockStatus, loObjClone, llRetVal)
 
-                        ' A refused lock only clears the already-locked flag. Edit mode stays
-                        ' active.
+                        ' A refused lock stops the edit (EFC020), as in the grid.
                         If llRetVal Then
                             loFormB.R_SetAlreadyLocked(True)
                         Else
                             loFormB.R_SetAlreadyLocked(False)
+                            Throw New Exception(R_ExternalException.R_GetClassError("EFC020", "", "", "").ErrDescp)
                         End If
 
                     End If
@@ -967,10 +967,12 @@ Public Class R_Conductor
 
                         loFormB.R_LockUnlockSub(R_eLockUnlock.Lock, loObjClone, llRetVal)
 
+                        ' A refused lock stops the delete (EFC021), as in the grid.
                         If llRetVal Then
                             loFormB.R_SetAlreadyLocked(True)
                         Else
                             loFormB.R_SetAlreadyLocked(False)
+                            Throw New Exception(R_ExternalException.R_GetClassError("EFC021", "", "", "").ErrDescp)
                         End If
 
                     Catch ex As Exception

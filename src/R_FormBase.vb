@@ -629,7 +629,7 @@ Partial Public Class R_FormBase
             ' folder, so the built-in icon is used.
             lcIcon = System.Configuration.ConfigurationManager.AppSettings("ImgIcon")
 
-            lcPath = Application.StartupPath + "\Image\" + lcIcon
+            lcPath = IO.Path.Combine(Application.StartupPath, "Image") & IO.Path.DirectorySeparatorChar & lcIcon
             If System.IO.File.Exists(lcPath) Then
                 ' An unreadable icon file throws here and is shown as an error, after
                 ' R_Init_From_Master has already run.

@@ -310,6 +310,10 @@ Namespace Global.Telerik.WinControls
 
         Public Event Initialized As EventHandler
 
+        Public Sub New()
+            AddHandler DataBindings.CollectionChanged, AddressOf Bindings_CollectionChanged
+        End Sub
+
         Public ReadOnly Property ElementTree As ComponentThemableElementTree
             Get
                 If _oElementTree Is Nothing Then _oElementTree = New ComponentThemableElementTree(Me)
@@ -334,6 +338,27 @@ Namespace Global.Telerik.WinControls
                 _cThemeClassName = value
             End Set
         End Property
+
+#Region "Bound lists"
+        ' WinForms on .NET empties a bound text when its list becomes empty (a cleared record);
+        ' Mono keeps showing the last value, so the stand-in controls empty it themselves.
+        Private Sub Bindings_CollectionChanged(sender As Object, e As CollectionChangeEventArgs)
+            Dim loBinding As Binding = TryCast(e.Element, Binding)
+            If e.Action = CollectionChangeAction.Add AndAlso loBinding IsNot Nothing AndAlso TypeOf loBinding.DataSource Is IBindingList Then
+                AddHandler DirectCast(loBinding.DataSource, IBindingList).ListChanged, AddressOf BoundList_ListChanged
+            End If
+        End Sub
+
+        Private Sub BoundList_ListChanged(sender As Object, e As ListChangedEventArgs)
+            If IsDisposed OrElse DirectCast(sender, IBindingList).Count > 0 Then Return
+            For Each loBinding As Binding In DataBindings
+                If loBinding.DataSource Is sender Then
+                    Dim loProperty As PropertyDescriptor = TypeDescriptor.GetProperties(Me).Find(loBinding.PropertyName, False)
+                    If loProperty IsNot Nothing AndAlso loProperty.PropertyType Is GetType(String) Then loProperty.SetValue(Me, Nothing)
+                End If
+            Next
+        End Sub
+#End Region
 
         Public ReadOnly Property IsDesignMode As Boolean
             Get

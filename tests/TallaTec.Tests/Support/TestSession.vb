@@ -47,6 +47,8 @@ Public Module TestSession
                 loConfig.AppSettings.Settings("R_DefaultServiceUrl").Value = "http://127.0.0.1:" & lnPort & "/"
                 loConfig.Save()
                 ConfigurationManager.RefreshSection("appSettings")
+                ' R_GlobalVar keeps the first url it read; an earlier test may have read the configured one.
+                GetType(TallaTec.R_GlobalVar).GetField("_DefaultServiceUrl", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, Nothing)
             End If
             Dim lcBin As String = AppDomain.CurrentDomain.BaseDirectory
             TallaTec.StubServices.Program.Start(lnPort, OutFolder, IO.Path.Combine(lcBin, "users.xml"))
