@@ -283,12 +283,13 @@ Public Class R_DateTimeFormat
     End Function
 
     ''' <summary>
-    ''' Expects at least one colon. The hour is the text before the first colon.
+    ''' Expects at least one colon (or dot). The hour is the text before the first one.
     ''' </summary>
     Friend Shared Sub R_GetFormatTimeEnum(ByVal pcStringFormat As String)
         Dim oTmp() As String
         Dim lcValue As String
-        oTmp = pcStringFormat.Split(":")
+        ' id-ID separates hour and minute with "." (HH.mm).
+        oTmp = pcStringFormat.Split(":"c, "."c)
 
         ' Lowercasing makes "H" and "h" give the same hour format. Whether the clock is 12- or
         ' 24-hour is carried only by the time base set below.

@@ -19,8 +19,9 @@ Module R_RadControlExt
 
             ' poControlLanguage is typed Object, so R_ResourceId is late bound. An argument
             ' without that member, or Nothing, ends in the message box.
-            If Not String.IsNullOrEmpty(poControlLanguage.R_ResourceId) Then
-                Dim lcResourceId As String = poControlLanguage.R_ResourceId
+            ' The data buttons (R_IResourceLanguageMenu) keep their id in R_ResourceIdMenu.
+            Dim lcResourceId As String = If(TypeOf poControlLanguage Is R_IResourceLanguageMenu, CType(poControlLanguage, R_IResourceLanguageMenu).R_ResourceIdMenu, poControlLanguage.R_ResourceId)
+            If Not String.IsNullOrEmpty(lcResourceId) Then
 
                 If Not String.IsNullOrEmpty(lcResourceId) Then
                     ' The resource assembly is named after the parent form's namespace plus

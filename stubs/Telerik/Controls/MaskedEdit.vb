@@ -185,9 +185,32 @@ Namespace Global.Telerik.WinControls.UI
         End Function
     End Class
 
+    ''' <summary>
+    ''' The text item of a masked box. The mask decides what may be typed, so MaxLength is only
+    ''' kept (src counts the integer digits of an amount against it) and does not cut typed text.
+    ''' </summary>
+    Public Class MaskedTextBoxItem
+        Inherits RadTextBoxItem
+
+        Private _nMaxLength As Integer = 32767
+
+        Public Overrides Property MaxLength As Integer
+            Get
+                Return _nMaxLength
+            End Get
+            Set(value As Integer)
+                _nMaxLength = If(value <= 0, 32767, value)
+            End Set
+        End Property
+    End Class
+
     ''' <summary>Gives the masked box element its public Provider (VB cannot declare it beside the field "provider").</summary>
     Public MustInherit Class MaskedEditBoxElementBase
         Inherits RadTextBoxElement
+
+        Protected Sub New(ByVal poItem As RadTextBoxItem)
+            MyBase.New(poItem)
+        End Sub
 
         Public ReadOnly Property Provider As IMaskProvider
             Get
@@ -211,7 +234,7 @@ Namespace Global.Telerik.WinControls.UI
         Public Event ValueChanged As EventHandler
 
         Public Sub New()
-            MyBase.New()
+            MyBase.New(New MaskedTextBoxItem())
             provider = New TextBoxProvider(_cMask, Culture, Me)
             AddHandler TextBoxItem.KeyPress, AddressOf Item_KeyPress
             AddHandler TextBoxItem.LostFocus, AddressOf Item_LostFocus

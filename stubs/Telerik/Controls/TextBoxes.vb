@@ -83,7 +83,7 @@ Namespace Global.Telerik.WinControls.UI
             OnTextChanged(EventArgs.Empty)
         End Sub
 
-        Public Property MaxLength As Integer
+        Public Overridable Property MaxLength As Integer
             Get
                 Return _oBox.MaxLength
             End Get

@@ -12,9 +12,12 @@ Public Module TestSession
     Private _cServiceUrl As String
     Private _lGlobals As Boolean
 
-    ''' <summary>Company, user and cultures of the test session (en-US), set once.</summary>
+    ''' <summary>Company, user and cultures of the test session (en-US), set once; the thread's cultures on every call.</summary>
     Public Sub InitGlobals()
         SyncLock _oLock
+            ' xunit runs tests on several threads: each gets the session's cultures.
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+            Threading.Thread.CurrentThread.CurrentUICulture = Threading.Thread.CurrentThread.CurrentCulture
             If _lGlobals Then Return
             Dim loInit As TallaTec.R_IGlobalVarInitiator = New TallaTec.R_GlobalVar()
             loInit.Set_CompId("C001")
