@@ -1227,6 +1227,9 @@ Browsable(True)>
                 _SetIsActivePredefined(True)
             Catch ex As Exception
                 loError.Add(ex)
+                ' A refused record (EFC017/EFC023) stops the edit like a refused lock does.
+                e.Cancel = True
+                _CleanUp()
                 Dim loForm As R_FormBase = Me._oForm
                 ' Unlocking happens only if a lock was recorded. Header new rows and FindWithLock
                 ' forms are left alone, because they hold no lock taken by this edit.

@@ -36,6 +36,7 @@ Namespace Telerik.WinControls.UI
         Private _oEditor As IInputEditor
         Private _oEditRow As GridViewRowInfo
         Private _oEditColumn As GridViewColumn
+        Private _oEditStart As Object
 
         Private _oMouseDownPoint As Point
         Private _oMouseDownRow As GridViewRowInfo
@@ -521,6 +522,7 @@ Namespace Telerik.WinControls.UI
                 Return False
             End If
             loEditor.Value = loRow.GetValue(loColumn)
+            _oEditStart = loEditor.Value
 
             _oEditor = loEditor
             _oEditRow = loRow
@@ -549,7 +551,8 @@ Namespace Telerik.WinControls.UI
             RaiseEvent CellValidating(Me, loArgs)
             If loArgs.Cancel Then Return False
             If _oEditor IsNot loEditor Then Return True
-            If Not SameValue(loOld, loNew) Then
+            ' An untouched editor leaves a value set in code meanwhile (e.g. a lookup's return).
+            If Not SameValue(loOld, loNew) AndAlso Not SameValue(loColumn.ParseValue(_oEditStart), loNew) Then
                 Try
                     SetCellValue(loRow, loColumn, loNew)
                 Catch ex As Exception
