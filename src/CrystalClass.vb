@@ -429,7 +429,7 @@ Public Class CrystalClass
 
                 ' For example, TemporaryPath "C:\Temp" with R_UserAndFileName "U01_Sales" gives
                 ' "C:\Temp\U01_Sales.pdf".
-                lcFileName = lcPath & "\" & _cPdfFileName & ".pdf"
+                lcFileName = IO.Path.Combine(lcPath, _cPdfFileName & ".pdf")
                 .ExportToDisk(ExportFormatType.PortableDocFormat, lcFileName)
                 lcResult = lcFileName
             End With

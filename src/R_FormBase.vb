@@ -274,7 +274,9 @@ Partial Public Class R_FormBase
                         Dim loOwnerForm As R_FormBase
                         loOwnerForm = Me.Owner
 
-                        If _Button IsNot Nothing Then
+                        ' A form opened from a menu item (R_RadMenuDetailItem, R_RadMenuPopupItem) has
+                        ' _ButtonItem instead of _Button.
+                        If _Button IsNot Nothing OrElse _ButtonItem IsNot Nothing Then
 
                             If _Form_Model = R_eFormModel.Detail Then
                                 loOwnerForm.R_LockUnlockSubDetail(R_eLockUnlock.Unlock)
@@ -576,8 +578,8 @@ Partial Public Class R_FormBase
     Private _ActionButtonItem As Object
     Private _ButtonItem As Telerik.WinControls.UI.RadMenuButtonItem
     ''' <summary>
-    ''' Only _ButtonItem is set here and _Button is left as it was. _Closing needs _Button, so forms
-    ''' opened this way run none of the owner return or unlock steps on close.
+    ''' Only _ButtonItem is set here and _Button is left as it was; _Closing runs the owner return
+    ''' and unlock steps for either.
     ''' </summary>
     Public Sub _InitFromMasterItem(ByVal poParameter As Object, ByVal peFormModel As R_eFormModel, ByVal poButton As R_RadMenuButtonItem, Optional ByVal poGridLookUp As R_RadGridView = Nothing)
         Dim loEx As New R_Common.R_Exception
@@ -651,7 +653,7 @@ Partial Public Class R_FormBase
     Private Sub _ReturnFromDetail(ByVal poOwnedForm As R_FormBase, ByVal poButton As Telerik.WinControls.UI.RadButton) Implements R_IFormBase._ReturnFromDetail
         ' poButton.Name is read, so callers must pass a non-null button. _Closing only calls these
         ' when _Button is set.
-        RaiseEvent R_Return_From_Detail(poOwnedForm, poButton.Name)
+        RaiseEvent R_Return_From_Detail(poOwnedForm, If(poButton IsNot Nothing, poButton.Name, poOwnedForm._ButtonItem.Name))
     End Sub
 
     Private Sub _ReturnFromView(ByVal poOwnedForm As R_FormBase, ByVal poButton As Telerik.WinControls.UI.RadButton) Implements R_IFormBase._ReturnFromView

@@ -341,7 +341,7 @@ Class R_MailMergeClass
                     If Not String.IsNullOrWhiteSpace(lcFileName) Then
                         ' The directory comes from the export path, and the extension is always
                         ' ".docx" whatever the export path uses.
-                        lcOutputFileName = Path.GetDirectoryName(_ExportFilePath) & "\" & lcFileName & ".docx"
+                        lcOutputFileName = Path.Combine(Path.GetDirectoryName(_ExportFilePath), lcFileName & ".docx")
                     End If
 
                     Dim provider2 As New Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.DocxFormatProvider

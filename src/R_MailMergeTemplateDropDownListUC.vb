@@ -6,13 +6,6 @@ Option Compare Text
 Public Class R_MailMergeTemplateDropDownListUC
 
     ''' <summary>
-    ''' Rebinding replaces the whole list; the first template becomes current.
-    ''' </summary>
-    Public Sub R_LoadMailMergeTemplate(ByVal poTemplates As Dictionary(Of String, Byte()))
-        BSMailMergeTemplate.DataSource = poTemplates.ToList()
-    End Sub
-
-    ''' <summary>
     ''' The bytes of the chosen template, or Nothing when the list is empty.
     ''' </summary>
     Public Function R_GetByteFromCurrentData() As Byte()

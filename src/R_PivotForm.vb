@@ -192,7 +192,7 @@ Public Class R_PivotForm
         Dim lcDirectory As String
 
         Try
-            lcDirectory = System.IO.Directory.GetCurrentDirectory + "\ExportExcel"
+            lcDirectory = System.IO.Path.Combine(System.IO.Directory.GetCurrentDirectory, "ExportExcel")
 
             If System.IO.Directory.Exists(lcDirectory) = False Then
                 System.IO.Directory.CreateDirectory(lcDirectory)
@@ -201,14 +201,14 @@ Public Class R_PivotForm
 
             ' The name has one-second resolution, so two exports in the same second share one file
             ' name.
-            lcPath = System.IO.Directory.GetCurrentDirectory + "\ExportExcel\" + "Pivot-" + Now.ToString("yyyyMMdd-HHmmss").Trim + ".xls"
+            lcPath = System.IO.Path.Combine(lcDirectory, "Pivot-" + Now.ToString("yyyyMMdd-HHmmss").Trim + ".xls")
 
             loExporter.SheetName = "Exported From Pivot"
             ' Keeps the grid's on-screen formatting in the workbook.
             loExporter.ExportVisualSettings = True
             loExporter.RunExport(lcPath)
 
-            Dim lcResult As String = System.IO.Directory.GetCurrentDirectory + "\ExportExcel\" + System.IO.Path.GetFileNameWithoutExtension(lcPath)
+            Dim lcResult As String = System.IO.Path.Combine(lcDirectory, System.IO.Path.GetFileNameWithoutExtension(lcPath))
 
             Return lcResult
 

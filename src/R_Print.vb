@@ -32,6 +32,8 @@ Public Class R_Print
                     doc = New R_DocumentWindow
                     doc.Name = "DockWindow" + lcHeader.Trim()
                     doc.Text = lcHeader
+                    ' The host finds the form to close through R_Form, as for R_Detail and R_View.
+                    doc.R_Form = poParent
                     doc.CloseAction = DockWindowCloseAction.Close
                     ' The form is embedded borderless and non-top-level, filling the tab.
                     CType(poParent, Form).Owner = Me.FindForm

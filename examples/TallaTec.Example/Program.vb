@@ -7,6 +7,8 @@ Public Module Program
     <STAThread>
     Public Sub Main()
         Application.EnableVisualStyles()
+        ' Under Mono a blocking service call made under the WinForms synchronization context may never complete.
+        WindowsFormsSynchronizationContext.AutoInstall = False
         Dim loInit As TallaTec.R_IGlobalVarInitiator = New TallaTec.R_GlobalVar()
         loInit.Set_CompId("C001")
         loInit.Set_UserId("ADMIN")

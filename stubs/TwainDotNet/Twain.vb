@@ -15,7 +15,14 @@ Namespace Global.TwainDotNet
         Public Event TransferImage As EventHandler(Of TransferImageEventArgs)
         Public Event ScanningComplete As EventHandler(Of ScanningCompleteEventArgs)
 
+        ''' <summary>
+        ''' False stands for a machine without a TWAIN data source manager: creating a Twain then
+        ''' fails with TwainResult.Failure.
+        ''' </summary>
+        Public Shared Property SourceManagerAvailable As Boolean = True
+
         Public Sub New(ByVal poMessageHook As WinFormsWindowMessageHook)
+            If Not SourceManagerAvailable Then Throw New TwainException("The data source manager could not be opened.", TwainResult.Failure)
             _oMessageHook = poMessageHook
         End Sub
 

@@ -220,7 +220,8 @@ Public Module CallerResources
     ''' <summary>Captions of the caller's resource file.</summary>
     Public ReadOnly Captions As New Dictionary(Of String, String) From {
         {"lblCustomerCode", "Customer code"},
-        {"btnPost", "Post invoice"}}
+        {"btnPost", "Post invoice"},
+        {"Qty", "Quantity"}}
 
     Public Sub Register()
         SyncLock Captions

@@ -19,6 +19,29 @@ Public Class LockingClientTests
         Assert.False(R_LockingClient.R_Unlock(New R_Common.R_UnlockPar With {.RecordKey = lcKey, .UserId = "USER1"}).IsSuccess)
         Assert.True(R_LockingClient.R_Unlock(New R_Common.R_UnlockPar With {.RecordKey = lcKey, .UserId = "ADMIN"}).IsSuccess)
         Assert.True(R_LockingClient.R_Lock(New R_Common.R_LockPar With {.RecordKey = lcKey, .UserId = "USER1"}).IsSuccess)
+        Assert.True(R_LockingClient.R_Unlock(New R_Common.R_UnlockPar With {.RecordKey = lcKey, .UserId = "USER1"}).IsSuccess)
+    End Sub
+
+    <Fact>
+    Public Sub RefusedUnlockAndFaultsComeBackInTheResult()
+        Dim lcKey As String = "CUST|" & Guid.NewGuid().ToString()
+        Dim loFree = R_LockingClient.R_Unlock(New R_Common.R_UnlockPar With {.RecordKey = lcKey, .UserId = "ADMIN"})
+        Assert.False(loFree.IsSuccess)
+        Assert.Equal({"01"}, loFree.Exception.ErrorList.Select(Function(x) x.ErrNo))
+        Assert.Equal("Record " & lcKey & " is not locked", loFree.Exception.ErrorList(0).ErrDescp)
+
+        ' The service's fault detail is collected, not thrown.
+        Dim loFault = R_LockingClient.R_Lock(New R_Common.R_LockPar With {.RecordKey = "", .UserId = "ADMIN"})
+        Assert.False(loFault.IsSuccess)
+        Assert.Equal({"LCK01"}, loFault.Exception.ErrorList.Select(Function(x) x.ErrNo))
+        loFault = R_LockingClient.R_Unlock(New R_Common.R_UnlockPar With {.RecordKey = lcKey, .UserId = " "})
+        Assert.Equal({"LCK02"}, loFault.Exception.ErrorList.Select(Function(x) x.ErrNo))
+
+        ' Success leaves Exception unset.
+        Dim loGranted = R_LockingClient.R_Lock(New R_Common.R_LockPar With {.RecordKey = lcKey, .UserId = "ADMIN"})
+        Assert.True(loGranted.IsSuccess)
+        Assert.Null(loGranted.Exception)
+        Assert.True(R_LockingClient.R_Unlock(New R_Common.R_UnlockPar With {.RecordKey = lcKey, .UserId = "ADMIN"}).IsSuccess)
     End Sub
 
 End Class

@@ -27,7 +27,7 @@ Namespace Global.Telerik.WinControls
         ''' <summary>Shows the text beside the mouse pointer, over the active form.</summary>
         Public Overloads Sub Show(ByVal pcText As String)
             Dim loForm As Form = Form.ActiveForm
-            If loForm Is Nothing AndAlso Application.OpenForms.Count > 0 Then loForm = Application.OpenForms(0)
+            If loForm Is Nothing Then loForm = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso f.IsHandleCreated)
             If loForm Is Nothing Then Return
             _oShownOn = loForm
             Dim loPoint As Point = loForm.PointToClient(Cursor.Position)

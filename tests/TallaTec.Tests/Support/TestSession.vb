@@ -14,6 +14,7 @@ Public Module TestSession
 
     ''' <summary>Company, user and cultures of the test session (en-US), set once; the thread's cultures on every call.</summary>
     Public Sub InitGlobals()
+        NoWinFormsContext()
         SyncLock _oLock
             ' xunit runs tests on several threads: each gets the session's cultures.
             Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
@@ -35,30 +36,41 @@ Public Module TestSession
 
     ''' <summary>
     ''' Starts the stand-in services in this process, once, on the configured port when it is free
-    ''' or else on a free one (R_DefaultServiceUrl is then pointed at it). Returns the service url.
+    ''' or else on a free one. Returns the service url.
     ''' </summary>
     Public Function StartServices() As String
+        NoWinFormsContext()
         SyncLock _oLock
             If _cServiceUrl IsNot Nothing Then Return _cServiceUrl
             InitGlobals()
-            Dim loMap As New ExeConfigurationFileMap With {.ExeConfigFilename = AppDomain.CurrentDomain.SetupInformation.ConfigurationFile}
-            Dim loConfig = ConfigurationManager.OpenMappedExeConfiguration(loMap, ConfigurationUserLevel.None)
-            Dim loUri As New Uri(loConfig.AppSettings.Settings("R_DefaultServiceUrl").Value)
-            Dim lnPort As Integer = loUri.Port
-            If Not IsFree(lnPort) Then
-                lnPort = FreePort()
-                loConfig.AppSettings.Settings("R_DefaultServiceUrl").Value = "http://127.0.0.1:" & lnPort & "/"
-                loConfig.Save()
-                ConfigurationManager.RefreshSection("appSettings")
-                ' R_GlobalVar keeps the first url it read; an earlier test may have read the configured one.
-                GetType(TallaTec.R_GlobalVar).GetField("_DefaultServiceUrl", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, Nothing)
-            End If
+            Dim lnPort As Integer = New Uri(ConfigurationManager.AppSettings("R_DefaultServiceUrl")).Port
+            If Not IsFree(lnPort) Then lnPort = FreePort()
             Dim lcBin As String = AppDomain.CurrentDomain.BaseDirectory
-            TallaTec.StubServices.Program.Start(lnPort, OutFolder, IO.Path.Combine(lcBin, "users.xml"))
+            ' A host opened under a WinForms context would dispatch its calls to this (blocked) thread.
+            Dim loContext = Threading.SynchronizationContext.Current
+            Threading.SynchronizationContext.SetSynchronizationContext(Nothing)
+            Try
+                TallaTec.StubServices.Program.Start(lnPort, OutFolder, IO.Path.Combine(lcBin, "users.xml"))
+            Finally
+                Threading.SynchronizationContext.SetSynchronizationContext(loContext)
+            End Try
             _cServiceUrl = "http://127.0.0.1:" & lnPort & "/"
+            ' R_GlobalVar.R_GetServiceUrl answers from the url it keeps once read: it is pointed at this host.
+            GetType(TallaTec.R_GlobalVar).GetField("_DefaultServiceUrl", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, _cServiceUrl)
             Return _cServiceUrl
         End SyncLock
     End Function
+
+    ''' <summary>
+    ''' Under Mono a blocking service call made on a thread that runs the WinForms synchronization
+    ''' context may never complete, so the tests' threads run without it (as the example does).
+    ''' </summary>
+    Private Sub NoWinFormsContext()
+        WindowsFormsSynchronizationContext.AutoInstall = False
+        ' The library's clients are not closed; each keeps a connection to the host.
+        ServicePointManager.DefaultConnectionLimit = 1000
+        If TypeOf Threading.SynchronizationContext.Current Is WindowsFormsSynchronizationContext Then Threading.SynchronizationContext.SetSynchronizationContext(Nothing)
+    End Sub
 
     ''' <summary>Where the stand-in services write uploads and e-mails.</summary>
     Public ReadOnly Property OutFolder As String
