@@ -144,7 +144,7 @@ Namespace Global.TallaTec.StubServices
             Return laErrors.Skip((lnPage - 1) * lnSize).Take(lnSize).ToList()
         End Function
 
-        ' A file's records are its text lines (a last empty line is not one); a batch object's records are the items of its serialised form.
+        ' A file's records are its text lines (a last empty line is not one); a batch object's records are its items.
         Private Shared Function Records(ByVal peType As eUploadType, ByVal paData As Byte()) As List(Of String)
             Select Case peType
                 Case eUploadType.BinaryChunk
@@ -154,7 +154,15 @@ Namespace Global.TallaTec.StubServices
                     Return laLines
                 Case eUploadType.BinaryChunkBatch
                     Using loStream As New MemoryStream(paData)
-                        Return XElement.Load(loStream).Elements().Select(Function(x) x.Value).ToList()
+                        Try
+                            Dim loObject As Object = New Runtime.Serialization.NetDataContractSerializer().Deserialize(loStream)
+                            If TypeOf loObject Is IEnumerable AndAlso Not TypeOf loObject Is String Then Return CType(loObject, IEnumerable).Cast(Of Object)().Select(Function(x) Convert.ToString(x)).ToList()
+                            Return New List(Of String) From {Convert.ToString(loObject)}
+                        Catch ex As Runtime.Serialization.SerializationException
+                            ' A type this host does not know: the items of its serialised form.
+                            loStream.Position = 0
+                            Return XElement.Load(loStream).Elements().Select(Function(x) x.Value).ToList()
+                        End Try
                     End Using
                 Case Else
                     Return New List(Of String)

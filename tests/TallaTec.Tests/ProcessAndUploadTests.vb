@@ -129,7 +129,7 @@ Public Class ProcessAndUploadTests
             Dim lcKey = loHost.Client.R_BatchProcess(loPar, 3)
             loHost.WaitEnd()
             Assert.Equal({Tuple.Create(lcKey, eProcessResultMode.None)}, loHost.Completed)
-            Assert.StartsWith("Completed: ", loHost.Label.Text)
+            Assert.StartsWith("Completed: 4 records", loHost.Label.Text)
             Assert.True(File.Exists(Path.Combine(TestSession.OutFolder, "uploads", lcKey, "batch.xml")))
         End Using
     End Sub
