@@ -23,7 +23,7 @@ Public Class ChangePassTests
         poForm.txtNew.Text = pcNew
         poForm.txtRepeat.Text = pcRepeat
         Using mb = Modal.MessageBoxes(DialogResult.OK)
-            Using m = Modal.Forms(Of R_ErrorForm)(Sub(f) laErrors.AddRange(DirectCast(f.bsErrorHeader.DataSource, IEnumerable(Of R_Error))))
+            Using m = Modal.Errors(laErrors, Function(x) x)
                 NoUIContext()
                 poForm.btnOK.PerformClick()
             End Using

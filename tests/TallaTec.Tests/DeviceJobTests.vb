@@ -85,7 +85,7 @@ Public Class DeviceJobTests
             Dim laErrors As New List(Of String)
             TwainDotNet.Twain.SourceManagerAvailable = False
             Try
-                Using Modal.Forms(Of R_ErrorForm)(Sub(f) laErrors.AddRange(CType(f.bsErrorHeader.DataSource, List(Of R_Common.R_Error)).Select(Function(x) x.ErrNo & " " & x.ErrDescp.Trim())))
+                Using Modal.Errors(laErrors, Function(x) x.ErrNo & " " & x.ErrDescp.Trim())
                     loHost.Button.PerformClick()
                 End Using
             Finally

@@ -149,7 +149,7 @@ Public Class DialogJobTests
     ''' <summary>Texts of the errors shown through R_DisplayException while poAct runs.</summary>
     Friend Shared Function ErrorsShown(ByVal poAct As Action) As List(Of String)
         Dim laErrors As New List(Of String)
-        Using Modal.Forms(Of R_ErrorForm)(Sub(f) laErrors.AddRange(CType(f.bsErrorHeader.DataSource, List(Of R_Error)).Select(Function(x) x.ErrDescp)))
+        Using Modal.Errors(laErrors, Function(x) x.ErrDescp)
             poAct()
             Application.DoEvents()
         End Using

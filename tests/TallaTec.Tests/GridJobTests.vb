@@ -239,19 +239,6 @@ Public Class LookupTestForm
     End Sub
 End Class
 
-''' <summary>Collects the errors the library shows through R_FormBase.R_DisplayException.</summary>
-Public Module ShownErrors
-    Public Function Collect(ByVal poTexts As List(Of String)) As Modal
-        Return Modal.Forms(Of R_ErrorForm)(Sub(f)
-                                                Dim loField = GetType(R_ErrorForm).GetField("_bsErrorHeader", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                                                Dim loSource = DirectCast(loField.GetValue(f), BindingSource)
-                                                For Each loError As R_Common.R_Error In CType(loSource.DataSource, IEnumerable)
-                                                    poTexts.Add(loError.ErrDescp)
-                                                Next
-                                            End Sub)
-    End Function
-End Module
-
 ''' <summary>G1-G7: grids on a form derived from R_FormBase with an R_ConductorGrid.</summary>
 Public Class GridJobTests
 
@@ -262,7 +249,7 @@ Public Class GridJobTests
     <Fact>
     Public Sub G1_PerRowCrudGrid()
         Dim laErrors As New List(Of String)
-        Using f As New GridTestForm(R_eGridType.Original), m = ShownErrors.Collect(laErrors)
+        Using f As New GridTestForm(R_eGridType.Original), m = Modal.Errors(laErrors, Function(x) x.ErrDescp)
             f.Show()
             f.Grid.R_RefreshGrid("")
             Assert.Equal(2, f.Grid.Rows.Count)
@@ -305,7 +292,7 @@ Public Class GridJobTests
     <Fact>
     Public Sub G1_Rules_UnchangedRowEscCancelAndConfirmations()
         Dim laErrors As New List(Of String)
-        Using f As New GridTestForm(R_eGridType.Original), m = ShownErrors.Collect(laErrors)
+        Using f As New GridTestForm(R_eGridType.Original), m = Modal.Errors(laErrors, Function(x) x.ErrDescp)
             f.Show()
             f.Grid.R_RefreshGrid("")
             ' an edit that changes nothing saves nothing
@@ -358,7 +345,7 @@ Public Class GridJobTests
     <Fact>
     Public Sub G1_Rules_AccessLettersLocksAndNothingResults()
         Dim laErrors As New List(Of String)
-        Using m = ShownErrors.Collect(laErrors)
+        Using m = Modal.Errors(laErrors, Function(x) x.ErrDescp)
             Using f As New GridTestForm(R_eGridType.Original, "U,V")
                 f.Show()
                 f.Grid.R_RefreshGrid("")
@@ -403,7 +390,7 @@ Public Class GridJobTests
     <Fact>
     Public Sub G2_BatchGridSavesTheWholeList()
         Dim laErrors As New List(Of String)
-        Using f As New GridTestForm(R_eGridType.BatchUpdating), m = ShownErrors.Collect(laErrors)
+        Using f As New GridTestForm(R_eGridType.BatchUpdating), m = Modal.Errors(laErrors, Function(x) x.ErrDescp)
             f.Show()
             f.Grid.R_RefreshGrid("")
             Assert.True(f.SaveBatch.Enabled)
@@ -442,7 +429,7 @@ Public Class GridJobTests
     <Fact>
     Public Sub G3_NavigatorGridFollowsTheConductor()
         Dim laErrors As New List(Of String)
-        Using f As New NavigatorTestForm(), m = ShownErrors.Collect(laErrors)
+        Using f As New NavigatorTestForm(), m = Modal.Errors(laErrors, Function(x) x.ErrDescp)
             f.Show()
             f.Grid.R_RefreshGrid("")
             Assert.Equal(2, f.Grid.Rows.Count)
@@ -477,7 +464,7 @@ Public Class GridJobTests
     <Fact>
     Public Sub G4_LookupColumnWritesTheChosenRow()
         Dim laErrors As New List(Of String)
-        Using f As New GridTestForm(R_eGridType.Original), m = ShownErrors.Collect(laErrors)
+        Using f As New GridTestForm(R_eGridType.Original), m = Modal.Errors(laErrors, Function(x) x.ErrDescp)
             f.Grid.Columns.Add(New R_GridViewLookUpColumn With {.Name = "CLOOK", .FieldName = "CNAME", .HeaderText = "Pick", .R_EnableADD = True, .R_EnableEDIT = True, .R_Title = "Pick one"})
             Dim loLookup As LookupTestForm = Nothing
             AddHandler f.Grid.R_Before_Open_LookUpForm, Sub(s As Object, e As EditorRequiredEventArgs, ByRef poForm As R_FormBase, ByRef poParam As Object)
@@ -520,7 +507,7 @@ Public Class GridJobTests
         loCulture.NumberFormat.NumberDecimalDigits = 3
         Threading.Thread.CurrentThread.CurrentCulture = loCulture
         Try
-            Using f As New GridTestForm(R_eGridType.Original), m = ShownErrors.Collect(laErrors)
+            Using f As New GridTestForm(R_eGridType.Original), m = Modal.Errors(laErrors, Function(x) x.ErrDescp)
                 Dim loUdt As New R_GridViewTextBoxColumn With {.Name = "CUDT", .FieldName = "CID", .R_EnableADD = True, .R_UDT = "Id"}
                 Dim loDate As New R_GridViewDateTimeColumn With {.Name = "DDATE", .HeaderText = "Date"}
                 Dim loAmount As New R_GridViewDecimalColumn With {.Name = "NAMT", .DecimalPlaces = 4}
@@ -579,7 +566,7 @@ Public Class GridJobTests
     <Fact>
     Public Sub G6_KeyboardAndEditorHooks()
         Dim laErrors As New List(Of String)
-        Using f As New GridTestForm(R_eGridType.Original), m = ShownErrors.Collect(laErrors)
+        Using f As New GridTestForm(R_eGridType.Original), m = Modal.Errors(laErrors, Function(x) x.ErrDescp)
             Dim loDate As New R_GridViewDateTimeColumn With {.Name = "DDATE", .R_EnableEDIT = True}
             Dim loCheck As New R_GridViewCheckBoxColumn With {.Name = "LOK", .R_EnableEDIT = True}
             f.Grid.Columns.AddRange(loDate, loCheck)

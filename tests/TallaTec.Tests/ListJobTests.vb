@@ -142,7 +142,7 @@ Public Class ListJobTests
     <Fact>
     Public Sub G8_MoverMovesRowsAndSavesTheBatch()
         Dim laErrors As New List(Of String)
-        Using f As New MoverTestForm(), m = ShownErrors.Collect(laErrors)
+        Using f As New MoverTestForm(), m = Modal.Errors(laErrors, Function(x) x.ErrDescp)
             f.Show()
             f.Left.R_RefreshGrid("")
             f.Right.R_RefreshGrid("")
@@ -187,7 +187,7 @@ Public Class ListJobTests
     <Fact>
     Public Sub G8_MoveValidationRefusesButtonAndDrop()
         Dim laErrors As New List(Of String)
-        Using f As New MoverTestForm(), m = ShownErrors.Collect(laErrors)
+        Using f As New MoverTestForm(), m = Modal.Errors(laErrors, Function(x) x.ErrDescp)
             f.Show()
             f.Left.R_RefreshGrid("")
             f.Right.R_RefreshGrid("")
@@ -207,7 +207,7 @@ Public Class ListJobTests
     <Fact>
     Public Sub G8_MoverUpDownMovesRowsByButtons()
         Dim laErrors As New List(Of String)
-        Using f As New MoverTestForm(True), m = ShownErrors.Collect(laErrors)
+        Using f As New MoverTestForm(True), m = Modal.Errors(laErrors, Function(x) x.ErrDescp)
             f.Show()
             f.Left.R_RefreshGrid("")
             f.Right.R_RefreshGrid("")
@@ -227,7 +227,7 @@ Public Class ListJobTests
     <Fact>
     Public Sub G9_UnboundListIsOrderedAndSaved()
         Dim laErrors As New List(Of String)
-        Using f As New UnboundTestForm(), m = ShownErrors.Collect(laErrors)
+        Using f As New UnboundTestForm(), m = Modal.Errors(laErrors, Function(x) x.ErrDescp)
             f.Show()
             f.Grid.R_RefreshGrid("")
             ' columns come from the item type
@@ -269,7 +269,7 @@ Public Class ListJobTests
     <Fact>
     Public Sub G10_PickListFollowsTheConductor()
         Dim laErrors As New List(Of String)
-        Using f As New NavigatorTestForm(), m = ShownErrors.Collect(laErrors)
+        Using f As New NavigatorTestForm(), m = Modal.Errors(laErrors, Function(x) x.ErrDescp)
             Dim loCombo As New R_RadMultiColumnComboBox()
             CType(loCombo, System.ComponentModel.ISupportInitialize).BeginInit()
             loCombo.R_ConductorSource = f.Conductor
@@ -301,7 +301,7 @@ Public Class ListJobTests
     <Fact>
     Public Sub G10_ListViewDragDropBetweenListsAndGrid()
         Dim laErrors As New List(Of String)
-        Using f As New GridTestForm(R_eGridType.BatchUpdating), m = ShownErrors.Collect(laErrors)
+        Using f As New GridTestForm(R_eGridType.BatchUpdating), m = Modal.Errors(laErrors, Function(x) x.ErrDescp)
             Dim loA As New R_RadListView(), loB As New R_RadListView()
             Dim loListA As New BindingList(Of GridItem) From {New GridItem With {.CID = "L1"}, New GridItem With {.CID = "L2"}}
             Dim loListB As New BindingList(Of GridItem)

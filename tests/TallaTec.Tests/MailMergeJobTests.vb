@@ -217,7 +217,7 @@ Public Class MailMergeJobTests
     ' The error texts R_DisplayException showed while poAct ran.
     Private Shared Function Errors(ByVal poAct As Action) As List(Of String)
         Dim laErrors As New List(Of String)
-        Using Modal.Forms(Of R_ErrorForm)(Sub(f) laErrors.AddRange(CType(f.bsErrorHeader.DataSource, List(Of R_Common.R_Error)).Select(Function(x) x.ErrDescp.Trim())))
+        Using Modal.Errors(laErrors, Function(x) x.ErrDescp.Trim())
             poAct()
         End Using
         Return laErrors

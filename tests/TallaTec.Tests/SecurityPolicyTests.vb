@@ -79,7 +79,7 @@ Public Class SecurityPolicyTests
         ' C002's passwords expire after 90 days; OLDUSER's was set in 2020.
         Dim loSeen As New List(Of Form)
         Dim laErrors As New List(Of String)
-        Using mb = Modal.MessageBoxes(DialogResult.OK), me1 = Modal.Forms(Of R_ErrorForm)(Sub(f) laErrors.AddRange(DirectCast(f.bsErrorHeader.DataSource, IEnumerable(Of R_Error)).Select(Function(x) x.ErrNo & " " & x.ErrDescp)))
+        Using mb = Modal.MessageBoxes(DialogResult.OK), me1 = Modal.Errors(laErrors, Function(x) x.ErrNo & " " & x.ErrDescp)
             Using m As New Modal(Function(f)
                                      Dim loForm = TryCast(f, ChangePass)
                                      If loForm Is Nothing Then Return False

@@ -43,6 +43,11 @@ Public Class Modal
                          End Function)
     End Function
 
+    ''' <summary>Closes every shown R_ErrorForm after adding the errors it lists, as poSelect gives them, to poInto.</summary>
+    Public Shared Function Errors(Of T)(ByVal poInto As List(Of T), ByVal poSelect As Func(Of R_Common.R_Error, T)) As Modal
+        Return Forms(Of TallaTec.R_ErrorForm)(Sub(f) poInto.AddRange(CType(f.bsErrorHeader.DataSource, IEnumerable(Of R_Common.R_Error)).Select(poSelect)))
+    End Function
+
     Private Sub Tick(ByVal sender As Object, ByVal e As EventArgs)
         For Each loForm In Application.OpenForms.Cast(Of Form)().ToList()
             If loForm.Visible AndAlso Not Seen.Contains(loForm) AndAlso _oAnswer(loForm) Then Seen.Add(loForm)
