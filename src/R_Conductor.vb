@@ -693,6 +693,7 @@ Public Class R_Conductor
                             MsgBox("CONDUCTOR._ADD - " & ex.Message)
                             SetCurrentData(_oOldEntity)
                             _R_NotifyALL(lcOldStatus)
+                            Exit Sub
 
                         End Try
 

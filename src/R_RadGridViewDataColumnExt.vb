@@ -57,9 +57,9 @@ Module R_RadGridViewDataColumnExt
         'Set Max Value
         Try
             If Not String.IsNullOrEmpty(poUDT.R_UDT.ToString.Trim) Then
-                ' Only R_GridViewTextBoxColumn columns accept a length; other column types end in
-                ' the message box.
-                CType(poControl, R_GridViewTextBoxColumn).MaxLength = CType(GetType(R_UserDefineTypeEnumeration).GetField(poUDT.R_UDT.ToString.Trim).GetValue(Nothing), Integer)
+                ' Only text columns (both inherit GridViewTextBoxColumn) accept a length; other
+                ' column types end in the message box.
+                CType(poControl, Telerik.WinControls.UI.GridViewTextBoxColumn).MaxLength = CType(GetType(R_UserDefineTypeEnumeration).GetField(poUDT.R_UDT.ToString.Trim).GetValue(Nothing), Integer)
 
             End If
 

@@ -207,8 +207,19 @@ Public Class DialogJobTests
     End Sub
 
     <Fact>
-    Public Sub F7_RefusedLockStopsEditAndDeleteAndDropsTheChildrenToView()
+    Public Sub F7_RefusedLockStopsEditDeleteAndAddAndDropsTheChildrenToView()
         Using loForm As New DlgEntryForm()
+            ' A detail conductor with its add button; its add locks the header's record.
+            Dim loDetail As New R_Conductor()
+            Dim loDetailAdd As New R_Add() With {.Top = 60}
+            Dim llAdded As Boolean
+            loDetail.BeginInit()
+            loDetail.R_BindingSource = New BindingSource() With {.DataSource = GetType(DlgCustomer)}
+            loDetail.R_ConductorParent = loForm.Conductor
+            loDetailAdd.R_ConductorSource = loDetail
+            loForm.Controls.Add(loDetailAdd)
+            loDetail.EndInit()
+            AddHandler loDetail.R_AfterAdd, Sub(ByRef poEntity As Object) llAdded = True
             loForm.Show()
             loForm.ShowRecord("C1")
             Assert.True(Lock(loForm.LockKey("C1"), "USER1"))
@@ -217,6 +228,15 @@ Public Class DialogJobTests
             Assert.Equal({ErrorText("EFC020")}, ErrorsShown(Sub() loForm.EditButton.PerformClick()))
             Assert.Equal(R_Conductor.e_Mode.NormalMode, loForm.Conductor.R_Mode)
             Assert.False(loForm.R_AlreadyLocked)
+            Assert.False(loForm.R_IsCRUDActive)
+
+            ' Detail add: the EFC019 message, and no add mode.
+            Using loModal = Modal.MessageBoxes(DialogResult.OK)
+                loDetail._ADD()
+                Assert.Equal({"CONDUCTOR._ADD - " & ErrorText("EFC019")}, loModal.Texts)
+            End Using
+            Assert.False(llAdded)
+            Assert.NotEqual(R_Conductor.e_Mode.AddMode, loDetail.R_Mode)
             Assert.False(loForm.R_IsCRUDActive)
 
             ' Delete: EFC021, nothing deleted, the record still shown.

@@ -507,8 +507,9 @@ Public Class GridJobTests
         loCulture.NumberFormat.NumberDecimalDigits = 3
         Threading.Thread.CurrentThread.CurrentCulture = loCulture
         Try
-            Using f As New GridTestForm(R_eGridType.Original), m = Modal.Errors(laErrors, Function(x) x.ErrDescp)
+            Using f As New GridTestForm(R_eGridType.Original), m = Modal.Errors(laErrors, Function(x) x.ErrDescp), b = Modal.MessageBoxes(DialogResult.OK)
                 Dim loUdt As New R_GridViewTextBoxColumn With {.Name = "CUDT", .FieldName = "CID", .R_EnableADD = True, .R_UDT = "Id"}
+                Dim loMemo As New R_GridViewTextBoxMultilineColumn With {.Name = "CMEMO", .FieldName = "CNAME", .R_UDT = "Id"}
                 Dim loDate As New R_GridViewDateTimeColumn With {.Name = "DDATE", .HeaderText = "Date"}
                 Dim loAmount As New R_GridViewDecimalColumn With {.Name = "NAMT", .DecimalPlaces = 4}
                 Dim loSelect As New R_GridViewCheckBoxSelectColumn With {.Name = "LSEL", .R_EnableEDIT = True}
@@ -528,8 +529,10 @@ Public Class GridJobTests
                 f.Show()
                 f.Grid.R_RefreshGrid("")
 
-                ' R_UDT sets the length; formats come from the session culture
+                ' R_UDT sets the length of both text columns; formats come from the session culture
                 Assert.Equal(10, loUdt.MaxLength)
+                Assert.Equal(10, loMemo.MaxLength)
+                Assert.Empty(b.Texts)
                 Assert.Equal("{0: dd.MM.yyyy }", loDate.FormatString)
                 Assert.Equal("{0:N3}", loAmount.FormatString)
 

@@ -20,12 +20,19 @@ Public Class Modal
         _oTimer.Start()
     End Sub
 
-    ''' <summary>Answers every message box with the button of peResult.</summary>
+    ''' <summary>Answers every message box (the stand-in's and the system one that MsgBox shows) with the button of peResult.</summary>
     Public Shared Function MessageBoxes(ByVal peResult As DialogResult) As Modal
         Dim loModal As Modal = Nothing
         loModal = New Modal(Function(f)
                                 Dim loBox = TryCast(f, Telerik.WinControls.RadMessageBoxForm)
-                                If loBox Is Nothing Then Return False
+                                If loBox Is Nothing Then
+                                    ' Mono's own message box keeps its text in a private field.
+                                    Dim loText = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                                    If loText Is Nothing Then Return False
+                                    loModal.Texts.Add(CStr(loText.GetValue(f)))
+                                    f.DialogResult = peResult
+                                    Return True
+                                End If
                                 loModal.Texts.Add(loBox.Controls.OfType(Of Control)().Where(Function(c) TypeOf c Is Label OrElse TypeOf c Is TextBox).Select(Function(c) c.Text).FirstOrDefault())
                                 loBox.Buttons.First(Function(b) b.DialogResult = peResult).PerformClick()
                                 Return True
