@@ -6,6 +6,13 @@ Option Compare Text
 Public Class R_MailMergeTemplateDropDownListUC
 
     ''' <summary>
+    ''' Binds the caller's templates (name and bytes); the first becomes current.
+    ''' </summary>
+    Public Sub R_LoadMailMergeTemplate(ByVal poTemplates As Dictionary(Of String, Byte()))
+        BSMailMergeTemplate.DataSource = poTemplates.ToList()
+    End Sub
+
+    ''' <summary>
     ''' The bytes of the chosen template, or Nothing when the list is empty.
     ''' </summary>
     Public Function R_GetByteFromCurrentData() As Byte()

@@ -95,12 +95,12 @@ Public Class MailMergeJobTests
             ' The template comes from the template drop-down: the user picks the second one.
             Dim loTemplates As New R_MailMergeTemplateDropDownListUC
             loHost.Controls.Add(loTemplates)
-            loTemplates.BSMailMergeTemplate.DataSource = New Dictionary(Of String, Byte()) From {
+            loTemplates.R_LoadMailMergeTemplate(New Dictionary(Of String, Byte()) From {
                 {"Short", Xaml("<t:Paragraph><t:Span Text=""Hi ""/><t:MergeField PropertyPath=""Name""/></t:Paragraph>")},
-                {"Letter", TemplateBytes()}}.ToList()
+                {"Letter", TemplateBytes()}})
             loHost.Button.R_MailMergeTemplate = loTemplates
             loHost.Show()
-            loTemplates.R_RadDropDownList1.SelectedIndex = 1
+            loTemplates.Controls.OfType(Of R_RadDropDownList)().Single().SelectedIndex = 1
 
             Dim lcPreview As String = Nothing
             Dim lnAnswer As DialogResult = DialogResult.Cancel
