@@ -114,7 +114,7 @@ Public Class R_ScanForm
                 'Save image to memory stream
                 PictureBox1.Image.Save(ms, Drawing.Imaging.ImageFormat.Jpeg)
                 'This is the byte array. Byte Array use for Display the image.
-                Dim img As Byte() = ms.GetBuffer()
+                Dim img As Byte() = ms.ToArray()
 
                 goScanButton.sSetImageData(img)
             End If

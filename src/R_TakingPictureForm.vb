@@ -281,7 +281,7 @@ Public Class R_TakingPictureForm
                 Dim imgMem = New IO.MemoryStream
                 loBitmap.Save(imgMem, Imaging.ImageFormat.Jpeg)
 
-                Dim bResult = imgMem.GetBuffer()
+                Dim bResult = imgMem.ToArray()
                 goTakingPictureButton.sSetImageData(bResult)
                 loBitmap.Dispose()
                 imgMem.Close()

@@ -33,28 +33,37 @@ Public Class DeviceJobTests
         End Sub
     End Class
 
+    ''' <summary>The JPEG of the image that the dialog shows, as the dialog's save encodes it.</summary>
+    Private Shared Function Jpeg(ByVal poImage As Image) As Byte()
+        Using loStream As New MemoryStream()
+            poImage.Save(loStream, Imaging.ImageFormat.Jpeg)
+            Return loStream.ToArray()
+        End Using
+    End Function
+
     <Fact>
     Public Sub ScanButtonHandsOverTheScannedPage()
         Using loHost As New DeviceHost(Of R_ScanButton)
             loHost.Show()
             Dim laEnabled As New List(Of Boolean)
-            Dim llShown As Boolean
+            Dim laShown As Byte() = Nothing
             Using loDialog = Modal.Forms(Of R_ScanForm)(
                 Sub(f)
                     AddHandler f.EnabledChanged, Sub() laEnabled.Add(f.Enabled)
                     f.rrbSelectSource.PerformClick()
                     f.rrbScan.PerformClick()
-                    llShown = f.PictureBox1.Image IsNot Nothing
+                    laShown = Jpeg(f.PictureBox1.Image)
                     f.rrbSave.PerformClick()
                 End Sub)
                 loHost.Button.PerformClick()
                 Assert.Single(loDialog.Seen)
             End Using
-            Assert.True(llShown)
             ' Disabled while scanning, enabled again by ScanningComplete.
             Assert.Equal({False, True}, laEnabled)
             Assert.Equal(1, loHost.Results)
             Assert.Same(loHost.Button.oImageData, loHost.Result)
+            ' Exactly the shown page's JPEG, nothing behind it.
+            Assert.Equal(laShown, loHost.Result)
             Using loImage = Image.FromStream(New MemoryStream(loHost.Result))
                 Assert.Equal(Imaging.ImageFormat.Jpeg.Guid, loImage.RawFormat.Guid)
                 Assert.Equal(New Size(850, 1100), loImage.Size)
@@ -102,6 +111,7 @@ Public Class DeviceJobTests
             loHost.Show()
             Dim laSteps As New List(Of String)
             Dim loForm As R_TakingPictureForm = Nothing
+            Dim laShown As Byte() = Nothing
             Using loDialog = Modal.Forms(Of R_TakingPictureForm)(
                 Sub(f)
                     loForm = f
@@ -110,6 +120,7 @@ Public Class DeviceJobTests
                     laSteps.Add("capture " & f.rrbCapture.Enabled)
                     f.rrbCapture.PerformClick()
                     laSteps.Add("result " & (f.pbResult.Image IsNot Nothing) & " save " & f.rrbSave.Enabled)
+                    laShown = Jpeg(f.pbResult.Image)
                     f.rrbSave.PerformClick()
                 End Sub)
                 loHost.Button.PerformClick()
@@ -120,6 +131,7 @@ Public Class DeviceJobTests
             Assert.Null(GetType(R_TakingPictureForm).GetField("_frameSource", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(loForm))
             Assert.Equal(1, loHost.Results)
             Assert.Same(loHost.Button.oImageData, loHost.Result)
+            Assert.Equal(laShown, loHost.Result)
             Using loImage = Image.FromStream(New MemoryStream(loHost.Result))
                 Assert.Equal(Imaging.ImageFormat.Jpeg.Guid, loImage.RawFormat.Guid)
                 Assert.Equal(New Size(320, 240), loImage.Size)
