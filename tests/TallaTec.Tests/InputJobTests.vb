@@ -225,10 +225,19 @@ Public Class InputJobTests
                 Assert.False(loForm.Other.Focused)
                 Assert.Null(loDate.NullableValue)
 
+                ' A day the month lacks: refused whole, no value taken from a part typed so far,
+                ' and the text stays as typed for the user to mend.
+                loBox.Text = ""
+                TypeText(loBox, "2/30/2024")
+                Leave(loForm.Other)
+                Assert.Equal({"Invalid date", "Invalid date"}, loModal.Texts.ToArray())
+                Assert.Null(loDate.NullableValue)
+                Assert.Equal("2/30/2024", loDate.Text)
+
                 loBox.Text = ""
                 TypeText(loBox, "7/4/2021")
                 Leave(loForm.Other)
-                Assert.Single(loModal.Texts)
+                Assert.Equal(2, loModal.Texts.Count)
                 Assert.Equal(New Date?(New Date(2021, 7, 4)), loDate.NullableValue)
                 Assert.Equal("7/4/2021", loDate.Text)
 
@@ -236,7 +245,7 @@ Public Class InputJobTests
                 Enter(loDate)
                 loBox.Text = ""
                 Leave(loForm.Other)
-                Assert.Single(loModal.Texts)
+                Assert.Equal(2, loModal.Texts.Count)
                 Assert.Null(loDate.NullableValue)
                 Assert.Equal(DateTime.MinValue, loDate.Value)
             End Using

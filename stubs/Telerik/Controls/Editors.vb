@@ -250,14 +250,14 @@ Namespace Global.Telerik.WinControls.UI
             AddHandler _oTextBoxElement.TextBoxItem.TextChanged, AddressOf Item_TextChanged
         End Sub
 
-        ' Typed text that reads as a date becomes the value at once (the text is left as typed).
+        ' Typed text that reads whole in the display format becomes the value at once (the text
+        ' is left as typed); a part of a date typed so far does not.
         Private Sub Item_TextChanged(sender As Object, e As EventArgs)
             If _lWriting Then Return
             Dim lcText As String = _oTextBoxElement.TextBoxItem.Text.Trim()
             Dim ldDate As DateTime
             If lcText = "" Then Return
-            If DateTime.TryParseExact(lcText, DisplayFormat, Culture, DateTimeStyles.None, ldDate) OrElse
-               DateTime.TryParse(lcText, Culture, DateTimeStyles.None, ldDate) Then
+            If DateTime.TryParseExact(lcText, DisplayFormat, Culture, DateTimeStyles.None, ldDate) Then
                 If Nullable.Equals(_oValue, ldDate) Then Return
                 _lWriting = True
                 Try
