@@ -434,6 +434,40 @@ Public Class FormJobTests
             ' The record held is unlocked on close.
             Assert.Equal({"Unlock C1"}, loForm.Locks.ToArray())
         End Using
+
+        ' Hosted as R_RunProg hosts a program (a TemplateProgram in the program's tab), closing that
+        ' tab while editing asks with the tab's tool tip: Cancel keeps the tab, OK closes it and unlocks.
+        Using loHost As New Form(), loTabbed As New FormJobForm() With {.R_ShowCloseConfirmation = True, .FormBorderStyle = FormBorderStyle.None, .TopLevel = False}
+            Dim loDock As New Telerik.WinControls.UI.Docking.RadDock With {.Dock = DockStyle.Fill}
+            Dim loTab As New R_DocumentWindow With {.ToolTipText = "Customers"}
+            Dim loProgram As New TallaTec.Controls.Dock.TemplateProgram With {.FormBorderStyle = FormBorderStyle.None, .TopLevel = False, .Dock = DockStyle.Fill}
+            Dim loChild As New R_DocumentWindow With {.R_Form = loTabbed}
+            loHost.Controls.Add(loDock)
+            loTab.Controls.Add(loProgram)
+            loChild.Controls.Add(loTabbed)
+            loProgram.RadDockTemplate.AddDocument(loChild)
+            loDock.AddDocument(loTab)
+            AddHandler loDock.DockWindowClosing, Sub(s, e) loTabbed.R_Closing(e)
+            loTabbed.Store("C1") = New FormJobCustomer With {.CCODE = "C1", .CNAME = "ALPHA"}
+            CType(loTabbed, R_IFormAccess)._SetAccess("A,U,D,P,V")
+            loHost.Show() : loProgram.Show() : loTabbed.Show()
+            ShowC1(loTabbed)
+            loTabbed.btnEdit.PerformClick()
+            loTabbed.Locks.Clear()
+
+            Using loModal = Modal.MessageBoxes(DialogResult.Cancel)
+                loDock.CloseWindow(loTab)
+                Assert.Equal({"Close Customers? Changes that are not saved will be lost."}, loModal.Texts.ToArray())
+            End Using
+            Assert.Same(loDock, loTab.DockManager)
+            Assert.Equal(R_Conductor.e_Mode.EditMode, loTabbed.conCustomer.R_Mode)
+            Using loModal = Modal.MessageBoxes(DialogResult.OK)
+                loDock.CloseWindow(loTab)
+                Assert.Single(loModal.Texts)
+            End Using
+            Assert.Null(loTab.Parent)
+            Assert.Equal({"Unlock C1"}, loTabbed.Locks.ToArray())
+        End Using
     End Sub
 
     <Fact>

@@ -189,6 +189,12 @@ Namespace Global.Telerik.WinControls.UI.Docking
                                             If loDock IsNot Nothing Then loDock.ActiveWindow = loWindow Else ActiveWindow = loWindow
                                         End Sub
                 _oTabs.Items.Add(loTab)
+                ' A document tab has a close button, which closes it through its RadDock.
+                If TypeOf Me Is DocumentTabStrip AndAlso loWindow.DockManager IsNot Nothing Then
+                    Dim loClose As New ToolStripButton("x") With {.ToolTipText = "Close"}
+                    AddHandler loClose.Click, Sub(s, e) loWindow.DockManager.CloseWindow(loWindow)
+                    _oTabs.Items.Add(loClose)
+                End If
             Next
         End Sub
 
