@@ -150,6 +150,12 @@ Public Class BoardsGolfTests
             Assert.Equal(loHost.Sheet.R_ColorReserve, loMorning.R_GetSlotAt(1).BackColor)
             Assert.Equal(loHost.Sheet.R_ColorCheckIn, loMorning.R_GetSlotAt(2).BackColor)
             Assert.Equal(Color.Orchid, loHost.LeftOf("18:00").BackColor)
+            ' On screen, through its cover panel, a reserved tile shows its colour and the player's name.
+            Dim loAnn = loMorning.R_GetSlotAt(1)
+            Using loShot = ScreenOf(loAnn)
+                Assert.Equal(loHost.Sheet.R_ColorReserve.ToArgb(), loShot.GetPixel(6, loShot.Height - 6).ToArgb())
+                Assert.True(TextShown(loShot, loAnn, loAnn.lblReservationName))
+            End Using
 
             ' Right-click on an empty place of the afternoon flight, pick "new half day afternoon (9)".
             Dim loAfternoon = loHost.LeftOf("12:00")

@@ -100,6 +100,11 @@ Public Class BoardsRoomTests
             loRoom.R_RoomStatus = R_RoomButton.eRoomStatus.Vacant
             Assert.Equal(Color.Green, loRoom.BackColor)
             Assert.Equal(Color.White, loRoom.lblRoomNo.ForeColor)
+            ' On screen, through its cover panel, the tile shows its colour and number.
+            Using loShot = ScreenOf(loRoom)
+                Assert.Equal(Color.Green.ToArgb(), loShot.GetPixel(loShot.Width - 6, loShot.Height - 6).ToArgb())
+                Assert.True(TextShown(loShot, loRoom, loRoom.lblRoomNo))
+            End Using
             Assert.NotNull(loRoom.pnlDirty.BackgroundImage)
             Assert.NotNull(loRoom.pnlSmoking.BackgroundImage)
             ' A dirty room shows no inspection; a vacant room no luggage warning or extra bed.
@@ -109,6 +114,9 @@ Public Class BoardsRoomTests
             ' Maintenance hides the housekeeping icons; the rooming list icons stay.
             loRoom.R_RoomStatus = R_RoomButton.eRoomStatus.Maintenance
             Assert.Equal(Color.DarkOrange, loRoom.BackColor)
+            Using loShot = ScreenOf(loRoom)
+                Assert.Equal(Color.DarkOrange.ToArgb(), loShot.GetPixel(loShot.Width - 6, loShot.Height - 6).ToArgb())
+            End Using
             Assert.False(loRoom.pnlDirty.Visible OrElse loRoom.pnlExpectedArrival.Visible OrElse loRoom.pnlDiscrepancy.Visible)
             Assert.True(loRoom.pnlConnecting.Visible AndAlso loRoom.pnlDisability.Visible)
             Assert.Equal(String.Join(vbCrLf, {"* Room Status : Maintenance", "* Non_Smoking", "* Connecting Room", "* Disability Room"}), loRoom.R_ToolTip)

@@ -107,6 +107,34 @@ Friend NotInheritable Class BoardsUi
         Return loBitmap
     End Function
 
+    ''' <summary>What the screen shows of poControl once the pending paints are done.</summary>
+    Public Shared Function ScreenOf(ByVal poControl As Control) As Bitmap
+        For lnI As Integer = 1 To 5
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Next
+        Dim loArea = poControl.RectangleToScreen(poControl.ClientRectangle)
+        Dim loBitmap As New Bitmap(loArea.Width, loArea.Height)
+        Using loGraphics = Graphics.FromImage(loBitmap)
+            loGraphics.CopyFromScreen(loArea.Location, Point.Empty, loArea.Size)
+        End Using
+        Return loBitmap
+    End Function
+
+    ''' <summary>Whether poShot (of poTile) has pixels of poText's fore colour where poText lies: its text is drawn.</summary>
+    Public Shared Function TextShown(ByVal poShot As Bitmap, ByVal poTile As Control, ByVal poText As Control) As Boolean
+        Dim loArea = poTile.RectangleToClient(poText.RectangleToScreen(poText.ClientRectangle))
+        loArea.Intersect(New Rectangle(Point.Empty, poShot.Size))
+        Dim loInk = poText.ForeColor
+        For lnX As Integer = loArea.Left To loArea.Right - 1
+            For lnY As Integer = loArea.Top To loArea.Bottom - 1
+                Dim loPixel = poShot.GetPixel(lnX, lnY)
+                If Math.Abs(CInt(loPixel.R) - loInk.R) + Math.Abs(CInt(loPixel.G) - loInk.G) + Math.Abs(CInt(loPixel.B) - loInk.B) < 60 Then Return True
+            Next
+        Next
+        Return False
+    End Function
+
     Public Shared Function PrivateOf(ByVal poObject As Object, ByVal pcName As String) As Object
         Return poObject.GetType().GetField(pcName, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(poObject)
     End Function
