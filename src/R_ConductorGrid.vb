@@ -393,7 +393,7 @@ Public Class R_ConductorGrid
                 _SetCol_Other(True)
                 _SetCol_HasData(False)
             ' Add leaves the edit collection as it was, and Edit leaves the add collection as it
-            ' was. Remove does not reset R_IsCRUDActive.
+            ' was. Delete does not reset R_IsCRUDActive.
             Case R_eGridStatus.Add
                 lcStatus = "add"
                 _SetCol_Add(True)

@@ -651,8 +651,8 @@ Partial Public Class R_FormBase
     End Sub
 
     Private Sub _ReturnFromDetail(ByVal poOwnedForm As R_FormBase, ByVal poButton As Telerik.WinControls.UI.RadButton) Implements R_IFormBase._ReturnFromDetail
-        ' poButton.Name is read, so callers must pass a non-null button. _Closing only calls these
-        ' when _Button is set.
+        ' Without a button (a form opened from a menu item), the name is that of the owned form's
+        ' menu item.
         RaiseEvent R_Return_From_Detail(poOwnedForm, If(poButton IsNot Nothing, poButton.Name, poOwnedForm._ButtonItem.Name))
     End Sub
 

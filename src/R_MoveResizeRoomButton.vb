@@ -314,7 +314,7 @@ Partial Public Class R_MoveResizeRoomButton
 		_IsMouseIsInTopEdge = False
 		_IsMouseIsInBottomEdge = False
 		' Handlers are detached before Clear so buttons still held elsewhere no longer drive this
-		' helper. The handlers take the sender As Object, so no relaxed delegate stands in the way.
+		' helper.
 		For Each loControl As R_RoomButton In _oRoomButtonsCollection.Values
 			RemoveHandler loControl.MouseClick, AddressOf RoomButtonMouseClick
 			RemoveHandler loControl.MouseDown, AddressOf StartMovingOrResizing

@@ -235,7 +235,6 @@ Public Class R_PivotForm
 
     Private Sub btnExportPDF_Click(sender As Object, e As EventArgs) Handles btnExportPDF.Click
         Dim loEx As New R_Exception
-        Dim loComType As System.Type
 
 
         Try

@@ -962,29 +962,40 @@ Browsable(True)>
     ''' handler is removed before it is added.
     ''' </summary>
     Private Sub R_RadGridView_CellEditorInitialized(sender As Object, e As GridViewCellEventArgs)
-        Dim loTextBoxEditor As RadTextBoxEditor = TryCast(e.ActiveEditor, RadTextBoxEditor)
-        If loTextBoxEditor IsNot Nothing Then
-            Dim loElement As RadTextBoxEditorElement = DirectCast(loTextBoxEditor.EditorElement, RadTextBoxEditorElement)
-            RemoveHandler loElement.KeyDown, AddressOf tbElement_KeyDown
-            AddHandler loElement.KeyDown, AddressOf tbElement_KeyDown
-            RemoveHandler loElement.KeyPress, AddressOf tbElement_KeyPress
-            AddHandler loElement.KeyPress, AddressOf tbElement_KeyPress
-        End If
+        Dim loError As New R_Exception
 
-        Dim loDateEditor As RadDateTimeEditor = TryCast(e.ActiveEditor, RadDateTimeEditor)
-        If loDateEditor IsNot Nothing Then
-            Dim loDateElement As RadDateTimeEditorElement = DirectCast(loDateEditor.EditorElement, RadDateTimeEditorElement)
-            Dim loTextBox As Control = loDateElement.TextBoxElement.TextBoxItem.TextBoxControl
-            RemoveHandler loTextBox.TextChanged, AddressOf TextBoxTextChanged
-            AddHandler loTextBox.TextChanged, AddressOf TextBoxTextChanged
-            RemoveHandler loDateElement.KeyDown, AddressOf tbElement_KeyDown
-            AddHandler loDateElement.KeyDown, AddressOf tbElement_KeyDown
-        End If
+        Try
+            Dim loTextBoxEditor As RadTextBoxEditor = TryCast(e.ActiveEditor, RadTextBoxEditor)
+            If loTextBoxEditor IsNot Nothing Then
+                Dim loElement As RadTextBoxEditorElement = DirectCast(loTextBoxEditor.EditorElement, RadTextBoxEditorElement)
+                RemoveHandler loElement.KeyDown, AddressOf tbElement_KeyDown
+                AddHandler loElement.KeyDown, AddressOf tbElement_KeyDown
+                RemoveHandler loElement.KeyPress, AddressOf tbElement_KeyPress
+                AddHandler loElement.KeyPress, AddressOf tbElement_KeyPress
+            End If
 
-        Dim loCheckBoxEditor As RadCheckBoxEditor = TryCast(e.ActiveEditor, RadCheckBoxEditor)
-        If loCheckBoxEditor IsNot Nothing Then
-            RemoveHandler loCheckBoxEditor.ValueChanged, AddressOf editor_ValueChanged
-            AddHandler loCheckBoxEditor.ValueChanged, AddressOf editor_ValueChanged
+            Dim loDateEditor As RadDateTimeEditor = TryCast(e.ActiveEditor, RadDateTimeEditor)
+            If loDateEditor IsNot Nothing Then
+                Dim loDateElement As RadDateTimeEditorElement = DirectCast(loDateEditor.EditorElement, RadDateTimeEditorElement)
+                Dim loTextBox As Control = loDateElement.TextBoxElement.TextBoxItem.TextBoxControl
+                RemoveHandler loTextBox.TextChanged, AddressOf TextBoxTextChanged
+                AddHandler loTextBox.TextChanged, AddressOf TextBoxTextChanged
+                RemoveHandler loDateElement.KeyDown, AddressOf tbElement_KeyDown
+                AddHandler loDateElement.KeyDown, AddressOf tbElement_KeyDown
+            End If
+
+            Dim loCheckBoxEditor As RadCheckBoxEditor = TryCast(e.ActiveEditor, RadCheckBoxEditor)
+            If loCheckBoxEditor IsNot Nothing Then
+                RemoveHandler loCheckBoxEditor.ValueChanged, AddressOf editor_ValueChanged
+                AddHandler loCheckBoxEditor.ValueChanged, AddressOf editor_ValueChanged
+            End If
+
+        Catch ex As Exception
+            loError.Add(ex)
+        End Try
+
+        If loError.Haserror Then
+            Me._oForm.R_DisplayException(loError)
         End If
     End Sub
     Private Sub R_RadGridView_CellFormatting(ByVal sender As Object, ByVal e As Telerik.WinControls.UI.CellFormattingEventArgs) Handles Me.CellFormatting

@@ -100,7 +100,6 @@ Partial Public Class R_RadGridViewDragDrop
             ' returns the same list instance. This forces the grid to rebind.
             DirectCast(Me.DataSource, BindingSource).DataSource = Nothing
             DirectCast(Me.DataSource, BindingSource).DataSource = loListEntityResult
-            ' As R_RadGridUnbound does: the loaded grid is Normal, so R_SaveBatch is enabled again after Init.
             If _ConductorGrid IsNot Nothing Then
                 _ConductorGrid.R_NotifyAll(R_eGridStatus.Normal)
             End If

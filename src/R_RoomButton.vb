@@ -183,6 +183,8 @@ Public Class R_RoomButton
 
         ' The direction is restored first, so the size is checked against its own minimum (a
         ' top-to-down tile may be narrower than a left-to-right one).
+        ' Only 0 (LeftToRight) and 1 (TopToDown) match a case in the setter. Any other number is
+        ' stored, but the layout and minimum size stay as they were.
         R_RoomStatusDirection = CInt(poRoomProperties.RoomDirection)
         Me.Left = Integer.Parse(poRoomProperties.Left, _EnCultureInfo)
         Me.Top = Integer.Parse(poRoomProperties.Top, _EnCultureInfo)

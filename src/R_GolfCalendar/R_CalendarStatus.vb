@@ -445,7 +445,6 @@ Public Class R_CalendarStatus
         End If
     End Sub
     Public Sub R_UpdateNote(pcPeriod As String, poNote As R_NoteDTO)
-        ' The period substrings are converted to integers for the Date constructor.
         ' Only the first non-status event on that date is replaced.
         Dim loRemoveEvent = From anEvent In _events Where anEvent.EventDate = New Date(CInt(pcPeriod.Substring(0, 4)), CInt(pcPeriod.Substring(4, 2)), poNote.NoteDate, 0, 0, 0, DateTimeKind.Unspecified) AndAlso anEvent.IsStatusEvent = False
         If (loRemoveEvent.Count > 0) Then
