@@ -109,8 +109,18 @@ Public Class DeviceJobTests
     Public Sub TakingPictureButtonHandsOverTheCapturedFrame()
         Using loHost As New DeviceHost(Of R_TakingPictureButton)
             loHost.Show()
-            Dim laSteps As New List(Of String)
             Dim loForm As R_TakingPictureForm = Nothing
+            ' Closed without saving: the camera is released and nothing is handed over.
+            Using Modal.Forms(Of R_TakingPictureForm)(Sub(f)
+                                                          loForm = f
+                                                          f.rrbChangeCamera.PerformClick()
+                                                      End Sub)
+                loHost.Button.PerformClick()
+            End Using
+            Assert.Null(GetType(R_TakingPictureForm).GetField("_frameSource", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(loForm))
+            Assert.Equal(0, loHost.Results)
+
+            Dim laSteps As New List(Of String)
             Dim laShown As Byte() = Nothing
             Using loDialog = Modal.Forms(Of R_TakingPictureForm)(
                 Sub(f)
@@ -136,22 +146,6 @@ Public Class DeviceJobTests
                 Assert.Equal(Imaging.ImageFormat.Jpeg.Guid, loImage.RawFormat.Guid)
                 Assert.Equal(New Size(320, 240), loImage.Size)
             End Using
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub TakingPictureClosedWithoutSavingReleasesTheCamera()
-        Using loHost As New DeviceHost(Of R_TakingPictureButton)
-            loHost.Show()
-            Dim loForm As R_TakingPictureForm = Nothing
-            Using Modal.Forms(Of R_TakingPictureForm)(Sub(f)
-                                                          loForm = f
-                                                          f.rrbChangeCamera.PerformClick()
-                                                      End Sub)
-                loHost.Button.PerformClick()
-            End Using
-            Assert.Null(GetType(R_TakingPictureForm).GetField("_frameSource", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(loForm))
-            Assert.Equal(0, loHost.Results)
         End Using
     End Sub
 

@@ -473,12 +473,16 @@ Public Class FormJobTests
     <Fact>
     Public Sub F15_InitFromMasterSetsTheIconFromResources()
         Using loForm As New FormJobForm()
-            Dim loBefore = loForm.Icon
             loForm._InitFromMaster(Nothing, R_eFormModel.MainForm, Nothing)
             Dim loResources As New Resources.ResourceManager("TallaTec.Resources", GetType(R_FormBase).Assembly)
             Dim loIcon = CType(loResources.GetObject("icon"), Drawing.Icon)
-            Assert.NotSame(loBefore, loForm.Icon)
-            Assert.Equal(loIcon.Size, loForm.Icon.Size)
+            Dim loBytes = Function(poIcon As Drawing.Icon)
+                              Using loStream As New IO.MemoryStream()
+                                  poIcon.Save(loStream)
+                                  Return loStream.ToArray()
+                              End Using
+                          End Function
+            Assert.Equal(loBytes(loIcon), loBytes(loForm.Icon))
         End Using
     End Sub
 

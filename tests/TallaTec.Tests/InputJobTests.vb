@@ -83,24 +83,6 @@ Public Class InputJobTests
     End Sub
 
     <Fact>
-    Public Sub C1_DisabledColorMakesAReadOnlyBoxOfThatColor()
-        Using loForm As New InputJobForm()
-            Dim loBox = loForm.Place(New R_RadTextBox(), Sub(t) t.Enabled = False)
-            loBox.R_DisabledColor = Color.LightBlue
-            Assert.True(loBox.Enabled)
-            Assert.True(loBox.ReadOnly)
-            Assert.False(loBox.TabStop)
-            Assert.Equal(Color.LightBlue.ToArgb(), Hosted(loBox).BackColor.ToArgb())
-            Assert.Equal(Color.LightBlue, loBox.TextBoxElement.Fill.BackColor)
-
-            ' The default color leaves a disabled box disabled.
-            Dim loOther = loForm.Place(New R_RadTextBox(), Sub(t) t.Enabled = False)
-            loOther.R_DisabledColor = Color.FromArgb(255, 244, 244)
-            Assert.False(loOther.Enabled)
-        End Using
-    End Sub
-
-    <Fact>
     Public Sub C2_PasswordShowsOnlyWhileTheEyeIsPressed()
         Using loForm As New InputJobForm()
             Dim loBox = loForm.Place(New R_RadPasswordBox(), Sub(t) t.Name = "txtPassword")

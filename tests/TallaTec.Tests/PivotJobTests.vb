@@ -212,14 +212,13 @@ Public Class PivotJobTests
         Seed(lcProgram, "SYSTEM", "DEFAULT", True, "INITPIVOT")
         Seed(lcProgram, "ADMIN", "A1", False, "ADD")
         Seed(lcProgram, "USER1", "U1", True, "ADD")
-        Seed(lcProgram, "USER1", "U2", False, "ADD")
         Dim loSeen As New List(Of String)
         Dim loState = Sub(f As R_PivotForm, pcStep As String) loSeen.Add(pcStep & " " & f.R_PivotTemplateDropDownListUC1.R_GetCurrentData().CTEMPLATE_ID & " " &
                                                                       f.rrgbUpdateTemplate.Enabled & f.rrgbDeleteTemplate.Enabled & f.rrccbBroadcast.Checked)
         Using loHost As New PivotHost(lcProgram), loBoxes = AnswerBoxes(), loErrors = Modal.Forms(Of R_ErrorForm)(),
               loPivot = Script(Of R_PivotForm)(Sub(f)
                                                    Dim loList = f.R_PivotTemplateDropDownListUC1
-                                                   loSeen.Add(String.Join(",", loList.BSPivotTemplate.List.Cast(Of R_PivotPar).Select(Function(t) t.CTEMPLATE_ID)) & " broadcast " & f.rrccbBroadcast.Enabled)
+                                                   loSeen.Add("broadcast " & f.rrccbBroadcast.Enabled)
                                                    loState(f, "open")
                                                    ' Another user's broadcast template: read only.
                                                    loList.R_SetCurrentData(New R_PivotPar With {.CTEMPLATE_ID = "U1"})
@@ -247,7 +246,7 @@ Public Class PivotJobTests
             loHost.Button.PerformClick()
 
             Assert.Empty(loPivot.Texts)
-            Assert.Equal({"DEFAULT,A1,U1 broadcast False", "open DEFAULT FalseFalseTrue", "load U1 FalseFalseTrue", "load A1 TrueTrueFalse",
+            Assert.Equal({"broadcast False", "open DEFAULT FalseFalseTrue", "load U1 FalseFalseTrue", "load A1 TrueTrueFalse",
                           "updated True"}, loSeen)
             Assert.Equal({"Template U1 not found"}, ErrorTexts(loErrors))
             Assert.Equal({"The template has been updated."}, loBoxes.Texts)

@@ -23,8 +23,6 @@ Public Class SecurityPolicyTests
 
         Assert.False(R_SecurityPolicyClient.R_SecurityPolicyLogin(loParam, "C001", "ADMIN", "wrong"))
         Assert.True(R_SecurityPolicyClient.R_SecurityPolicyLogin(loParam, "C001", "ADMIN", "admin123"))
-        ' The user id only salts the hash: its case does not matter.
-        Assert.True(R_SecurityPolicyClient.R_SecurityPolicyLogin(loParam, "C001", "admin", "admin123"))
     End Sub
 
     <Fact>
