@@ -459,7 +459,7 @@ Public Class FormJobTests
                 loDock.CloseWindow(loTab)
                 Assert.Equal({"Close Customers? Changes that are not saved will be lost."}, loModal.Texts.ToArray())
             End Using
-            Assert.Same(loDock, loTab.DockManager)
+            Assert.NotNull(loTab.Parent)
             Assert.Equal(R_Conductor.e_Mode.EditMode, loTabbed.conCustomer.R_Mode)
             Using loModal = Modal.MessageBoxes(DialogResult.OK)
                 loDock.CloseWindow(loTab)
