@@ -15,21 +15,17 @@ Namespace Global.Telerik.WinControls.UI
         Private _cLast As String = ""
         Private _lSetting As Boolean
 
-        Public Shadows Event KeyDown As KeyEventHandler
-        Public Shadows Event KeyPress As KeyPressEventHandler
+        Friend Shadows Event KeyPress As KeyPressEventHandler
         Public Shadows Event KeyUp As KeyEventHandler
         Public Event LostFocus As EventHandler
-        Public Event GotFocus As EventHandler
 
         Public Sub New()
             _oBox = New TextBox()
             _oBox.BorderStyle = BorderStyle.FixedSingle
             AddHandler _oBox.TextChanged, AddressOf Box_TextChanged
-            AddHandler _oBox.KeyDown, Sub(s, e) RaiseEvent KeyDown(Me, e)
             AddHandler _oBox.KeyPress, Sub(s, e) RaiseEvent KeyPress(Me, e)
             AddHandler _oBox.KeyUp, Sub(s, e) RaiseEvent KeyUp(Me, e)
             AddHandler _oBox.LostFocus, Sub(s, e) RaiseEvent LostFocus(Me, e)
-            AddHandler _oBox.GotFocus, Sub(s, e) RaiseEvent GotFocus(Me, e)
             AddHandler _oBox.Click, Sub(s, e) OnClick(e)
         End Sub
 
@@ -101,7 +97,7 @@ Namespace Global.Telerik.WinControls.UI
             End Set
         End Property
 
-        Public Property Multiline As Boolean
+        Friend Property Multiline As Boolean
             Get
                 Return _oBox.Multiline
             End Get
@@ -110,7 +106,7 @@ Namespace Global.Telerik.WinControls.UI
             End Set
         End Property
 
-        Public Property AcceptsReturn As Boolean
+        Friend Property AcceptsReturn As Boolean
             Get
                 Return _oBox.AcceptsReturn
             End Get
@@ -119,16 +115,7 @@ Namespace Global.Telerik.WinControls.UI
             End Set
         End Property
 
-        Public Property AcceptsTab As Boolean
-            Get
-                Return _oBox.AcceptsTab
-            End Get
-            Set(value As Boolean)
-                _oBox.AcceptsTab = value
-            End Set
-        End Property
-
-        Public Property PasswordChar As Char
+        Friend Property PasswordChar As Char
             Get
                 Return _oBox.PasswordChar
             End Get
@@ -137,79 +124,7 @@ Namespace Global.Telerik.WinControls.UI
             End Set
         End Property
 
-        Public Property UseSystemPasswordChar As Boolean
-            Get
-                Return _oBox.UseSystemPasswordChar
-            End Get
-            Set(value As Boolean)
-                _oBox.UseSystemPasswordChar = value
-            End Set
-        End Property
-
-        Public Property TextAlign As HorizontalAlignment
-            Get
-                Return _oBox.TextAlign
-            End Get
-            Set(value As HorizontalAlignment)
-                _oBox.TextAlign = value
-            End Set
-        End Property
-
-        Public Property CharacterCasing As CharacterCasing
-            Get
-                Return _oBox.CharacterCasing
-            End Get
-            Set(value As CharacterCasing)
-                _oBox.CharacterCasing = value
-            End Set
-        End Property
-
-        Public Property ScrollBars As ScrollBars
-            Get
-                Return _oBox.ScrollBars
-            End Get
-            Set(value As ScrollBars)
-                _oBox.ScrollBars = value
-            End Set
-        End Property
-
-        Public Property WordWrap As Boolean
-            Get
-                Return _oBox.WordWrap
-            End Get
-            Set(value As Boolean)
-                _oBox.WordWrap = value
-            End Set
-        End Property
-
-        Public Property NullText As String
-
-        Public Property SelectionStart As Integer
-            Get
-                Return _oBox.SelectionStart
-            End Get
-            Set(value As Integer)
-                _oBox.SelectionStart = value
-            End Set
-        End Property
-
-        Public Property SelectionLength As Integer
-            Get
-                Return _oBox.SelectionLength
-            End Get
-            Set(value As Integer)
-                _oBox.SelectionLength = value
-            End Set
-        End Property
-
-        Public Property SelectedText As String
-            Get
-                Return _oBox.SelectedText
-            End Get
-            Set(value As String)
-                _oBox.SelectedText = value
-            End Set
-        End Property
+        Friend Property NullText As String
 
         Public Sub SelectAll()
             _oBox.SelectAll()
@@ -270,7 +185,7 @@ Namespace Global.Telerik.WinControls.UI
         Public ReadOnly Property TextBoxItem As RadTextBoxItem
         Public ReadOnly Property Fill As New FillPrimitive()
         Public ReadOnly Property Border As New BorderPrimitive()
-        Public Property ShowBorder As Boolean = True
+        Friend Property ShowBorder As Boolean = True
 
         Public Overrides Property Text As String
             Get
@@ -289,8 +204,6 @@ Namespace Global.Telerik.WinControls.UI
         Private ReadOnly _oElement As RadTextBoxElement
 
         Public Event TextChanging As TextChangingEventHandler
-        Public Event ReadOnlyChanged As EventHandler
-        Public Event MultilineChanged As EventHandler
 
         Public Sub New()
             Me.New(New RadTextBoxElement())
@@ -305,7 +218,7 @@ Namespace Global.Telerik.WinControls.UI
             Size = New Size(100, 20)
         End Sub
 
-        Protected ReadOnly Property BaseTextBoxElement As RadTextBoxElement
+        Friend ReadOnly Property BaseTextBoxElement As RadTextBoxElement
             Get
                 Return _oElement
             End Get
@@ -319,7 +232,7 @@ Namespace Global.Telerik.WinControls.UI
             OnTextChanged(e)
         End Sub
 
-        Protected Overridable Sub OnTextChanging(ByVal e As TextChangingEventArgs)
+        Friend Overridable Sub OnTextChanging(ByVal e As TextChangingEventArgs)
             RaiseEvent TextChanging(Me, e)
         End Sub
 
@@ -340,7 +253,6 @@ Namespace Global.Telerik.WinControls.UI
             Set(value As Boolean)
                 If value = _oElement.TextBoxItem.Multiline Then Return
                 _oElement.TextBoxItem.Multiline = value
-                RaiseEvent MultilineChanged(Me, EventArgs.Empty)
             End Set
         End Property
 
@@ -350,15 +262,6 @@ Namespace Global.Telerik.WinControls.UI
             End Get
             Set(value As Boolean)
                 _oElement.TextBoxItem.AcceptsReturn = value
-            End Set
-        End Property
-
-        Public Property AcceptsTab As Boolean
-            Get
-                Return _oElement.TextBoxItem.AcceptsTab
-            End Get
-            Set(value As Boolean)
-                _oElement.TextBoxItem.AcceptsTab = value
             End Set
         End Property
 
@@ -374,7 +277,6 @@ Namespace Global.Telerik.WinControls.UI
         End Property
 
         Protected Overridable Sub OnReadOnlyChanged(ByVal e As EventArgs)
-            RaiseEvent ReadOnlyChanged(Me, e)
         End Sub
 
         Public Property MaxLength As Integer
@@ -395,15 +297,6 @@ Namespace Global.Telerik.WinControls.UI
             End Set
         End Property
 
-        Public Property UseSystemPasswordChar As Boolean
-            Get
-                Return _oElement.TextBoxItem.UseSystemPasswordChar
-            End Get
-            Set(value As Boolean)
-                _oElement.TextBoxItem.UseSystemPasswordChar = value
-            End Set
-        End Property
-
         Public Property NullText As String
             Get
                 Return _oElement.TextBoxItem.NullText
@@ -412,73 +305,6 @@ Namespace Global.Telerik.WinControls.UI
                 _oElement.TextBoxItem.NullText = value
             End Set
         End Property
-
-        Public Property TextAlign As HorizontalAlignment
-            Get
-                Return _oElement.TextBoxItem.TextAlign
-            End Get
-            Set(value As HorizontalAlignment)
-                _oElement.TextBoxItem.TextAlign = value
-            End Set
-        End Property
-
-        Public Property CharacterCasing As CharacterCasing
-            Get
-                Return _oElement.TextBoxItem.CharacterCasing
-            End Get
-            Set(value As CharacterCasing)
-                _oElement.TextBoxItem.CharacterCasing = value
-            End Set
-        End Property
-
-        Public Property ScrollBars As ScrollBars
-            Get
-                Return _oElement.TextBoxItem.ScrollBars
-            End Get
-            Set(value As ScrollBars)
-                _oElement.TextBoxItem.ScrollBars = value
-            End Set
-        End Property
-
-        Public Property WordWrap As Boolean
-            Get
-                Return _oElement.TextBoxItem.WordWrap
-            End Get
-            Set(value As Boolean)
-                _oElement.TextBoxItem.WordWrap = value
-            End Set
-        End Property
-
-        Public Property SelectionStart As Integer
-            Get
-                Return _oElement.TextBoxItem.SelectionStart
-            End Get
-            Set(value As Integer)
-                _oElement.TextBoxItem.SelectionStart = value
-            End Set
-        End Property
-
-        Public Property SelectionLength As Integer
-            Get
-                Return _oElement.TextBoxItem.SelectionLength
-            End Get
-            Set(value As Integer)
-                _oElement.TextBoxItem.SelectionLength = value
-            End Set
-        End Property
-
-        Public Property SelectedText As String
-            Get
-                Return _oElement.TextBoxItem.SelectedText
-            End Get
-            Set(value As String)
-                _oElement.TextBoxItem.SelectedText = value
-            End Set
-        End Property
-
-        Public Sub SelectAll()
-            _oElement.TextBoxItem.SelectAll()
-        End Sub
 
         Public Sub Clear()
             Text = ""
@@ -564,19 +390,9 @@ Namespace Global.Telerik.WinControls.UI
         End Property
     End Class
 
-    ''' <summary>A text box that suggests from its AutoCompleteDataSource (plain here: a text box).</summary>
+    ''' <summary>An auto-complete box (plain here: a text box).</summary>
     Public Class RadAutoCompleteBox
         Inherits RadTextBoxBase
-
-        Public ReadOnly Property TextBoxElement As RadTextBoxElement
-            Get
-                Return BaseTextBoxElement
-            End Get
-        End Property
-
-        Public Property AutoCompleteDataSource As Object
-        Public Property AutoCompleteDisplayMember As String
-        Public Property AutoCompleteValueMember As String
     End Class
 
 End Namespace
