@@ -21,9 +21,6 @@ Namespace Global.Telerik.WinControls.UI
         Private _nDecimalPlaces As Integer
         Private _lThousandsSeparator As Boolean
 
-        Public Event ValueChanging As CancelEventHandler
-        Public Event ValueChanged As EventHandler
-
         Public Sub New()
             MyBase.New(New RadSpinElement())
             AddHandler SpinElement.TextBoxItem.LostFocus, Sub(s, e) CommitText()
@@ -36,7 +33,7 @@ Namespace Global.Telerik.WinControls.UI
             End Get
         End Property
 
-        Public Property Increment As Decimal = 1D
+        Friend Property Increment As Decimal = 1D
         Public Property Maximum As Decimal
             Get
                 Return _nMaximum
@@ -79,23 +76,12 @@ Namespace Global.Telerik.WinControls.UI
                     WriteValue()
                     Return
                 End If
-                Dim loArgs As New CancelEventArgs()
-                RaiseEvent ValueChanging(Me, loArgs)
-                If loArgs.Cancel Then
-                    WriteValue()
-                    Return
-                End If
                 _nValue = value
                 WriteValue()
-                OnValueChanged(EventArgs.Empty)
             End Set
         End Property
 
-        Protected Overridable Sub OnValueChanged(ByVal e As EventArgs)
-            RaiseEvent ValueChanged(Me, e)
-        End Sub
-
-        Public Sub PerformStep(ByVal pnStep As Decimal)
+        Friend Sub PerformStep(ByVal pnStep As Decimal)
             Value = _nValue + pnStep
         End Sub
 
@@ -141,12 +127,9 @@ Namespace Global.Telerik.WinControls.UI
         Private ReadOnly _oCalendar As MonthCalendar
         Private _oCulture As CultureInfo
 
-        Public Event SelectionChanged As EventHandler
-
         Public Sub New()
             _oCalendar = New MonthCalendar()
             _oCalendar.MaxSelectionCount = 1
-            AddHandler _oCalendar.DateSelected, Sub(s, e) RaiseEvent SelectionChanged(Me, EventArgs.Empty)
             HostControl(_oCalendar)
             Size = New Size(230, 170)
         End Sub
@@ -237,9 +220,6 @@ Namespace Global.Telerik.WinControls.UI
         Private _cCustomFormat As String
         Private _cNullText As String
 
-        Public Event ValueChanging As CancelEventHandler
-        Public Event ValueChanged As EventHandler
-
         Private _lWriting As Boolean
 
         Public Sub New()
@@ -292,7 +272,7 @@ Namespace Global.Telerik.WinControls.UI
         End Function
 
         ''' <summary>The calendar's culture formats and reads the dates.</summary>
-        Public Property Culture As CultureInfo
+        Friend Property Culture As CultureInfo
             Get
                 Return Calendar.Culture
             End Get
@@ -302,10 +282,7 @@ Namespace Global.Telerik.WinControls.UI
             End Set
         End Property
 
-        Public Property MinDate As DateTime = New DateTime(1900, 1, 1)
-        Public Property MaxDate As DateTime = New DateTime(9998, 12, 31)
-
-        Public Property Format As DateTimePickerFormat
+        Friend Property Format As DateTimePickerFormat
             Get
                 Return _eFormat
             End Get
@@ -315,7 +292,7 @@ Namespace Global.Telerik.WinControls.UI
             End Set
         End Property
 
-        Public Property CustomFormat As String
+        Friend Property CustomFormat As String
             Get
                 Return _cCustomFormat
             End Get
@@ -356,19 +333,12 @@ Namespace Global.Telerik.WinControls.UI
                     WriteText()
                     Return
                 End If
-                Dim loArgs As New CancelEventArgs()
-                RaiseEvent ValueChanging(Me, loArgs)
-                If loArgs.Cancel Then
-                    WriteText()
-                    Return
-                End If
                 _oValue = value
                 WriteText()
-                RaiseEvent ValueChanged(Me, EventArgs.Empty)
             End Set
         End Property
 
-        Public Sub SetToNullValue()
+        Friend Sub SetToNullValue()
             Value = Nothing
         End Sub
 
@@ -390,18 +360,12 @@ Namespace Global.Telerik.WinControls.UI
         Private ReadOnly _oElement As RadDateTimePickerElement
         Private _oDropDown As ToolStripDropDown
 
-        Public Event ValueChanging As CancelEventHandler
-        Public Event ValueChanged As EventHandler
         Public Event Opening As CancelEventHandler
-        Public Event Opened As EventHandler
-        Public Event Closing As CancelEventHandler
         Public Event Closed As EventHandler
 
         Public Sub New()
             _oElement = New RadDateTimePickerElement()
             RootElement.Children.Add(_oElement)
-            AddHandler _oElement.ValueChanging, Sub(s, e) RaiseEvent ValueChanging(Me, e)
-            AddHandler _oElement.ValueChanged, Sub(s, e) OnValueChanged(e)
             AddHandler _oElement.TextBoxElement.TextBoxItem.TextChanged, Sub(s, e) OnTextChanged(e)
             HostControl(_oElement.TextBoxElement.TextBoxItem.HostedControl)
             Size = New Size(164, 20)
@@ -412,10 +376,6 @@ Namespace Global.Telerik.WinControls.UI
                 Return _oElement
             End Get
         End Property
-
-        Protected Overridable Sub OnValueChanged(ByVal e As EventArgs)
-            RaiseEvent ValueChanged(Me, e)
-        End Sub
 
         ''' <summary>The date, or DateTime.MinValue while empty; MinValue sets it empty.</summary>
         <Bindable(True)>
@@ -465,33 +425,6 @@ Namespace Global.Telerik.WinControls.UI
             End Set
         End Property
 
-        Public Property Culture As CultureInfo
-            Get
-                Return _oElement.Culture
-            End Get
-            Set(value As CultureInfo)
-                _oElement.Culture = value
-            End Set
-        End Property
-
-        Public Property MinDate As DateTime
-            Get
-                Return _oElement.MinDate
-            End Get
-            Set(value As DateTime)
-                _oElement.MinDate = value
-            End Set
-        End Property
-
-        Public Property MaxDate As DateTime
-            Get
-                Return _oElement.MaxDate
-            End Get
-            Set(value As DateTime)
-                _oElement.MaxDate = value
-            End Set
-        End Property
-
         Public Overrides Property Text As String
             Get
                 Return _oElement.TextBoxElement.TextBoxItem.Text
@@ -506,7 +439,7 @@ Namespace Global.Telerik.WinControls.UI
         End Sub
 
         ''' <summary>Opens the calendar under the box (Opening can cancel); picking a date sets Value.</summary>
-        Public Sub ShowDropDown()
+        Friend Sub ShowDropDown()
             Dim loArgs As New CancelEventArgs()
             RaiseEvent Opening(Me, loArgs)
             If loArgs.Cancel Then Return
@@ -523,14 +456,10 @@ Namespace Global.Telerik.WinControls.UI
                                                  End Sub
             AddHandler _oDropDown.Closed, Sub(s, e) RaiseEvent Closed(Me, EventArgs.Empty)
             _oDropDown.Show(Me, New Point(0, Height))
-            RaiseEvent Opened(Me, EventArgs.Empty)
         End Sub
 
-        Public Sub CloseDropDown()
+        Friend Sub CloseDropDown()
             If _oDropDown Is Nothing Then Return
-            Dim loArgs As New CancelEventArgs()
-            RaiseEvent Closing(Me, loArgs)
-            If loArgs.Cancel Then Return
             _oDropDown.Close()
             _oDropDown = Nothing
         End Sub
@@ -551,14 +480,12 @@ Namespace Global.Telerik.WinControls.UI
 
         Private _oValue As DateTime?
 
-        Public Event ValueChanged As EventHandler
-
         Public Sub New()
             AddHandler BaseTextBoxElement.TextBoxItem.LostFocus, Sub(s, e) CommitText()
         End Sub
 
-        Public Property Culture As CultureInfo = CultureInfo.CurrentCulture
-        Public Property Format As String
+        Friend Property Culture As CultureInfo = CultureInfo.CurrentCulture
+        Friend Property Format As String
 
         <Bindable(True)>
         Public Property Value As DateTime?
@@ -569,7 +496,6 @@ Namespace Global.Telerik.WinControls.UI
                 If Nullable.Equals(value, _oValue) Then Return
                 _oValue = value
                 WriteText()
-                RaiseEvent ValueChanged(Me, EventArgs.Empty)
             End Set
         End Property
 
@@ -602,7 +528,7 @@ Namespace Global.Telerik.WinControls.UI
         Public Property ShowSystemColors As Boolean = True
         Public Property ShowWebColors As Boolean = True
         Public Property ShowProfessionalColors As Boolean = True
-        Public Property ShowCustomColors As Boolean = True
+        Friend Property ShowCustomColors As Boolean = True
     End Class
 
     ''' <summary>A color dialog (shown as a WinForms ColorDialog).</summary>
@@ -610,9 +536,9 @@ Namespace Global.Telerik.WinControls.UI
         Inherits Component
 
         Public ReadOnly Property ColorDialogForm As New RadColorDialogForm()
-        Public Property SelectedColor As Color
+        Friend Property SelectedColor As Color
 
-        Public Function ShowDialog(ByVal poOwner As IWin32Window) As DialogResult
+        Friend Function ShowDialog(ByVal poOwner As IWin32Window) As DialogResult
             Using loDialog As New System.Windows.Forms.ColorDialog()
                 loDialog.Color = SelectedColor
                 loDialog.FullOpen = ColorDialogForm.ShowCustomColors
@@ -630,8 +556,6 @@ Namespace Global.Telerik.WinControls.UI
         Private ReadOnly _oBox As TextBox
         Private ReadOnly _oButton As Button
         Private _oValue As Color = Color.Empty
-
-        Public Event ValueChanged As EventHandler
 
         Public Sub New()
             _oBox = New TextBox()
@@ -656,13 +580,12 @@ Namespace Global.Telerik.WinControls.UI
                 _oValue = value
                 _oBox.Text = If(value.IsEmpty, "", If(value.IsNamedColor, value.Name, value.R & "," & value.G & "," & value.B))
                 _oBox.BackColor = If(value.IsEmpty OrElse value.A < 255, SystemColors.Window, value)
-                RaiseEvent ValueChanged(Me, EventArgs.Empty)
             End Set
         End Property
 
         Public ReadOnly Property ColorDialog As New RadColorDialog()
 
-        Public Sub ShowColorDialog()
+        Friend Sub ShowColorDialog()
             ColorDialog.SelectedColor = _oValue
             If ColorDialog.ShowDialog(Me) = DialogResult.OK Then Value = ColorDialog.SelectedColor
         End Sub
