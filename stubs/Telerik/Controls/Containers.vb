@@ -45,7 +45,7 @@ End Namespace
 
 Namespace Global.Telerik.WinControls.UI
 
-    Public Class RadLabelElement
+    Friend Class RadLabelElement
         Inherits LightVisualElement
     End Class
 
@@ -62,12 +62,12 @@ Namespace Global.Telerik.WinControls.UI
             Size = New Size(40, 18)
         End Sub
 
-        Public ReadOnly Property LabelElement As New RadLabelElement()
-        Public Property TextAlignment As ContentAlignment = ContentAlignment.TopLeft
-        Public Property BorderVisible As Boolean
-        Public Property TextWrap As Boolean = True
+        Friend ReadOnly Property LabelElement As New RadLabelElement()
+        Friend Property TextAlignment As ContentAlignment = ContentAlignment.TopLeft
+        Friend Property BorderVisible As Boolean
+        Friend Property TextWrap As Boolean = True
         Public Property Image As Image
-        Public Property ImageAlignment As ContentAlignment = ContentAlignment.MiddleLeft
+        Friend Property ImageAlignment As ContentAlignment = ContentAlignment.MiddleLeft
 
         <Browsable(True), DefaultValue(True)>
         Public Overrides Property AutoSize As Boolean
@@ -207,7 +207,7 @@ Namespace Global.Telerik.WinControls.UI
         End Sub
 
         Public ReadOnly Property PanelElement As New RadPanelElement()
-        Public Property TextAlignment As ContentAlignment = ContentAlignment.MiddleLeft
+        Friend Property TextAlignment As ContentAlignment = ContentAlignment.MiddleLeft
 
         Protected Overrides Sub OnPaint(e As PaintEventArgs)
             MyBase.OnPaint(e)
@@ -241,16 +241,7 @@ Namespace Global.Telerik.WinControls.UI
             Size = New Size(200, 100)
         End Sub
 
-        Public ReadOnly Property PanelContainer As New ScrollablePanelContainer()
-
-        Public Property AutoScroll As Boolean
-            Get
-                Return PanelContainer.AutoScroll
-            End Get
-            Set(value As Boolean)
-                PanelContainer.AutoScroll = value
-            End Set
-        End Property
+        Friend ReadOnly Property PanelContainer As New ScrollablePanelContainer()
     End Class
 
     ''' <summary>
@@ -265,9 +256,7 @@ Namespace Global.Telerik.WinControls.UI
         Private _lExpanded As Boolean = True
         Private _nExpandedHeight As Integer
 
-        Public Event Expanding As CancelEventHandler
         Public Event Expanded As EventHandler
-        Public Event Collapsing As CancelEventHandler
         Public Event Collapsed As EventHandler
 
         Public Sub New()
@@ -319,22 +308,16 @@ Namespace Global.Telerik.WinControls.UI
             End Set
         End Property
 
-        Public Sub Expand()
+        Friend Sub Expand()
             If _lExpanded Then Return
-            Dim loArgs As New CancelEventArgs()
-            RaiseEvent Expanding(Me, loArgs)
-            If loArgs.Cancel Then Return
             _lExpanded = True
             _oContent.Visible = True
             If _nExpandedHeight > 0 Then Height = _nExpandedHeight
             RaiseEvent Expanded(Me, EventArgs.Empty)
         End Sub
 
-        Public Sub Collapse()
+        Friend Sub Collapse()
             If Not _lExpanded Then Return
-            Dim loArgs As New CancelEventArgs()
-            RaiseEvent Collapsing(Me, loArgs)
-            If loArgs.Cancel Then Return
             _lExpanded = False
             _nExpandedHeight = Height
             _oContent.Visible = False
@@ -405,10 +388,9 @@ Namespace Global.Telerik.WinControls.UI
         Public Property StripButtons As StripViewButtons = StripViewButtons.Auto
     End Class
 
-    ''' <summary>A page of a page view: a panel with a title.</summary>
-    Public Class RadPageViewPage
+    ''' <summary>A page of a page view (a panel).</summary>
+    Friend Class RadPageViewPage
         Inherits Panel
-        Public Property Title As String
     End Class
 
     ''' <summary>Pages shown one at a time; the selected page fills the view.</summary>
@@ -417,8 +399,6 @@ Namespace Global.Telerik.WinControls.UI
 
         Private _oSelectedPage As RadPageViewPage
 
-        Public Event SelectedPageChanged As EventHandler
-
         Public Sub New()
             RootElement.Children.Add(ViewElement)
             Size = New Size(400, 300)
@@ -426,13 +406,13 @@ Namespace Global.Telerik.WinControls.UI
 
         Public ReadOnly Property ViewElement As RadPageViewElement = New RadPageViewStripElement()
 
-        Public ReadOnly Property Pages As List(Of RadPageViewPage)
+        Friend ReadOnly Property Pages As List(Of RadPageViewPage)
             Get
                 Return Controls.OfType(Of RadPageViewPage)().ToList()
             End Get
         End Property
 
-        Public Property SelectedPage As RadPageViewPage
+        Friend Property SelectedPage As RadPageViewPage
             Get
                 Return _oSelectedPage
             End Get
@@ -442,7 +422,6 @@ Namespace Global.Telerik.WinControls.UI
                 For Each loPage As RadPageViewPage In Pages
                     loPage.Visible = (loPage Is value)
                 Next
-                RaiseEvent SelectedPageChanged(Me, EventArgs.Empty)
             End Set
         End Property
 
@@ -455,7 +434,7 @@ Namespace Global.Telerik.WinControls.UI
         End Sub
     End Class
 
-    Public Class RadProgressBarElement
+    Friend Class RadProgressBarElement
         Inherits LightVisualElement
     End Class
 
@@ -476,17 +455,7 @@ Namespace Global.Telerik.WinControls.UI
             Size = New Size(130, 24)
         End Sub
 
-        Public ReadOnly Property ProgressBarElement As New RadProgressBarElement()
-
-        Public Property Minimum As Integer
-            Get
-                Return _nMinimum
-            End Get
-            Set(value As Integer)
-                _nMinimum = value
-                Invalidate()
-            End Set
-        End Property
+        Friend ReadOnly Property ProgressBarElement As New RadProgressBarElement()
 
         Public Property Maximum As Integer
             Get
@@ -539,7 +508,7 @@ Namespace Global.Telerik.WinControls.UI
             If poViewport IsNot Nothing Then Children.Add(poViewport)
         End Sub
 
-        Public Property Viewport As RadElement
+        Friend Property Viewport As RadElement
         Public Property ShowBorder As Boolean
     End Class
 
