@@ -31,11 +31,7 @@ Namespace Global.Telerik.WinControls.UI
 
     Public Class PopupCloseInfo
         Public Sub New(ByVal peReason As RadPopupCloseReason, ByVal poContext As Object)
-            CloseReason = peReason
-            Context = poContext
         End Sub
-        Public ReadOnly Property CloseReason As RadPopupCloseReason
-        Public ReadOnly Property Context As Object
         Public Property Closed As Boolean
     End Class
 
@@ -43,17 +39,7 @@ Namespace Global.Telerik.WinControls.UI
     Public Class RadMenuItemBase
         Inherits LightVisualElement
 
-        Public ReadOnly Property Items As New RadItemOwnerCollection()
-        Public Property IsChecked As Boolean
-        Public Property CheckOnClick As Boolean
-
-        ''' <summary>The menu this item is shown in while open.</summary>
-        Public Property OwnerMenu As RadDropDownMenu
-
-        Protected Overrides Sub OnClick(e As EventArgs)
-            If CheckOnClick Then IsChecked = Not IsChecked
-            MyBase.OnClick(e)
-        End Sub
+        Friend ReadOnly Property Items As New RadItemOwnerCollection()
     End Class
 
     Public Class RadMenuItem
@@ -163,7 +149,7 @@ Namespace Global.Telerik.WinControls.UI
             HostedControl = poControl
         End Sub
 
-        Public ReadOnly Property HostedControl As Control
+        Friend ReadOnly Property HostedControl As Control
     End Class
 
     ''' <summary>A pop-up menu of RadItems, shown through a ContextMenuStrip.</summary>
@@ -172,24 +158,15 @@ Namespace Global.Telerik.WinControls.UI
 
         Private _oStrip As ContextMenuStrip
 
-        Public Event PopupOpening As CancelEventHandler
-        Public Event PopupOpened As EventHandler
-        Public Event PopupClosed As EventHandler
-
         Public ReadOnly Property Items As New RadItemOwnerCollection()
 
         Public Sub Show(ByVal poControl As Control, ByVal poLocation As Point)
-            Dim loArgs As New CancelEventArgs()
-            RaiseEvent PopupOpening(Me, loArgs)
-            If loArgs.Cancel Then Return
             If _oStrip Is Nothing Then
                 _oStrip = New ContextMenuStrip()
-                AddHandler _oStrip.Closed, Sub(s, e) RaiseEvent PopupClosed(Me, EventArgs.Empty)
             End If
             _oStrip.Items.Clear()
             FillStrip(_oStrip.Items, Items)
             If poControl Is Nothing Then _oStrip.Show(poLocation) Else _oStrip.Show(poControl, poLocation)
-            RaiseEvent PopupOpened(Me, EventArgs.Empty)
         End Sub
 
         Public Sub ClosePopup(ByVal poInfo As PopupCloseInfo)
@@ -205,7 +182,6 @@ Namespace Global.Telerik.WinControls.UI
             For Each loItem As RadItem In paItems
                 If loItem.Visibility <> ElementVisibility.Visible Then Continue For
                 Dim loMenuItem As RadMenuItemBase = TryCast(loItem, RadMenuItemBase)
-                If loMenuItem IsNot Nothing Then loMenuItem.OwnerMenu = Me
                 Dim loStripItem As ToolStripItem
                 If TypeOf loItem Is RadMenuSeparatorItem Then
                     loStripItem = New ToolStripSeparator()
@@ -221,7 +197,6 @@ Namespace Global.Telerik.WinControls.UI
                     Dim loSource As RadItem = loItem
                     AddHandler loStripMenuItem.Click, Sub(s, e) loSource.PerformClick()
                     If loMenuItem IsNot Nothing Then
-                        loStripMenuItem.Checked = loMenuItem.IsChecked
                         If loMenuItem.Items.Count > 0 Then FillStrip(loStripMenuItem.DropDownItems, loMenuItem.Items)
                     End If
                     loStripItem = loStripMenuItem
@@ -237,14 +212,7 @@ Namespace Global.Telerik.WinControls.UI
     Public Class RadContextMenu
         Inherits Component
 
-        Public Event DropDownOpening As CancelEventHandler
-        Public Event DropDownOpened As EventHandler
-        Public Event DropDownClosed As EventHandler
-
         Public Sub New()
-            AddHandler DropDown.PopupOpening, Sub(s, e) RaiseEvent DropDownOpening(Me, e)
-            AddHandler DropDown.PopupOpened, Sub(s, e) RaiseEvent DropDownOpened(Me, e)
-            AddHandler DropDown.PopupClosed, Sub(s, e) RaiseEvent DropDownClosed(Me, e)
         End Sub
 
         Public Sub New(ByVal poContainer As IContainer)
@@ -259,8 +227,6 @@ Namespace Global.Telerik.WinControls.UI
                 Return DropDown.Items
             End Get
         End Property
-
-        Public Property ThemeName As String
 
         Public Sub Show(ByVal poControl As Control, ByVal poLocation As Point)
             DropDown.Show(poControl, poLocation)
@@ -287,15 +253,8 @@ Namespace Global.Telerik.WinControls.UI
         End Property
 
         Public Event DropDownOpening As CancelEventHandler
-        Public Event DropDownOpened As EventHandler
-        Public Event DropDownClosed As EventHandler
 
-        Public Sub New()
-            AddHandler DropDownMenu.PopupOpened, Sub(s, e) RaiseEvent DropDownOpened(Me, e)
-            AddHandler DropDownMenu.PopupClosed, Sub(s, e) RaiseEvent DropDownClosed(Me, e)
-        End Sub
-
-        Public ReadOnly Property DropDownMenu As New RadDropDownMenu()
+        Friend ReadOnly Property DropDownMenu As New RadDropDownMenu()
 
         Public ReadOnly Property Items As RadItemOwnerCollection
             Get
