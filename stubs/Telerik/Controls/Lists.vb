@@ -47,16 +47,6 @@ Namespace Global.Telerik.WinControls.UI
         End Property
 
         Public Property DataBoundItem As Object
-        Public Property Selected As Boolean
-        Public Property Owner As Object
-
-        Public ReadOnly Property Index As Integer
-            Get
-                Dim loList As RadListDataItemCollection = TryCast(Owner, RadListDataItemCollection)
-                If loList Is Nothing Then Return -1
-                Return loList.IndexOf(Me)
-            End Get
-        End Property
 
         Public Overrides Function ToString() As String
             Return Text
@@ -74,7 +64,7 @@ Namespace Global.Telerik.WinControls.UI
 
         Private _lChecked As Boolean
 
-        Public Event CheckedChanged As EventHandler
+        Friend Event CheckedChanged As EventHandler
 
         Public Sub New()
         End Sub
@@ -113,13 +103,11 @@ Namespace Global.Telerik.WinControls.UI
         Friend Sub Fill(ByVal paItems As IEnumerable(Of RadListDataItem))
             Items.Clear()
             For Each loItem As RadListDataItem In paItems
-                loItem.Owner = Me
                 Items.Add(loItem)
             Next
         End Sub
 
         Protected Overrides Sub InsertItem(index As Integer, item As RadListDataItem)
-            item.Owner = Me
             MyBase.InsertItem(index, item)
             RaiseEvent Changed(Me, EventArgs.Empty)
         End Sub
@@ -130,7 +118,6 @@ Namespace Global.Telerik.WinControls.UI
         End Sub
 
         Protected Overrides Sub SetItem(index As Integer, item As RadListDataItem)
-            item.Owner = Me
             MyBase.SetItem(index, item)
             RaiseEvent Changed(Me, EventArgs.Empty)
         End Sub
@@ -162,8 +149,6 @@ Namespace Global.Telerik.WinControls.UI
 
         Public Event SelectedIndexChanged As EventHandler
         Public Event SelectedValueChanged As EventHandler
-        Public Event PopupOpening As CancelEventHandler
-        Public Event PopupOpened As EventHandler
 
         Public Sub New()
             _oItems = New RadListDataItemCollection()
@@ -173,7 +158,6 @@ Namespace Global.Telerik.WinControls.UI
             AddHandler _oCombo.SelectedIndexChanged, AddressOf Combo_SelectedIndexChanged
             AddHandler _oCombo.SelectedValueChanged, Sub(s, e) RaiseEvent SelectedValueChanged(Me, EventArgs.Empty)
             AddHandler _oCombo.TextChanged, Sub(s, e) OnTextChanged(EventArgs.Empty)
-            AddHandler _oCombo.DropDown, Sub(s, e) RaiseEvent PopupOpened(Me, EventArgs.Empty)
         End Sub
 
         ''' <summary>The real ComboBox that takes the input.</summary>
@@ -213,7 +197,6 @@ Namespace Global.Telerik.WinControls.UI
             _lSyncing = True
             _oItems.Fill(laItems)
             _lSyncing = False
-            If _oCombo.SelectedIndex >= 0 AndAlso _oCombo.SelectedIndex < _oItems.Count Then _oItems(_oCombo.SelectedIndex).Selected = True
         End Sub
 
         Private Shared Function ReadMember(ByVal poRow As Object, ByVal pcMember As String) As Object
@@ -224,10 +207,6 @@ Namespace Global.Telerik.WinControls.UI
         End Function
 
         Private Sub Combo_SelectedIndexChanged(sender As Object, e As EventArgs)
-            For Each loItem As RadListDataItem In _oItems
-                loItem.Selected = False
-            Next
-            If _oCombo.DataSource Is Nothing AndAlso _oCombo.SelectedIndex >= 0 AndAlso _oCombo.SelectedIndex < _oItems.Count Then _oItems(_oCombo.SelectedIndex).Selected = True
             OnSelectedIndexChanged(EventArgs.Empty)
         End Sub
 
@@ -271,7 +250,7 @@ Namespace Global.Telerik.WinControls.UI
             End Set
         End Property
 
-        Public Property SelectedItem As RadListDataItem
+        Friend Property SelectedItem As RadListDataItem
             Get
                 Dim lnIndex As Integer = _oCombo.SelectedIndex
                 Dim loItems As RadListDataItemCollection = Items
@@ -387,12 +366,11 @@ Namespace Global.Telerik.WinControls.UI
             End Set
         End Property
 
-        Public Property NullText As String
         Public Property AutoCompleteAppend As AutoCompleteAppendHelper = New AutoCompleteAppendHelper()
         Public Property AutoCompleteSuggest As AutoCompleteSuggestHelper = New AutoCompleteSuggestHelper()
         Public Property AutoCompleteDataSource As Object
-        Public Property AutoCompleteDisplayMember As String
-        Public Property AutoCompleteValueMember As String
+        Friend Property AutoCompleteDisplayMember As String
+        Friend Property AutoCompleteValueMember As String
         Public Property DataMember As String
         Public Property DefaultValue As Object
         Public Property DropDownAnimationEasing As RadEasingType
@@ -409,16 +387,6 @@ Namespace Global.Telerik.WinControls.UI
         Public Property OwnerOffset As Integer
         Public Property ShowImageInEditorArea As Boolean
         Public Property Value As Object
-
-        Public Sub ShowPopup()
-            Dim loArgs As New CancelEventArgs()
-            RaiseEvent PopupOpening(Me, loArgs)
-            If Not loArgs.Cancel Then _oCombo.DroppedDown = True
-        End Sub
-
-        Public Sub ClosePopup()
-            _oCombo.DroppedDown = False
-        End Sub
     End Class
 
     ''' <summary>A drop-down list control: hosts its element's ComboBox.</summary>
@@ -427,22 +395,18 @@ Namespace Global.Telerik.WinControls.UI
 
         Private ReadOnly _oElement As RadDropDownListElement
 
-        Public Event SelectedIndexChanged As EventHandler
         Public Event SelectedValueChanged As EventHandler
-        Public Event PopupOpening As CancelEventHandler
 
         Public Sub New()
             _oElement = CreateDropDownListElement()
             RootElement.Children.Add(_oElement)
-            AddHandler _oElement.SelectedIndexChanged, Sub(s, e) OnSelectedIndexChanged(e)
             AddHandler _oElement.SelectedValueChanged, Sub(s, e) RaiseEvent SelectedValueChanged(Me, e)
-            AddHandler _oElement.PopupOpening, Sub(s, e) RaiseEvent PopupOpening(Me, e)
             AddHandler _oElement.TextChanged, Sub(s, e) OnTextChanged(e)
             HostControl(_oElement.HostedControl)
             Size = New Size(125, 20)
         End Sub
 
-        Protected Overridable Function CreateDropDownListElement() As RadDropDownListElement
+        Friend Overridable Function CreateDropDownListElement() As RadDropDownListElement
             Return New RadDropDownListElement()
         End Function
 
@@ -451,10 +415,6 @@ Namespace Global.Telerik.WinControls.UI
                 Return _oElement
             End Get
         End Property
-
-        Protected Overridable Sub OnSelectedIndexChanged(ByVal e As EventArgs)
-            RaiseEvent SelectedIndexChanged(Me, e)
-        End Sub
 
         Public ReadOnly Property Items As RadListDataItemCollection
             Get
@@ -499,15 +459,6 @@ Namespace Global.Telerik.WinControls.UI
             End Set
         End Property
 
-        Public Property SelectedItem As RadListDataItem
-            Get
-                Return _oElement.SelectedItem
-            End Get
-            Set(value As RadListDataItem)
-                _oElement.SelectedItem = value
-            End Set
-        End Property
-
         <Bindable(True)>
         Public Property SelectedValue As Object
             Get
@@ -527,21 +478,12 @@ Namespace Global.Telerik.WinControls.UI
             End Set
         End Property
 
-        Public Property DropDownStyle As RadDropDownStyle
+        Friend Property DropDownStyle As RadDropDownStyle
             Get
                 Return _oElement.DropDownStyle
             End Get
             Set(value As RadDropDownStyle)
                 _oElement.DropDownStyle = value
-            End Set
-        End Property
-
-        Public Property AutoCompleteMode As AutoCompleteMode
-            Get
-                Return _oElement.AutoCompleteMode
-            End Get
-            Set(value As AutoCompleteMode)
-                _oElement.AutoCompleteMode = value
             End Set
         End Property
 
@@ -562,41 +504,6 @@ Namespace Global.Telerik.WinControls.UI
                 _oElement.AutoCompleteValueMember = value
             End Set
         End Property
-
-        Public Property NullText As String
-            Get
-                Return _oElement.NullText
-            End Get
-            Set(value As String)
-                _oElement.NullText = value
-            End Set
-        End Property
-
-        Public Property SortStyle As SortStyle
-            Get
-                Return _oElement.SortStyle
-            End Get
-            Set(value As SortStyle)
-                _oElement.SortStyle = value
-            End Set
-        End Property
-
-        Public Property MaxLength As Integer
-            Get
-                Return _oElement.MaxLength
-            End Get
-            Set(value As Integer)
-                _oElement.MaxLength = value
-            End Set
-        End Property
-
-        Public Sub ShowDropDown()
-            _oElement.ShowPopup()
-        End Sub
-
-        Public Sub CloseDropDown()
-            _oElement.ClosePopup()
-        End Sub
     End Class
 
     ''' <summary>
@@ -605,8 +512,6 @@ Namespace Global.Telerik.WinControls.UI
     ''' </summary>
     Public Class RadCheckedDropDownList
         Inherits RadDropDownList
-
-        Public Event ItemCheckedChanged As EventHandler
 
         Public Sub New()
             AddHandler DropDownListElement.Items.Changed, AddressOf Items_Changed
@@ -622,7 +527,6 @@ Namespace Global.Telerik.WinControls.UI
         End Sub
 
         Private Sub Item_CheckedChanged(sender As Object, e As EventArgs)
-            RaiseEvent ItemCheckedChanged(sender, e)
             WriteCheckedText()
             OnTextChanged(EventArgs.Empty)
         End Sub
@@ -657,41 +561,21 @@ Namespace Global.Telerik.WinControls.UI
         End Property
     End Class
 
-    ''' <summary>A list box control (a hosted ListBox over the Items or the DataSource).</summary>
+    ''' <summary>A list box control (a hosted ListBox over the DataSource).</summary>
     Public Class RadListControl
         Inherits RadControl
 
         Private ReadOnly _oList As ListBox
-        Private ReadOnly _oItems As New RadListDataItemCollection()
 
-        Public Event SelectedIndexChanged As EventHandler
         Public Event SelectedValueChanged As EventHandler
 
         Public Sub New()
             _oList = New ListBox()
             _oList.IntegralHeight = False
-            AddHandler _oItems.Changed, AddressOf Items_Changed
-            AddHandler _oList.SelectedIndexChanged, Sub(s, e) RaiseEvent SelectedIndexChanged(Me, e)
             AddHandler _oList.SelectedValueChanged, Sub(s, e) RaiseEvent SelectedValueChanged(Me, e)
             HostControl(_oList)
             Size = New Size(120, 95)
         End Sub
-
-        Private Sub Items_Changed(sender As Object, e As EventArgs)
-            If _oList.DataSource IsNot Nothing Then Return
-            _oList.BeginUpdate()
-            _oList.Items.Clear()
-            For Each loItem As RadListDataItem In _oItems
-                _oList.Items.Add(loItem)
-            Next
-            _oList.EndUpdate()
-        End Sub
-
-        Public ReadOnly Property Items As RadListDataItemCollection
-            Get
-                Return _oItems
-            End Get
-        End Property
 
         Public Property DataSource As Object
             Get
@@ -700,39 +584,6 @@ Namespace Global.Telerik.WinControls.UI
             Set(value As Object)
                 _oList.DataSource = value
             End Set
-        End Property
-
-        Public Property DisplayMember As String
-            Get
-                Return _oList.DisplayMember
-            End Get
-            Set(value As String)
-                _oList.DisplayMember = If(value, "")
-            End Set
-        End Property
-
-        Public Property ValueMember As String
-            Get
-                Return _oList.ValueMember
-            End Get
-            Set(value As String)
-                _oList.ValueMember = If(value, "")
-            End Set
-        End Property
-
-        Public Property SelectedIndex As Integer
-            Get
-                Return _oList.SelectedIndex
-            End Get
-            Set(value As Integer)
-                _oList.SelectedIndex = value
-            End Set
-        End Property
-
-        Public ReadOnly Property SelectedItem As Object
-            Get
-                Return _oList.SelectedItem
-            End Get
         End Property
 
         Public Property SelectedValue As Object
@@ -745,7 +596,7 @@ Namespace Global.Telerik.WinControls.UI
                 If _oList.DataSource IsNot Nothing Then
                     _oList.SelectedValue = value
                 Else
-                    _oList.SelectedItem = _oItems.FirstOrDefault(Function(x) Object.Equals(x.Value, value))
+                    _oList.SelectedItem = Nothing
                 End If
             End Set
         End Property
