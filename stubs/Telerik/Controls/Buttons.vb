@@ -31,18 +31,7 @@ Namespace Global.Telerik.WinControls.UI
         Public ReadOnly Property ToggleState As ToggleState
     End Class
 
-    Public Class StateChangingEventArgs
-        Inherits CancelEventArgs
-        Public Sub New(ByVal peOldValue As ToggleState, ByVal peNewValue As ToggleState)
-            OldValue = peOldValue
-            NewValue = peNewValue
-        End Sub
-        Public ReadOnly Property OldValue As ToggleState
-        Public Property NewValue As ToggleState
-    End Class
-
     Public Delegate Sub StateChangedEventHandler(ByVal sender As Object, ByVal args As StateChangedEventArgs)
-    Public Delegate Sub StateChangingEventHandler(ByVal sender As Object, ByVal args As StateChangingEventArgs)
 
     ''' <summary>The element of a button: children are fill, text and border.</summary>
     Public Class RadButtonElement
@@ -66,13 +55,6 @@ Namespace Global.Telerik.WinControls.UI
                 Return _oFill
             End Get
         End Property
-
-        Public Property ShowBorder As Boolean = True
-    End Class
-
-    Public Class RadToggleButtonElement
-        Inherits RadButtonElement
-        Public Property ToggleState As ToggleState
     End Class
 
     ''' <summary>A button: clicked by the mouse, Space or Enter, or PerformClick.</summary>
@@ -93,7 +75,7 @@ Namespace Global.Telerik.WinControls.UI
             Size = New Size(110, 24)
         End Sub
 
-        Protected Overridable Function CreateButtonElement() As RadButtonElement
+        Friend Overridable Function CreateButtonElement() As RadButtonElement
             Return New RadButtonElement()
         End Function
 
@@ -115,9 +97,8 @@ Namespace Global.Telerik.WinControls.UI
         End Property
 
         Public Property ImageAlignment As ContentAlignment = ContentAlignment.MiddleLeft
-        Public Property TextAlignment As ContentAlignment = ContentAlignment.MiddleCenter
         Public Property TextImageRelation As TextImageRelation = TextImageRelation.Overlay
-        Public Property DisplayStyle As DisplayStyle = DisplayStyle.ImageAndText
+        Friend Property DisplayStyle As DisplayStyle = DisplayStyle.ImageAndText
 
         Public Property DialogResult As DialogResult Implements IButtonControl.DialogResult
             Get
@@ -161,12 +142,12 @@ Namespace Global.Telerik.WinControls.UI
             PaintButton(e.Graphics, loRect)
         End Sub
 
-        Protected Overridable Sub PaintButton(ByVal poGraphics As Graphics, ByVal poRect As Rectangle)
+        Friend Overridable Sub PaintButton(ByVal poGraphics As Graphics, ByVal poRect As Rectangle)
             ControlPaint.DrawButton(poGraphics, poRect, If(Enabled, ButtonState.Normal, ButtonState.Inactive))
             PaintContent(poGraphics, poRect)
         End Sub
 
-        Protected Sub PaintContent(ByVal poGraphics As Graphics, ByVal poRect As Rectangle)
+        Friend Sub PaintContent(ByVal poGraphics As Graphics, ByVal poRect As Rectangle)
             If _oImage IsNot Nothing AndAlso DisplayStyle <> DisplayStyle.Text Then
                 Dim lnY As Integer = poRect.Top + Math.Max(0, (poRect.Height - _oImage.Height) \ 2)
                 poGraphics.DrawImage(_oImage, poRect.Left + 2, lnY, Math.Min(_oImage.Width, poRect.Width), Math.Min(_oImage.Height, poRect.Height))
@@ -188,15 +169,10 @@ Namespace Global.Telerik.WinControls.UI
 
         Private _eToggleState As ToggleState = ToggleState.Off
 
-        Public Event ToggleStateChanging As StateChangingEventHandler
         Public Event ToggleStateChanged As StateChangedEventHandler
         Public Event CheckStateChanged As EventHandler
 
-        Protected Overrides Function CreateButtonElement() As RadButtonElement
-            Return New RadToggleButtonElement()
-        End Function
-
-        Public Property IsThreeState As Boolean
+        Friend Property IsThreeState As Boolean
 
         <Bindable(True)>
         Public Property ToggleState As ToggleState
@@ -205,11 +181,7 @@ Namespace Global.Telerik.WinControls.UI
             End Get
             Set(value As ToggleState)
                 If value = _eToggleState Then Return
-                Dim loArgs As New StateChangingEventArgs(_eToggleState, value)
-                OnToggleStateChanging(loArgs)
-                If loArgs.Cancel Then Return
                 _eToggleState = value
-                CType(ButtonElement, RadToggleButtonElement).ToggleState = value
                 Invalidate()
                 OnToggleStateChanged(New StateChangedEventArgs(value))
                 OnCheckStateChanged(EventArgs.Empty)
@@ -217,7 +189,7 @@ Namespace Global.Telerik.WinControls.UI
         End Property
 
         <Bindable(True)>
-        Public Property IsChecked As Boolean
+        Friend Property IsChecked As Boolean
             Get
                 Return _eToggleState = ToggleState.On
             End Get
@@ -236,20 +208,16 @@ Namespace Global.Telerik.WinControls.UI
             End Set
         End Property
 
-        Protected Overridable Sub OnToggleStateChanging(ByVal e As StateChangingEventArgs)
-            RaiseEvent ToggleStateChanging(Me, e)
-        End Sub
-
-        Protected Overridable Sub OnToggleStateChanged(ByVal e As StateChangedEventArgs)
+        Friend Overridable Sub OnToggleStateChanged(ByVal e As StateChangedEventArgs)
             RaiseEvent ToggleStateChanged(Me, e)
         End Sub
 
-        Protected Overridable Sub OnCheckStateChanged(ByVal e As EventArgs)
+        Friend Overridable Sub OnCheckStateChanged(ByVal e As EventArgs)
             RaiseEvent CheckStateChanged(Me, e)
         End Sub
 
         ''' <summary>The state a click moves to.</summary>
-        Protected Overridable Function NextState() As ToggleState
+        Friend Overridable Function NextState() As ToggleState
             Select Case _eToggleState
                 Case ToggleState.Off : Return ToggleState.On
                 Case ToggleState.On : Return If(IsThreeState, ToggleState.Indeterminate, ToggleState.Off)
@@ -262,7 +230,7 @@ Namespace Global.Telerik.WinControls.UI
             MyBase.OnClick(e)
         End Sub
 
-        Protected Overrides Sub PaintButton(poGraphics As Graphics, poRect As Rectangle)
+        Friend Overrides Sub PaintButton(poGraphics As Graphics, poRect As Rectangle)
             ControlPaint.DrawButton(poGraphics, poRect, If(Not Enabled, ButtonState.Inactive, If(_eToggleState = ToggleState.On, ButtonState.Pushed, ButtonState.Normal)))
             PaintContent(poGraphics, poRect)
         End Sub
@@ -275,7 +243,7 @@ Namespace Global.Telerik.WinControls.UI
             Size = New Size(100, 18)
         End Sub
 
-        Protected Overrides Sub PaintButton(poGraphics As Graphics, poRect As Rectangle)
+        Friend Overrides Sub PaintButton(poGraphics As Graphics, poRect As Rectangle)
             Dim lnSide As Integer = Math.Min(13, poRect.Height)
             Dim loBox As New Rectangle(poRect.Left, poRect.Top + (poRect.Height - lnSide) \ 2, lnSide, lnSide)
             Dim leState As ButtonState = ButtonState.Normal
@@ -295,11 +263,11 @@ Namespace Global.Telerik.WinControls.UI
             Size = New Size(110, 18)
         End Sub
 
-        Protected Overrides Function NextState() As ToggleState
+        Friend Overrides Function NextState() As ToggleState
             Return ToggleState.On
         End Function
 
-        Protected Overrides Sub OnToggleStateChanged(e As StateChangedEventArgs)
+        Friend Overrides Sub OnToggleStateChanged(e As StateChangedEventArgs)
             If e.ToggleState = ToggleState.On AndAlso Parent IsNot Nothing Then
                 For Each loSibling As Control In Parent.Controls
                     Dim loRadio As RadRadioButton = TryCast(loSibling, RadRadioButton)
@@ -309,7 +277,7 @@ Namespace Global.Telerik.WinControls.UI
             MyBase.OnToggleStateChanged(e)
         End Sub
 
-        Protected Overrides Sub PaintButton(poGraphics As Graphics, poRect As Rectangle)
+        Friend Overrides Sub PaintButton(poGraphics As Graphics, poRect As Rectangle)
             Dim lnSide As Integer = Math.Min(13, poRect.Height)
             Dim loBox As New Rectangle(poRect.Left, poRect.Top + (poRect.Height - lnSide) \ 2, lnSide, lnSide)
             Dim leState As ButtonState = ButtonState.Normal

@@ -12,15 +12,13 @@ Namespace Global.Telerik.WinControls.UI
         Public Sub New()
         End Sub
 
-        Public Sub New(ByVal pcText As String)
+        Friend Sub New(ByVal pcText As String)
             Text = pcText
         End Sub
 
         Public Property Text As String = ""
         Public Property Value As Object
         Public Property DataBoundItem As Object
-        Public Property Tag As Object
-        Public Property Selected As Boolean
         Public Property Owner As RadListViewElement
 
         Public ReadOnly Property ListView As RadListViewElement
@@ -40,7 +38,7 @@ Namespace Global.Telerik.WinControls.UI
         Private ReadOnly _oOwner As RadListViewElement
         Friend Event Changed As EventHandler
 
-        Public Sub New(ByVal poOwner As RadListViewElement)
+        Friend Sub New(ByVal poOwner As RadListViewElement)
             _oOwner = poOwner
         End Sub
 
@@ -70,20 +68,11 @@ Namespace Global.Telerik.WinControls.UI
         End Sub
     End Class
 
-    Public Class ListViewDetailColumn
-        Public Sub New(ByVal pcName As String, ByVal pcHeaderText As String)
-            Name = pcName
-            HeaderText = pcHeaderText
-        End Sub
-        Public Property Name As String
-        Public Property HeaderText As String
-    End Class
-
     ''' <summary>The view part of a list view; ViewElement is the list view element it belongs to.</summary>
     Public Class BaseListViewElement
         Inherits LightVisualElement
 
-        Public Sub New(ByVal poOwner As RadListViewElement)
+        Friend Sub New(ByVal poOwner As RadListViewElement)
             ViewElement = poOwner
         End Sub
 
@@ -92,7 +81,7 @@ Namespace Global.Telerik.WinControls.UI
 
     Public Class DetailListViewElement
         Inherits BaseListViewElement
-        Public Sub New(ByVal poOwner As RadListViewElement)
+        Friend Sub New(ByVal poOwner As RadListViewElement)
             MyBase.New(poOwner)
         End Sub
     End Class
@@ -101,31 +90,18 @@ Namespace Global.Telerik.WinControls.UI
     Public Class BaseListViewVisualItem
         Inherits LightVisualElement
 
-        Public Sub New(ByVal poData As ListViewDataItem)
-            Data = poData
-        End Sub
-
         Public ReadOnly Property Data As ListViewDataItem
     End Class
 
     Public Class DetailListViewVisualItem
         Inherits BaseListViewVisualItem
-        Public Sub New(ByVal poData As ListViewDataItem)
-            MyBase.New(poData)
-        End Sub
     End Class
 
     ''' <summary>A cell of a detail row: RowElement is the visual row, Row its item.</summary>
     Public Class DetailListViewDataCellElement
         Inherits LightVisualElement
 
-        Public Sub New(ByVal poRowElement As DetailListViewVisualItem, ByVal poColumn As ListViewDetailColumn)
-            RowElement = poRowElement
-            Data = poColumn
-        End Sub
-
         Public ReadOnly Property RowElement As DetailListViewVisualItem
-        Public ReadOnly Property Data As ListViewDetailColumn
 
         Public ReadOnly Property Row As ListViewDataItem
             Get
@@ -138,7 +114,7 @@ Namespace Global.Telerik.WinControls.UI
     Public Class ListViewDragDropService
         Inherits RadDragDropService
 
-        Public Sub New(ByVal poOwner As RadListViewElement)
+        Friend Sub New(ByVal poOwner As RadListViewElement)
             MyBase.New(poOwner)
         End Sub
     End Class
@@ -158,17 +134,13 @@ Namespace Global.Telerik.WinControls.UI
         Public Property ViewElement As BaseListViewElement
     End Class
 
-    ''' <summary>A list of items (a hosted ListBox), bound or unbound, with several selected.</summary>
+    ''' <summary>A list of items (a hosted ListBox), bound or unbound.</summary>
     Public Class RadListView
         Inherits RadControl
 
         Private ReadOnly _oList As ListBox
         Private _oDataSource As Object
         Private _oBoundList As IBindingList
-        Private _lSyncing As Boolean
-
-        Public Event SelectedItemChanged As EventHandler
-        Public Event SelectedIndexChanged As EventHandler
 
         Public Sub New()
             ListViewElement = New RadListViewElement()
@@ -177,7 +149,6 @@ Namespace Global.Telerik.WinControls.UI
             _oList.IntegralHeight = False
             _oList.SelectionMode = SelectionMode.One
             AddHandler ListViewElement.Items.Changed, AddressOf Items_Changed
-            AddHandler _oList.SelectedIndexChanged, AddressOf List_SelectedIndexChanged
             HostControl(_oList)
             Size = New Size(120, 95)
         End Sub
@@ -185,21 +156,12 @@ Namespace Global.Telerik.WinControls.UI
         Public ReadOnly Property ListViewElement As RadListViewElement
         Public Property AllowDragDrop As Boolean
         Public Property DisplayMember As String
-        Public Property ValueMember As String
+        Friend Property ValueMember As String
 
         Public ReadOnly Property Items As ListViewDataItemCollection
             Get
                 Return ListViewElement.Items
             End Get
-        End Property
-
-        Public Property MultiSelect As Boolean
-            Get
-                Return _oList.SelectionMode = SelectionMode.MultiExtended
-            End Get
-            Set(value As Boolean)
-                _oList.SelectionMode = If(value, SelectionMode.MultiExtended, SelectionMode.One)
-            End Set
         End Property
 
         ''' <summary>An IList or a BindingSource; the items follow the list's changes when it reports them.</summary>
@@ -222,7 +184,7 @@ Namespace Global.Telerik.WinControls.UI
         End Sub
 
         ''' <summary>Rebuilds the items from the data source.</summary>
-        Public Sub Rebind()
+        Friend Sub Rebind()
             If _oDataSource Is Nothing Then Return
             Dim loList As IList = TryCast(_oDataSource, IList)
             If loList Is Nothing AndAlso TypeOf _oDataSource Is IListSource Then loList = CType(_oDataSource, IListSource).GetList()
@@ -246,26 +208,12 @@ Namespace Global.Telerik.WinControls.UI
         End Function
 
         Private Sub Items_Changed(sender As Object, e As EventArgs)
-            _lSyncing = True
-            Try
-                _oList.BeginUpdate()
-                _oList.Items.Clear()
-                For Each loItem As ListViewDataItem In Items
-                    _oList.Items.Add(loItem)
-                Next
-                _oList.EndUpdate()
-            Finally
-                _lSyncing = False
-            End Try
-        End Sub
-
-        Private Sub List_SelectedIndexChanged(sender As Object, e As EventArgs)
-            If _lSyncing Then Return
+            _oList.BeginUpdate()
+            _oList.Items.Clear()
             For Each loItem As ListViewDataItem In Items
-                loItem.Selected = _oList.SelectedItems.Contains(loItem)
+                _oList.Items.Add(loItem)
             Next
-            RaiseEvent SelectedIndexChanged(Me, EventArgs.Empty)
-            RaiseEvent SelectedItemChanged(Me, EventArgs.Empty)
+            _oList.EndUpdate()
         End Sub
 
         Public ReadOnly Property SelectedItems As List(Of ListViewDataItem)
@@ -273,23 +221,6 @@ Namespace Global.Telerik.WinControls.UI
                 Return _oList.SelectedItems.Cast(Of ListViewDataItem)().ToList()
             End Get
         End Property
-
-        Public Property SelectedIndex As Integer
-            Get
-                Return _oList.SelectedIndex
-            End Get
-            Set(value As Integer)
-                _oList.SelectedIndex = value
-            End Set
-        End Property
-
-        Public Sub BeginUpdate()
-            _oList.BeginUpdate()
-        End Sub
-
-        Public Sub EndUpdate()
-            _oList.EndUpdate()
-        End Sub
     End Class
 
     ''' <summary>A tree (a hosted TreeView).</summary>
@@ -298,11 +229,8 @@ Namespace Global.Telerik.WinControls.UI
 
         Private ReadOnly _oTree As TreeView
 
-        Public Event SelectedNodeChanged As EventHandler
-
         Public Sub New()
             _oTree = New TreeView()
-            AddHandler _oTree.AfterSelect, Sub(s, e) RaiseEvent SelectedNodeChanged(Me, EventArgs.Empty)
             HostControl(_oTree)
             Size = New Size(150, 250)
         End Sub

@@ -242,7 +242,7 @@ Namespace Global.Telerik.WinControls.UI
     Public Class RadDropDownButton
         Inherits RadButtonBase
 
-        Protected Overrides Function CreateButtonElement() As RadButtonElement
+        Friend Overrides Function CreateButtonElement() As RadButtonElement
             Return New RadDropDownButtonElement()
         End Function
 
