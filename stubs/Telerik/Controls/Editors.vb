@@ -161,7 +161,7 @@ Namespace Global.Telerik.WinControls.UI
 
     ''' <summary>The part of a date picker that reads typed text and drops down a calendar.</summary>
     Public MustInherit Class RadDateTimePickerBehaviorBase
-        Public Sub New(ByVal poElement As RadDateTimePickerElement)
+        Friend Sub New(ByVal poElement As RadDateTimePickerElement)
             DateTimePickerElement = poElement
         End Sub
 
@@ -184,7 +184,7 @@ Namespace Global.Telerik.WinControls.UI
     Public Class RadDateTimePickerCalendar
         Inherits RadDateTimePickerBehaviorBase
 
-        Public Sub New(ByVal poElement As RadDateTimePickerElement)
+        Friend Sub New(ByVal poElement As RadDateTimePickerElement)
             MyBase.New(poElement)
             AddHandler poElement.TextBoxElement.TextBoxItem.LostFocus, AddressOf MaskBox_LostFocus
         End Sub
@@ -361,7 +361,6 @@ Namespace Global.Telerik.WinControls.UI
         Private _oDropDown As ToolStripDropDown
 
         Public Event Opening As CancelEventHandler
-        Public Event Closed As EventHandler
 
         Public Sub New()
             _oElement = New RadDateTimePickerElement()
@@ -454,7 +453,6 @@ Namespace Global.Telerik.WinControls.UI
                                                      Value = e.Start.Date
                                                      CloseDropDown()
                                                  End Sub
-            AddHandler _oDropDown.Closed, Sub(s, e) RaiseEvent Closed(Me, EventArgs.Empty)
             _oDropDown.Show(Me, New Point(0, Height))
         End Sub
 

@@ -210,7 +210,7 @@ Namespace Global.Telerik.WinControls.UI
             OnSelectedIndexChanged(EventArgs.Empty)
         End Sub
 
-        Protected Overridable Sub OnSelectedIndexChanged(ByVal e As EventArgs)
+        Friend Overridable Sub OnSelectedIndexChanged(ByVal e As EventArgs)
             RaiseEvent SelectedIndexChanged(Me, e)
         End Sub
 

@@ -32,7 +32,6 @@ Namespace Global.Telerik.WinControls.UI
     Public Class PopupCloseInfo
         Public Sub New(ByVal peReason As RadPopupCloseReason, ByVal poContext As Object)
         End Sub
-        Public Property Closed As Boolean
     End Class
 
     ''' <summary>Base of the menu items: text, image, sub-items.</summary>
@@ -160,7 +159,7 @@ Namespace Global.Telerik.WinControls.UI
 
         Public ReadOnly Property Items As New RadItemOwnerCollection()
 
-        Public Sub Show(ByVal poControl As Control, ByVal poLocation As Point)
+        Friend Sub Show(ByVal poControl As Control, ByVal poLocation As Point)
             If _oStrip Is Nothing Then
                 _oStrip = New ContextMenuStrip()
             End If
@@ -171,7 +170,6 @@ Namespace Global.Telerik.WinControls.UI
 
         Public Sub ClosePopup(ByVal poInfo As PopupCloseInfo)
             If _oStrip IsNot Nothing Then _oStrip.Close()
-            If poInfo IsNot Nothing Then poInfo.Closed = True
         End Sub
 
         Public Sub ClosePopup(ByVal peReason As RadPopupCloseReason)
@@ -208,7 +206,7 @@ Namespace Global.Telerik.WinControls.UI
         End Sub
     End Class
 
-    ''' <summary>A context menu component: Show opens its DropDown at a point.</summary>
+    ''' <summary>A context menu component: its DropDown holds the Items.</summary>
     Public Class RadContextMenu
         Inherits Component
 
@@ -227,10 +225,6 @@ Namespace Global.Telerik.WinControls.UI
                 Return DropDown.Items
             End Get
         End Property
-
-        Public Sub Show(ByVal poControl As Control, ByVal poLocation As Point)
-            DropDown.Show(poControl, poLocation)
-        End Sub
 
     End Class
 

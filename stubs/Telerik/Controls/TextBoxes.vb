@@ -175,7 +175,7 @@ Namespace Global.Telerik.WinControls.UI
             Me.New(New RadTextBoxItem())
         End Sub
 
-        Protected Sub New(ByVal poItem As RadTextBoxItem)
+        Friend Sub New(ByVal poItem As RadTextBoxItem)
             TextBoxItem = poItem
             Children.Add(Fill)
             Children.Add(poItem)
@@ -209,7 +209,7 @@ Namespace Global.Telerik.WinControls.UI
             Me.New(New RadTextBoxElement())
         End Sub
 
-        Protected Sub New(ByVal poElement As RadTextBoxElement)
+        Friend Sub New(ByVal poElement As RadTextBoxElement)
             _oElement = poElement
             RootElement.Children.Add(poElement)
             AddHandler poElement.TextBoxItem.TextChanging, AddressOf Item_TextChanging
