@@ -18,8 +18,6 @@ Namespace Global.Telerik.WinControls.UI
 
     ''' <summary>What a masked box asks of its mask: typed keys, the value, and validation of the text.</summary>
     Public Interface IMaskProvider
-        ReadOnly Property Mask As String
-        ReadOnly Property Culture As CultureInfo
         ''' <summary>The value of the text; setting it writes the formatted text.</summary>
         Property Value As Object
         ''' <summary>Whether the text fits the mask; a fitting text becomes the value.</summary>
@@ -35,21 +33,21 @@ Namespace Global.Telerik.WinControls.UI
         Private ReadOnly _cMask As String
         Private ReadOnly _oCulture As CultureInfo
 
-        Protected Sub New(ByVal pcMask As String, ByVal poCulture As CultureInfo, ByVal poOwner As RadMaskedEditBoxElement)
+        Friend Sub New(ByVal pcMask As String, ByVal poCulture As CultureInfo, ByVal poOwner As RadMaskedEditBoxElement)
             _cMask = pcMask
             _oCulture = If(poCulture, CultureInfo.CurrentCulture)
             Owner = poOwner
         End Sub
 
-        Public ReadOnly Property Owner As RadMaskedEditBoxElement
+        Friend ReadOnly Property Owner As RadMaskedEditBoxElement
 
-        Public ReadOnly Property Mask As String Implements IMaskProvider.Mask
+        Friend ReadOnly Property Mask As String
             Get
                 Return _cMask
             End Get
         End Property
 
-        Public ReadOnly Property Culture As CultureInfo Implements IMaskProvider.Culture
+        Friend ReadOnly Property Culture As CultureInfo
             Get
                 Return _oCulture
             End Get
@@ -64,11 +62,11 @@ Namespace Global.Telerik.WinControls.UI
         Public Overridable Sub KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) Implements IMaskProvider.KeyPress
         End Sub
 
-        Protected Sub WriteText(ByVal pcText As String)
+        Friend Sub WriteText(ByVal pcText As String)
             If Owner IsNot Nothing Then Owner.TextBoxItem.Text = pcText
         End Sub
 
-        Protected ReadOnly Property CurrentText As String
+        Friend ReadOnly Property CurrentText As String
             Get
                 If Owner Is Nothing Then Return ""
                 Return Owner.TextBoxItem.Text
@@ -80,7 +78,7 @@ Namespace Global.Telerik.WinControls.UI
     Public Class TextBoxProvider
         Inherits MaskTextBoxProviderBase
 
-        Public Sub New(ByVal pcMask As String, ByVal poCulture As CultureInfo, ByVal poOwner As RadMaskedEditBoxElement)
+        Friend Sub New(ByVal pcMask As String, ByVal poCulture As CultureInfo, ByVal poOwner As RadMaskedEditBoxElement)
             MyBase.New(pcMask, poCulture, poOwner)
         End Sub
 
@@ -95,7 +93,7 @@ Namespace Global.Telerik.WinControls.UI
     End Class
 
     ''' <summary>A WinForms-style mask (0, 9, L, A...) checked with MaskedTextProvider.</summary>
-    Public Class StandardMaskTextBoxProvider
+    Friend Class StandardMaskTextBoxProvider
         Inherits TextBoxProvider
 
         Public Sub New(ByVal pcMask As String, ByVal poCulture As CultureInfo, ByVal poOwner As RadMaskedEditBoxElement)
@@ -132,12 +130,12 @@ Namespace Global.Telerik.WinControls.UI
             End Set
         End Property
 
-        Public Overridable Function FormatValue(ByVal pnValue As Decimal) As String
+        Friend Overridable Function FormatValue(ByVal pnValue As Decimal) As String
             Dim lcFormat As String = If(String.IsNullOrEmpty(Mask), "n2", Mask)
             Return pnValue.ToString(lcFormat, Culture)
         End Function
 
-        Public Overridable Function ParseText(ByVal pcText As String, ByRef pnValue As Decimal) As Boolean
+        Friend Overridable Function ParseText(ByVal pcText As String, ByRef pnValue As Decimal) As Boolean
             If String.IsNullOrWhiteSpace(pcText) Then
                 pnValue = 0D
                 Return True
@@ -171,7 +169,7 @@ Namespace Global.Telerik.WinControls.UI
 
         Private Shared ReadOnly _oPattern As New Regex("^[^@\s]+@[^@\s]+\.[^@\s]+$")
 
-        Public Sub New(ByVal pcMask As String, ByVal poCulture As CultureInfo, ByVal poOwner As RadMaskedEditBoxElement)
+        Friend Sub New(ByVal pcMask As String, ByVal poCulture As CultureInfo, ByVal poOwner As RadMaskedEditBoxElement)
             MyBase.New(pcMask, poCulture, poOwner)
         End Sub
 
@@ -189,7 +187,7 @@ Namespace Global.Telerik.WinControls.UI
     ''' The text item of a masked box. The mask decides what may be typed, so MaxLength is only
     ''' kept (src counts the integer digits of an amount against it) and does not cut typed text.
     ''' </summary>
-    Public Class MaskedTextBoxItem
+    Friend Class MaskedTextBoxItem
         Inherits RadTextBoxItem
 
         Private _nMaxLength As Integer = 32767
@@ -208,7 +206,7 @@ Namespace Global.Telerik.WinControls.UI
     Public MustInherit Class MaskedEditBoxElementBase
         Inherits RadTextBoxElement
 
-        Protected Sub New(ByVal poItem As RadTextBoxItem)
+        Friend Sub New(ByVal poItem As RadTextBoxItem)
             MyBase.New(poItem)
         End Sub
 
@@ -218,7 +216,7 @@ Namespace Global.Telerik.WinControls.UI
             End Get
         End Property
 
-        Protected MustOverride Function GetProvider() As IMaskProvider
+        Friend MustOverride Function GetProvider() As IMaskProvider
     End Class
 
     ''' <summary>The element of a masked box: a text box element with a mask provider.</summary>
@@ -231,8 +229,6 @@ Namespace Global.Telerik.WinControls.UI
         Private _cMask As String = ""
         Private _oCulture As CultureInfo
 
-        Public Event ValueChanged As EventHandler
-
         Public Sub New()
             MyBase.New(New MaskedTextBoxItem())
             provider = New TextBoxProvider(_cMask, Culture, Me)
@@ -240,11 +236,11 @@ Namespace Global.Telerik.WinControls.UI
             AddHandler TextBoxItem.LostFocus, AddressOf Item_LostFocus
         End Sub
 
-        Protected Overrides Function GetProvider() As IMaskProvider
+        Friend Overrides Function GetProvider() As IMaskProvider
             Return provider
         End Function
 
-        Public Property Culture As CultureInfo
+        Friend Property Culture As CultureInfo
             Get
                 Return If(_oCulture, CultureInfo.CurrentCulture)
             End Get
@@ -264,7 +260,7 @@ Namespace Global.Telerik.WinControls.UI
             End Set
         End Property
 
-        Public Property Mask As String
+        Friend Property Mask As String
             Get
                 Return _cMask
             End Get
@@ -280,7 +276,6 @@ Namespace Global.Telerik.WinControls.UI
             End Get
             Set(value As Object)
                 provider.Value = value
-                RaiseEvent ValueChanged(Me, EventArgs.Empty)
             End Set
         End Property
 
@@ -305,8 +300,7 @@ Namespace Global.Telerik.WinControls.UI
         ' Leaving the box commits the text through the provider.
         Private Sub Item_LostFocus(sender As Object, e As EventArgs)
             If _eMaskType = MaskType.Numeric Then
-                Dim loOld As Object = provider.Value
-                If provider.Validate(TextBoxItem.Text) AndAlso Not Object.Equals(loOld, provider.Value) Then RaiseEvent ValueChanged(Me, EventArgs.Empty)
+                provider.Validate(TextBoxItem.Text)
             End If
         End Sub
     End Class
@@ -315,11 +309,8 @@ Namespace Global.Telerik.WinControls.UI
     Public Class RadMaskedEditBox
         Inherits RadTextBoxBase
 
-        Public Event ValueChanged As EventHandler
-
         Public Sub New()
             MyBase.New(New RadMaskedEditBoxElement())
-            AddHandler MaskedEditBoxElement.ValueChanged, Sub(s, e) OnValueChanged(e)
         End Sub
 
         Public ReadOnly Property MaskedEditBoxElement As RadMaskedEditBoxElement
@@ -346,15 +337,6 @@ Namespace Global.Telerik.WinControls.UI
             End Set
         End Property
 
-        Public Property Culture As CultureInfo
-            Get
-                Return MaskedEditBoxElement.Culture
-            End Get
-            Set(value As CultureInfo)
-                MaskedEditBoxElement.Culture = value
-            End Set
-        End Property
-
         Public Property Value As Object
             Get
                 Return MaskedEditBoxElement.Value
@@ -363,10 +345,6 @@ Namespace Global.Telerik.WinControls.UI
                 MaskedEditBoxElement.Value = value
             End Set
         End Property
-
-        Protected Overridable Sub OnValueChanged(ByVal e As EventArgs)
-            RaiseEvent ValueChanged(Me, e)
-        End Sub
     End Class
 
 End Namespace

@@ -16,7 +16,7 @@ Namespace Global.Telerik.WinControls.UI
         ''' <summary>Raised at EndInit (the outermost one when calls nest).</summary>
         Public Event Initialized As EventHandler
 
-        Public ReadOnly Property ElementTree As ComponentThemableElementTree
+        Friend ReadOnly Property ElementTree As ComponentThemableElementTree
             Get
                 If _oElementTree Is Nothing Then _oElementTree = New ComponentThemableElementTree(Me)
                 Return _oElementTree
@@ -41,12 +41,6 @@ Namespace Global.Telerik.WinControls.UI
             End Set
         End Property
 
-        Public ReadOnly Property IsInitializing As Boolean
-            Get
-                Return _nInitCount > 0
-            End Get
-        End Property
-
         Public Overridable Sub BeginInit() Implements ISupportInitialize.BeginInit
             _nInitCount += 1
         End Sub
@@ -56,7 +50,7 @@ Namespace Global.Telerik.WinControls.UI
             If _nInitCount = 0 Then OnInitialized(EventArgs.Empty)
         End Sub
 
-        Protected Overridable Sub OnInitialized(ByVal e As EventArgs)
+        Friend Overridable Sub OnInitialized(ByVal e As EventArgs)
             RaiseEvent Initialized(Me, e)
         End Sub
     End Class

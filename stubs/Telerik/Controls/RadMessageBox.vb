@@ -13,7 +13,6 @@ Namespace Global.Telerik.WinControls
         Public Const AbortButton As String = "AbortButton"
         Public Const RetryButton As String = "RetryButton"
         Public Const IgnoreButton As String = "IgnoreButton"
-        Public Const DetailsButton As String = "DetailsButton"
     End Class
 
     ''' <summary>Button texts of the message box; the default texts are English.</summary>
@@ -29,7 +28,6 @@ Namespace Global.Telerik.WinControls
                 Case RadMessageStringID.AbortButton : Return "Abort"
                 Case RadMessageStringID.RetryButton : Return "Retry"
                 Case RadMessageStringID.IgnoreButton : Return "Ignore"
-                Case RadMessageStringID.DetailsButton : Return "Details"
             End Select
             Return ""
         End Function
@@ -42,7 +40,7 @@ Namespace Global.Telerik.WinControls
         Private ReadOnly _oButtons As New FlowLayoutPanel()
         Private ReadOnly _oText As New Label()
 
-        Public Sub New(ByVal pcText As String, ByVal pcCaption As String, ByVal peButtons As MessageBoxButtons)
+        Friend Sub New(ByVal pcText As String, ByVal pcCaption As String, ByVal peButtons As MessageBoxButtons)
             Text = If(pcCaption, "")
             FormBorderStyle = FormBorderStyle.FixedDialog
             StartPosition = FormStartPosition.CenterParent
