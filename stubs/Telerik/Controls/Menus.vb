@@ -113,7 +113,7 @@ Namespace Global.Telerik.WinControls.UI
             End Get
         End Property
 
-        Protected Overrides Sub OnTextChanged(e As EventArgs)
+        Friend Overrides Sub OnTextChanged(e As EventArgs)
             MyBase.OnTextChanged(e)
             If _oButton IsNot Nothing Then _oButton.Text = Text
         End Sub

@@ -43,7 +43,7 @@ Namespace Global.Telerik.WinControls.UI
             Set(value As String)
                 If value Is Nothing Then value = ""
                 If value = _oBox.Text Then Return
-                Dim loArgs As New TextChangingEventArgs(_oBox.Text, value)
+                Dim loArgs As New TextChangingEventArgs(value)
                 OnTextChanging(loArgs)
                 If loArgs.Cancel Then Return
                 _lSetting = True
@@ -62,7 +62,7 @@ Namespace Global.Telerik.WinControls.UI
             If _lSetting Then Return
             Dim lcNew As String = _oBox.Text
             If lcNew = _cLast Then Return
-            Dim loArgs As New TextChangingEventArgs(_cLast, lcNew)
+            Dim loArgs As New TextChangingEventArgs(lcNew)
             OnTextChanging(loArgs)
             If loArgs.Cancel Then
                 Dim lnCaret As Integer = Math.Max(0, _oBox.SelectionStart - (lcNew.Length - _cLast.Length))

@@ -6,16 +6,14 @@ Namespace Global.Telerik.WinControls
 
     Public Class PreviewDragStartEventArgs
         Inherits CancelEventArgs
-        Public Sub New(ByVal poDragInstance As Object)
-            DragInstance = poDragInstance
+        Friend Sub New()
         End Sub
-        Public ReadOnly Property DragInstance As Object
         Public Property CanStart As Boolean = True
     End Class
 
     Public Class RadDragOverEventArgs
         Inherits EventArgs
-        Public Sub New(ByVal poDragInstance As Object, ByVal poHitTarget As Object)
+        Friend Sub New(ByVal poDragInstance As Object, ByVal poHitTarget As Object)
             DragInstance = poDragInstance
             HitTarget = poHitTarget
         End Sub
@@ -26,7 +24,7 @@ Namespace Global.Telerik.WinControls
 
     Public Class RadDropEventArgs
         Inherits EventArgs
-        Public Sub New(ByVal poDragInstance As Object, ByVal poHitTarget As Object, ByVal poDropLocation As Point)
+        Friend Sub New(ByVal poDragInstance As Object, ByVal poHitTarget As Object, ByVal poDropLocation As Point)
             DragInstance = poDragInstance
             HitTarget = poHitTarget
             DropLocation = poDropLocation
@@ -47,49 +45,38 @@ Namespace Global.Telerik.WinControls
         Public Event PreviewDragStart As EventHandler(Of PreviewDragStartEventArgs)
         Public Event PreviewDragOver As EventHandler(Of RadDragOverEventArgs)
         Public Event PreviewDragDrop As EventHandler(Of RadDropEventArgs)
-        Public Event Started As EventHandler
-        Public Event Stopped As EventHandler
 
         Private _oContext As Object
 
         Public Sub New()
         End Sub
 
-        Public Sub New(ByVal poOwner As Object)
+        Friend Sub New(ByVal poOwner As Object)
             Owner = poOwner
         End Sub
 
         ''' <summary>The element that owns the service.</summary>
         Public Property Owner As Object
 
-        ''' <summary>What is being dragged, Nothing when no drag runs.</summary>
-        Public ReadOnly Property Context As Object
-            Get
-                Return _oContext
-            End Get
-        End Property
-
-        Public ReadOnly Property IsDragging As Boolean
+        Friend ReadOnly Property IsDragging As Boolean
             Get
                 Return _oContext IsNot Nothing
             End Get
         End Property
 
         Public Overridable Sub Start(ByVal poContext As Object)
-            Dim loArgs As New PreviewDragStartEventArgs(poContext)
+            Dim loArgs As New PreviewDragStartEventArgs()
             OnPreviewDragStart(loArgs)
             If Not loArgs.CanStart OrElse loArgs.Cancel Then Return
             _oContext = poContext
-            RaiseEvent Started(Me, EventArgs.Empty)
         End Sub
 
-        Public Overridable Sub [Stop](ByVal plCommit As Boolean)
+        Friend Overridable Sub [Stop](ByVal plCommit As Boolean)
             _oContext = Nothing
-            RaiseEvent Stopped(Me, EventArgs.Empty)
         End Sub
 
         ''' <summary>Asks whether the dragged element can be dropped on the target.</summary>
-        Public Overridable Function DragOver(ByVal poHitTarget As Object) As Boolean
+        Friend Overridable Function DragOver(ByVal poHitTarget As Object) As Boolean
             If _oContext Is Nothing Then Return False
             Dim loArgs As New RadDragOverEventArgs(_oContext, poHitTarget)
             loArgs.CanDrop = poHitTarget IsNot Nothing
@@ -112,18 +99,18 @@ Namespace Global.Telerik.WinControls
         End Function
 
         ''' <summary>The service's own drop when no handler marked the drop handled.</summary>
-        Protected Overridable Sub PerformDrop(ByVal e As RadDropEventArgs)
+        Friend Overridable Sub PerformDrop(ByVal e As RadDropEventArgs)
         End Sub
 
-        Protected Overridable Sub OnPreviewDragStart(ByVal e As PreviewDragStartEventArgs)
+        Friend Overridable Sub OnPreviewDragStart(ByVal e As PreviewDragStartEventArgs)
             RaiseEvent PreviewDragStart(Me, e)
         End Sub
 
-        Protected Overridable Sub OnPreviewDragOver(ByVal e As RadDragOverEventArgs)
+        Friend Overridable Sub OnPreviewDragOver(ByVal e As RadDragOverEventArgs)
             RaiseEvent PreviewDragOver(Me, e)
         End Sub
 
-        Protected Overridable Sub OnPreviewDragDrop(ByVal e As RadDropEventArgs)
+        Friend Overridable Sub OnPreviewDragDrop(ByVal e As RadDropEventArgs)
             RaiseEvent PreviewDragDrop(Me, e)
         End Sub
     End Class

@@ -8,7 +8,6 @@ Namespace Global.Telerik.WinControls.UI
         Inherits Telerik.WinControls.RadItem
         Public Property BorderWidth As Single = 1.0F
         Public Property DrawBorder As Boolean
-        Public Property GradientStyle As Telerik.WinControls.GradientStyles = Telerik.WinControls.GradientStyles.Solid
         Public Property TextWrap As Boolean
     End Class
 
@@ -28,7 +27,6 @@ Namespace Global.Telerik.WinControls.Primitives
     ''' <summary>The border drawn around an element.</summary>
     Public Class BorderPrimitive
         Inherits Telerik.WinControls.RadElement
-        Public Property GradientStyle As Telerik.WinControls.GradientStyles
     End Class
 
     ''' <summary>The fill drawn behind an element.</summary>
@@ -39,7 +37,7 @@ Namespace Global.Telerik.WinControls.Primitives
     End Class
 
     ''' <summary>The text of an element.</summary>
-    Public Class TextPrimitive
+    Friend Class TextPrimitive
         Inherits Telerik.WinControls.RadElement
     End Class
 

@@ -10,8 +10,6 @@ Namespace Global.Telerik.WinControls.Localization
     Public Class LocalizationProvider(Of T As {LocalizationProvider(Of T), New})
         Private Shared _oCurrent As T
 
-        Public Shared Event CurrentProviderChanged As EventHandler
-
         Public Shared Property CurrentProvider As T
             Get
                 If _oCurrent Is Nothing Then _oCurrent = New T()
@@ -19,7 +17,6 @@ Namespace Global.Telerik.WinControls.Localization
             End Get
             Set(value As T)
                 _oCurrent = value
-                RaiseEvent CurrentProviderChanged(Nothing, EventArgs.Empty)
             End Set
         End Property
 

@@ -14,19 +14,19 @@ Namespace Global.Telerik.WinControls
 
     ''' <summary>The element tree of a control: its root element and the control that hosts it.</summary>
     Public Class ComponentThemableElementTree
-        Public Sub New(ByVal poControl As Control)
+        Friend Sub New(ByVal poControl As Control)
             Control = poControl
             RootElement = New RootRadElement(Me)
         End Sub
         Public ReadOnly Property Control As Control
-        Public ReadOnly Property RootElement As RootRadElement
+        Friend ReadOnly Property RootElement As RootRadElement
     End Class
 
     ''' <summary>Children of an element; adding one sets its parent.</summary>
     Public Class RadElementCollection
         Inherits Collection(Of RadElement)
         Private ReadOnly _oOwner As RadElement
-        Public Sub New(ByVal poOwner As RadElement)
+        Friend Sub New(ByVal poOwner As RadElement)
             _oOwner = poOwner
         End Sub
         Protected Overrides Sub InsertItem(index As Integer, item As RadElement)
@@ -49,11 +49,9 @@ Namespace Global.Telerik.WinControls
         Private _oChildren As RadElementCollection
         Private _cText As String = ""
 
-        Public Event PropertyChanged As PropertyChangedEventHandler
+        Friend Event PropertyChanged As PropertyChangedEventHandler
         Public Event MouseDown As MouseEventHandler
         Public Event MouseUp As MouseEventHandler
-        Public Event MouseMove As MouseEventHandler
-        Public Event MouseLeave As EventHandler
         Public Event TextChanged As EventHandler
 
         Public Sub New()
@@ -72,10 +70,6 @@ Namespace Global.Telerik.WinControls
 
         Protected Overridable Function MeasureOverride(ByVal availableSize As SizeF) As SizeF
             Return New SizeF(Math.Min(availableSize.Width, Size.Width), Math.Min(availableSize.Height, Size.Height))
-        End Function
-
-        Protected Overridable Function ArrangeOverride(ByVal finalSize As SizeF) As SizeF
-            Return finalSize
         End Function
 
         Public ReadOnly Property Children As RadElementCollection
@@ -97,7 +91,6 @@ Namespace Global.Telerik.WinControls
         End Property
 
         Public Property Name As String
-        Public Property Tag As Object
         Public Overridable Property Font As Font
         Public Overridable Property ForeColor As Color
         Public Overridable Property BackColor As Color
@@ -120,7 +113,7 @@ Namespace Global.Telerik.WinControls
             End Set
         End Property
 
-        Protected Overridable Sub OnTextChanged(ByVal e As EventArgs)
+        Friend Overridable Sub OnTextChanged(ByVal e As EventArgs)
             RaiseEvent TextChanged(Me, e)
         End Sub
 
@@ -150,13 +143,10 @@ Namespace Global.Telerik.WinControls
             _oParent = poParent
         End Sub
 
-        Public Overridable Sub Invalidate()
+        Friend Overridable Sub Invalidate()
         End Sub
 
-        Protected Overridable Sub OnPropertyChanged(ByVal e As RadPropertyChangedEventArgs)
-        End Sub
-
-        Protected Sub RaisePropertyChanged(ByVal pcName As String)
+        Friend Sub RaisePropertyChanged(ByVal pcName As String)
             RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(pcName))
         End Sub
 
@@ -169,29 +159,25 @@ Namespace Global.Telerik.WinControls
             OnMouseUp(e)
         End Sub
 
-        Protected Overridable Sub OnMouseDown(ByVal e As MouseEventArgs)
+        Friend Overridable Sub OnMouseDown(ByVal e As MouseEventArgs)
             RaiseEvent MouseDown(Me, e)
         End Sub
 
-        Protected Overridable Sub OnMouseUp(ByVal e As MouseEventArgs)
+        Friend Overridable Sub OnMouseUp(ByVal e As MouseEventArgs)
             RaiseEvent MouseUp(Me, e)
-        End Sub
-
-        Protected Overridable Sub OnMouseMove(ByVal e As MouseEventArgs)
-            RaiseEvent MouseMove(Me, e)
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
             Dispose(True)
         End Sub
 
-        Protected Overridable Sub Dispose(ByVal disposing As Boolean)
+        Friend Overridable Sub Dispose(ByVal disposing As Boolean)
         End Sub
     End Class
 
     Public Class RootRadElement
         Inherits RadElement
-        Public Sub New(ByVal poTree As ComponentThemableElementTree)
+        Friend Sub New(ByVal poTree As ComponentThemableElementTree)
             ElementTree = poTree
         End Sub
         Public Property ApplyShapeToControl As Boolean
@@ -203,7 +189,6 @@ Namespace Global.Telerik.WinControls
         Inherits RadElement
         Public Event Click As EventHandler
         Public Event TextChanging As TextChangingEventHandler
-        Public Event DoubleClick As EventHandler
         Private _oImage As Image
 
         Public Property Image As Image
@@ -218,8 +203,6 @@ Namespace Global.Telerik.WinControls
 
         Public Property Alignment As ContentAlignment
         Public Property TextAlignment As ContentAlignment = ContentAlignment.MiddleLeft
-        Public Property ImageAlignment As ContentAlignment = ContentAlignment.MiddleLeft
-        Public Property TextImageRelation As TextImageRelation = TextImageRelation.ImageBeforeText
         Public Property DisplayStyle As DisplayStyle = DisplayStyle.ImageAndText
         Public Property AccessibleName As String
         Public Property AccessibleDescription As String
@@ -232,10 +215,6 @@ Namespace Global.Telerik.WinControls
             RaiseEvent Click(Me, e)
         End Sub
 
-        Protected Overridable Sub OnDoubleClick(ByVal e As EventArgs)
-            RaiseEvent DoubleClick(Me, e)
-        End Sub
-
         ''' <summary>Text changes raise TextChanging first; a cancelled change is not made.</summary>
         Public Overrides Property Text As String
             Get
@@ -244,14 +223,14 @@ Namespace Global.Telerik.WinControls
             Set(value As String)
                 If value Is Nothing Then value = ""
                 If value = MyBase.Text Then Return
-                Dim loArgs As New TextChangingEventArgs(MyBase.Text, value)
+                Dim loArgs As New TextChangingEventArgs(value)
                 OnTextChanging(loArgs)
                 If loArgs.Cancel Then Return
                 MyBase.Text = value
             End Set
         End Property
 
-        Protected Overridable Sub OnTextChanging(ByVal e As TextChangingEventArgs)
+        Friend Overridable Sub OnTextChanging(ByVal e As TextChangingEventArgs)
             RaiseEvent TextChanging(Me, e)
         End Sub
     End Class
@@ -259,11 +238,9 @@ Namespace Global.Telerik.WinControls
     ''' <summary>Arguments of a text change about to happen; Cancel keeps the old text.</summary>
     Public Class TextChangingEventArgs
         Inherits CancelEventArgs
-        Public Sub New(ByVal pcOldValue As String, ByVal pcNewValue As String)
-            OldValue = pcOldValue
+        Friend Sub New(ByVal pcNewValue As String)
             NewValue = pcNewValue
         End Sub
-        Public ReadOnly Property OldValue As String
         Public ReadOnly Property NewValue As String
     End Class
 
@@ -279,25 +256,21 @@ Namespace Global.Telerik.WinControls
     ''' <summary>Arguments of an element's property change.</summary>
     Public Class RadPropertyChangedEventArgs
         Inherits EventArgs
-        Public Sub New(ByVal poProperty As RadProperty, ByVal poOldValue As Object, ByVal poNewValue As Object)
+        Friend Sub New(ByVal poProperty As RadProperty, ByVal poNewValue As Object)
             [Property] = poProperty
-            OldValue = poOldValue
             NewValue = poNewValue
         End Sub
         Public ReadOnly Property [Property] As RadProperty
-        Public ReadOnly Property OldValue As Object
         Public ReadOnly Property NewValue As Object
     End Class
 
     ''' <summary>Names a property of an element or column.</summary>
     Public Class RadProperty
-        Public Sub New(ByVal pcName As String)
+        Friend Sub New(ByVal pcName As String)
             Name = pcName
         End Sub
         Public ReadOnly Property Name As String
     End Class
-
-    Public Delegate Sub RadPropertyChangedEventHandler(ByVal sender As Object, ByVal e As RadPropertyChangedEventArgs)
 
     ''' <summary>Base of the stand-in controls: an ordinary WinForms control with an element tree.</summary>
     Public Class RadControl
@@ -314,7 +287,7 @@ Namespace Global.Telerik.WinControls
             AddHandler DataBindings.CollectionChanged, AddressOf Bindings_CollectionChanged
         End Sub
 
-        Public ReadOnly Property ElementTree As ComponentThemableElementTree
+        Friend ReadOnly Property ElementTree As ComponentThemableElementTree
             Get
                 If _oElementTree Is Nothing Then _oElementTree = New ComponentThemableElementTree(Me)
                 Return _oElementTree
@@ -326,8 +299,6 @@ Namespace Global.Telerik.WinControls
                 Return ElementTree.RootElement
             End Get
         End Property
-
-        Public Property ThemeName As String
 
         Public Overridable Property ThemeClassName As String
             Get
@@ -366,7 +337,7 @@ Namespace Global.Telerik.WinControls
             End Get
         End Property
 
-        Public ReadOnly Property IsInitializing As Boolean
+        Friend ReadOnly Property IsInitializing As Boolean
             Get
                 Return _nInitCount > 0
             End Get
@@ -383,15 +354,9 @@ Namespace Global.Telerik.WinControls
             If _nInitCount = 0 Then OnInitialized(EventArgs.Empty)
         End Sub
 
-        Protected Overridable Sub OnInitialized(ByVal e As EventArgs)
+        Friend Overridable Sub OnInitialized(ByVal e As EventArgs)
             RaiseEvent Initialized(Me, e)
         End Sub
-
-        Protected Overridable ReadOnly Property ThemeEffectiveType As Type
-            Get
-                Return Me.GetType()
-            End Get
-        End Property
 
 #Region "Hosted control"
         ' A control that takes real input (a TextBox, a ListBox...) sits inside, docked. Its focus,
@@ -399,13 +364,7 @@ Namespace Global.Telerik.WinControls
         Private _oHosted As Control
         Private _lForwarding As Boolean
 
-        Protected ReadOnly Property HostedControl As Control
-            Get
-                Return _oHosted
-            End Get
-        End Property
-
-        Protected Sub HostControl(ByVal poInner As Control)
+        Friend Sub HostControl(ByVal poInner As Control)
             _oHosted = poInner
             ' Tab moves into the hosted control, never stops on this one.
             SetStyle(ControlStyles.Selectable, False)

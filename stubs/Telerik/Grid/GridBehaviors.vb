@@ -253,7 +253,7 @@ Namespace Telerik.WinControls.UI
             MyBase.New(poElement)
         End Sub
 
-        Protected Overrides Sub PerformDrop(ByVal e As Telerik.WinControls.RadDropEventArgs)
+        Friend Overrides Sub PerformDrop(ByVal e As Telerik.WinControls.RadDropEventArgs)
             Dim loSource As GridRowElement = Nothing
             If TypeOf e.DragInstance Is SnapshotDragItem Then
                 loSource = TryCast(DirectCast(e.DragInstance, SnapshotDragItem).Item, GridRowElement)

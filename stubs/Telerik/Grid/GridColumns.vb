@@ -66,9 +66,8 @@ Namespace Telerik.WinControls.UI
                 Return _nWidth
             End Get
             Set(value As Integer)
-                Dim lnOld As Integer = _nWidth
                 _nWidth = value
-                OnColumnPropertyChanged(New Telerik.WinControls.RadPropertyChangedEventArgs(WidthProperty, lnOld, value))
+                OnColumnPropertyChanged(New Telerik.WinControls.RadPropertyChangedEventArgs(WidthProperty, value))
             End Set
         End Property
 
@@ -77,9 +76,8 @@ Namespace Telerik.WinControls.UI
                 Return _lWrapText
             End Get
             Set(value As Boolean)
-                Dim llOld As Boolean = _lWrapText
                 _lWrapText = value
-                OnColumnPropertyChanged(New Telerik.WinControls.RadPropertyChangedEventArgs(WrapTextProperty, llOld, value))
+                OnColumnPropertyChanged(New Telerik.WinControls.RadPropertyChangedEventArgs(WrapTextProperty, value))
             End Set
         End Property
 
