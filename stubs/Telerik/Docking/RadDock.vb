@@ -56,29 +56,17 @@ Namespace Global.Telerik.WinControls.UI.Docking
 
     Public Class DockWindowEventArgs
         Inherits EventArgs
-        Public Sub New(ByVal poWindow As DockWindow)
-            DockWindow = poWindow
-        End Sub
-        Public ReadOnly Property DockWindow As DockWindow
     End Class
 
     Public Class DockWindowCancelEventArgs
         Inherits CancelEventArgs
-        Public Sub New(ByVal poOldWindow As DockWindow, ByVal poNewWindow As DockWindow)
-            OldWindow = poOldWindow
-            NewWindow = poNewWindow
+        Friend Sub New(ByVal poWindow As DockWindow)
+            DockWindow = poWindow
         End Sub
-        Public ReadOnly Property OldWindow As DockWindow
-        Public ReadOnly Property NewWindow As DockWindow
         ''' <summary>The window the event is about (the one closing).</summary>
         Public ReadOnly Property DockWindow As DockWindow
-            Get
-                Return If(NewWindow, OldWindow)
-            End Get
-        End Property
     End Class
 
-    Public Delegate Sub DockWindowEventHandler(ByVal sender As Object, ByVal e As DockWindowEventArgs)
     Public Delegate Sub DockWindowCancelEventHandler(ByVal sender As Object, ByVal e As DockWindowCancelEventArgs)
 
     ''' <summary>A window of a RadDock: a panel holding the user's controls.</summary>
@@ -86,14 +74,14 @@ Namespace Global.Telerik.WinControls.UI.Docking
         Inherits TabPanel
 
         Public Property Caption As String
-        Public Property DockState As DockState = DockState.Docked
+        Friend Property DockState As DockState = DockState.Docked
         Public Property PreviousDockState As DockState = DockState.Docked
         Public Property AllowedDockState As AllowedDockState = AllowedDockState.All
         Public Property CloseAction As DockWindowCloseAction = DockWindowCloseAction.CloseAndDispose
         Public Property DocumentButtons As DocumentStripButtons = DocumentStripButtons.All
 
         ''' <summary>The RadDock above this window, Nothing when it is in none.</summary>
-        Public ReadOnly Property DockManager As RadDock
+        Friend ReadOnly Property DockManager As RadDock
             Get
                 Dim loParent As Control = Parent
                 While loParent IsNot Nothing AndAlso Not TypeOf loParent Is RadDock
@@ -103,22 +91,11 @@ Namespace Global.Telerik.WinControls.UI.Docking
             End Get
         End Property
 
-        Public ReadOnly Property DockTabStrip As DockTabStrip
+        Friend ReadOnly Property DockTabStrip As DockTabStrip
             Get
                 Return TryCast(Parent, DockTabStrip)
             End Get
         End Property
-
-        Public Sub Close()
-            Dim loDock As RadDock = DockManager
-            If loDock IsNot Nothing Then loDock.CloseWindow(Me)
-        End Sub
-
-        Public Overloads Sub Show()
-            Visible = True
-            Dim loDock As RadDock = DockManager
-            If loDock IsNot Nothing Then loDock.ActiveWindow = Me
-        End Sub
     End Class
 
     Public Class ToolWindow
@@ -192,7 +169,7 @@ Namespace Global.Telerik.WinControls.UI.Docking
             Next
         End Sub
 
-        Public ReadOnly Property DockWindows As List(Of DockWindow)
+        Friend ReadOnly Property DockWindows As List(Of DockWindow)
             Get
                 Return Controls.OfType(Of DockWindow)().ToList()
             End Get
@@ -208,7 +185,7 @@ Namespace Global.Telerik.WinControls.UI.Docking
             End Set
         End Property
 
-        Public Property ActiveWindow As DockWindow
+        Friend Property ActiveWindow As DockWindow
             Get
                 Dim laWindows As List(Of DockWindow) = DockWindows
                 If _nSelectedIndex >= 0 AndAlso _nSelectedIndex < laWindows.Count Then Return laWindows(_nSelectedIndex)
@@ -275,7 +252,7 @@ Namespace Global.Telerik.WinControls.UI.Docking
 
         Private ReadOnly _oDock As RadDock
 
-        Public Sub New(ByVal poDock As RadDock)
+        Friend Sub New(ByVal poDock As RadDock)
             _oDock = poDock
         End Sub
 
@@ -328,11 +305,7 @@ Namespace Global.Telerik.WinControls.UI.Docking
         Private _oMainDocumentContainer As DocumentContainer
         Private ReadOnly _oDockWindows As DockWindowCollection
 
-        Public Event ActiveWindowChanging As DockWindowCancelEventHandler
-        Public Event ActiveWindowChanged As DockWindowEventHandler
         Public Event DockWindowClosing As DockWindowCancelEventHandler
-        Public Event DockWindowClosed As DockWindowEventHandler
-        Public Event DockWindowAdded As DockWindowEventHandler
 
         Public Sub New()
             _oDockWindows = New DockWindowCollection(Me)
@@ -367,12 +340,8 @@ Namespace Global.Telerik.WinControls.UI.Docking
             End Get
             Set(value As DockWindow)
                 If value Is _oActiveWindow Then Return
-                Dim loArgs As New DockWindowCancelEventArgs(_oActiveWindow, value)
-                RaiseEvent ActiveWindowChanging(Me, loArgs)
-                If loArgs.Cancel Then Return
                 _oActiveWindow = value
                 If value IsNot Nothing AndAlso value.DockTabStrip IsNot Nothing Then value.DockTabStrip.ActiveWindow = value
-                RaiseEvent ActiveWindowChanged(Me, New DockWindowEventArgs(value))
             End Set
         End Property
 
@@ -388,14 +357,13 @@ Namespace Global.Telerik.WinControls.UI.Docking
             poWindow.PreviousDockState = poWindow.DockState
             poWindow.DockState = DockState.TabbedDocument
             loStrip.Controls.Add(poWindow)
-            RaiseEvent DockWindowAdded(Me, New DockWindowEventArgs(poWindow))
             ActiveWindow = poWindow
         End Sub
 
-        ''' <summary>Closes the window as its CloseAction says, with DockWindowClosing (cancellable) and DockWindowClosed.</summary>
+        ''' <summary>Closes the window as its CloseAction says, with DockWindowClosing (cancellable).</summary>
         Public Sub CloseWindow(ByVal poWindow As DockWindow)
             If poWindow Is Nothing Then Return
-            Dim loArgs As New DockWindowCancelEventArgs(Nothing, poWindow)
+            Dim loArgs As New DockWindowCancelEventArgs(poWindow)
             RaiseEvent DockWindowClosing(Me, loArgs)
             If loArgs.Cancel Then Return
 
@@ -416,7 +384,6 @@ Namespace Global.Telerik.WinControls.UI.Docking
                 ActiveWindow = loNext
             End If
 
-            RaiseEvent DockWindowClosed(Me, New DockWindowEventArgs(poWindow))
             If poWindow.CloseAction = DockWindowCloseAction.CloseAndDispose Then poWindow.Dispose()
         End Sub
     End Class

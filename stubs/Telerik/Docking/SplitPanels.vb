@@ -34,9 +34,9 @@ Namespace Global.Telerik.WinControls.UI
         Inherits SplitPanel
 
         Public Property Orientation As Orientation = Orientation.Vertical
-        Public Property SplitterWidth As Integer = 4
+        Friend Property SplitterWidth As Integer = 4
 
-        Public ReadOnly Property SplitPanels As List(Of SplitPanel)
+        Friend ReadOnly Property SplitPanels As List(Of SplitPanel)
             Get
                 Return Controls.OfType(Of SplitPanel)().ToList()
             End Get
