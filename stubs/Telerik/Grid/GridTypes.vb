@@ -47,7 +47,7 @@ Namespace Telerik.WinControls.UI
     ''' <summary>Args of the cell events (click, value changed, end edit, editor initialized).</summary>
     Public Class GridViewCellEventArgs
         Inherits EventArgs
-        Public Sub New(ByVal poRow As GridViewRowInfo, ByVal poColumn As GridViewColumn, ByVal poEditor As IInputEditor)
+        Friend Sub New(ByVal poRow As GridViewRowInfo, ByVal poColumn As GridViewColumn, ByVal poEditor As IInputEditor)
             Row = poRow
             Column = poColumn
             ActiveEditor = poEditor
@@ -71,7 +71,7 @@ Namespace Telerik.WinControls.UI
 
     Public Class GridViewCellCancelEventArgs
         Inherits GridViewCellEventArgs
-        Public Sub New(ByVal poRow As GridViewRowInfo, ByVal poColumn As GridViewColumn, ByVal poEditor As IInputEditor)
+        Friend Sub New(ByVal poRow As GridViewRowInfo, ByVal poColumn As GridViewColumn, ByVal poEditor As IInputEditor)
             MyBase.New(poRow, poColumn, poEditor)
         End Sub
         Public Property Cancel As Boolean
@@ -79,10 +79,9 @@ Namespace Telerik.WinControls.UI
 
     Public Class CellValidatingEventArgs
         Inherits GridViewCellCancelEventArgs
-        Public Sub New(ByVal poRow As GridViewRowInfo, ByVal poColumn As GridViewColumn, ByVal poValue As Object, ByVal poOldValue As Object, ByVal poEditor As IInputEditor)
+        Friend Sub New(ByVal poRow As GridViewRowInfo, ByVal poColumn As GridViewColumn, ByVal poValue As Object, ByVal poEditor As IInputEditor)
             MyBase.New(poRow, poColumn, poEditor)
             _oValue = poValue
-            OldValue = poOldValue
         End Sub
         Private _oValue As Object
         Public Shadows ReadOnly Property Value As Object
@@ -90,42 +89,35 @@ Namespace Telerik.WinControls.UI
                 Return _oValue
             End Get
         End Property
-        Public ReadOnly Property OldValue As Object
     End Class
 
     Public Class CellFormattingEventArgs
         Inherits GridViewCellEventArgs
-        Public Sub New(ByVal poCell As GridDataCellElement)
+        Friend Sub New(ByVal poCell As GridDataCellElement)
             MyBase.New(poCell.RowInfo, poCell.ColumnInfo, Nothing)
-            CellElement = poCell
         End Sub
-        Public ReadOnly Property CellElement As GridDataCellElement
     End Class
 
     Public Class CurrentRowChangedEventArgs
         Inherits EventArgs
-        Public Sub New(ByVal poOldRow As GridViewRowInfo, ByVal poCurrentRow As GridViewRowInfo)
-            OldRow = poOldRow
+        Friend Sub New(ByVal poCurrentRow As GridViewRowInfo)
             CurrentRow = poCurrentRow
         End Sub
-        Public ReadOnly Property OldRow As GridViewRowInfo
         Public ReadOnly Property CurrentRow As GridViewRowInfo
     End Class
 
-    ''' <summary>CurrentRow is the row being left, NewRow the row about to become current.</summary>
+    ''' <summary>CurrentRow is the row being left.</summary>
     Public Class CurrentRowChangingEventArgs
         Inherits CancelEventArgs
-        Public Sub New(ByVal poCurrentRow As GridViewRowInfo, ByVal poNewRow As GridViewRowInfo)
+        Friend Sub New(ByVal poCurrentRow As GridViewRowInfo)
             CurrentRow = poCurrentRow
-            NewRow = poNewRow
         End Sub
         Public ReadOnly Property CurrentRow As GridViewRowInfo
-        Public ReadOnly Property NewRow As GridViewRowInfo
     End Class
 
     Public Class GridViewRowEventArgs
         Inherits EventArgs
-        Public Sub New(ByVal ParamArray paRows As GridViewRowInfo())
+        Friend Sub New(ByVal ParamArray paRows As GridViewRowInfo())
             Rows = paRows
         End Sub
         Public ReadOnly Property Rows As GridViewRowInfo()
@@ -139,7 +131,7 @@ Namespace Telerik.WinControls.UI
 
     Public Class GridViewRowCancelEventArgs
         Inherits GridViewRowEventArgs
-        Public Sub New(ByVal ParamArray paRows As GridViewRowInfo())
+        Friend Sub New(ByVal ParamArray paRows As GridViewRowInfo())
             MyBase.New(paRows)
         End Sub
         Public Property Cancel As Boolean
@@ -164,7 +156,7 @@ Namespace Telerik.WinControls.UI
     ''' <summary>EditorType is the column's default editor; a handler may put its own in Editor.</summary>
     Public Class EditorRequiredEventArgs
         Inherits EventArgs
-        Public Sub New(ByVal poEditorType As Type)
+        Friend Sub New(ByVal poEditorType As Type)
             EditorType = poEditorType
         End Sub
         Public Property EditorType As Type
@@ -173,40 +165,29 @@ Namespace Telerik.WinControls.UI
 
     Public Class GridViewBindingCompleteEventArgs
         Inherits EventArgs
-        Public Sub New(ByVal peListChangedType As ListChangedType)
-            ListChangedType = peListChangedType
+        Friend Sub New()
         End Sub
-        Public ReadOnly Property ListChangedType As ListChangedType
     End Class
 
     Public Class GridViewDataErrorEventArgs
         Inherits EventArgs
-        Public Sub New(ByVal poException As Exception, ByVal poRow As GridViewRowInfo, ByVal poColumn As GridViewColumn)
+        Friend Sub New(ByVal poException As Exception)
             Exception = poException
-            Row = poRow
-            Column = poColumn
         End Sub
         Public ReadOnly Property Exception As Exception
-        Public ReadOnly Property Row As GridViewRowInfo
-        Public ReadOnly Property Column As GridViewColumn
         Public Property ThrowException As Boolean
         Public Property Cancel As Boolean
     End Class
 
     Public Class GridViewCollectionChangingEventArgs
         Inherits CancelEventArgs
-        Public Sub New(ByVal pnOldStartingIndex As Integer, ByVal pnNewStartingIndex As Integer)
-            OldStartingIndex = pnOldStartingIndex
-            NewStartingIndex = pnNewStartingIndex
-        End Sub
         Public ReadOnly Property OldStartingIndex As Integer
-        Public ReadOnly Property NewStartingIndex As Integer
     End Class
 
     ''' <summary>Args of the grid's context menu; handlers may hide its items.</summary>
     Public Class ContextMenuOpeningEventArgs
         Inherits CancelEventArgs
-        Public Sub New(ByVal poMenu As RadDropDownMenu)
+        Friend Sub New(ByVal poMenu As RadDropDownMenu)
             ContextMenu = poMenu
         End Sub
         Public ReadOnly Property ContextMenu As RadDropDownMenu
@@ -222,7 +203,7 @@ Namespace Telerik.WinControls.UI
 
         Private ReadOnly _oTemplate As GridViewTemplate
 
-        Public Sub New(ByVal poTemplate As GridViewTemplate)
+        Friend Sub New(ByVal poTemplate As GridViewTemplate)
             _oTemplate = poTemplate
         End Sub
 

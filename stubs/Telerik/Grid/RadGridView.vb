@@ -380,7 +380,7 @@ Namespace Telerik.WinControls.UI
             Dim loAdded As GridViewRowInfo = Nothing
             Dim llMoveLast As Boolean
             If Not LeaveCurrentRow(loAdded, llMoveLast) Then Return False
-            Dim loArgs As New CurrentRowChangingEventArgs(_oCurrentRow, poTarget)
+            Dim loArgs As New CurrentRowChangingEventArgs(_oCurrentRow)
             RaiseEvent CurrentRowChanging(Me, loArgs)
             If loArgs.Cancel Then Return False
             SetCurrentRowCore(poTarget)
@@ -426,7 +426,7 @@ Namespace Telerik.WinControls.UI
             Dim llMoveLast As Boolean
             If Not LeaveCurrentRow(loAdded, llMoveLast) Then Return
             If loAdded IsNot Nothing AndAlso (llMoveLast OrElse NewRowEnterKeyMode = RadGridViewNewRowEnterKeyMode.EnterMovesToLastAddedRow) AndAlso Rows.Contains(loAdded) Then
-                Dim loArgs As New CurrentRowChangingEventArgs(_oCurrentRow, loAdded)
+                Dim loArgs As New CurrentRowChangingEventArgs(_oCurrentRow)
                 RaiseEvent CurrentRowChanging(Me, loArgs)
                 If Not loArgs.Cancel Then SetCurrentRowCore(loAdded)
             End If
@@ -437,7 +437,6 @@ Namespace Telerik.WinControls.UI
         Private Sub SetCurrentRowCore(ByVal poTarget As GridViewRowInfo)
             If poTarget Is _oCurrentRow Then Return
             If IsInEditMode Then CloseEditor()
-            Dim loOld As GridViewRowInfo = _oCurrentRow
             _oCurrentRow = poTarget
             If _oView.TableAddNewRow IsNot poTarget Then _oView.TableAddNewRow.IsSelected = False
             Dim llKeep As Boolean = MultiSelect AndAlso (Control.ModifierKeys And Keys.Control) = Keys.Control
@@ -465,7 +464,7 @@ Namespace Telerik.WinControls.UI
                 End If
                 _oTable.ScrollToRow(poTarget)
             End If
-            RaiseEvent CurrentRowChanged(Me, New CurrentRowChangedEventArgs(loOld, poTarget))
+            RaiseEvent CurrentRowChanged(Me, New CurrentRowChangedEventArgs(poTarget))
             Invalidate()
         End Sub
 
@@ -547,7 +546,7 @@ Namespace Telerik.WinControls.UI
             Dim loColumn As GridViewColumn = _oEditColumn
             Dim loOld As Object = loRow.GetValue(loColumn)
             Dim loNew As Object = loColumn.ParseValue(loEditor.Value)
-            Dim loArgs As New CellValidatingEventArgs(loRow, loColumn, loNew, loOld, loEditor)
+            Dim loArgs As New CellValidatingEventArgs(loRow, loColumn, loNew, loEditor)
             RaiseEvent CellValidating(Me, loArgs)
             If loArgs.Cancel Then Return False
             If _oEditor IsNot loEditor Then Return True
@@ -556,7 +555,7 @@ Namespace Telerik.WinControls.UI
                 Try
                     SetCellValue(loRow, loColumn, loNew)
                 Catch ex As Exception
-                    Dim loError As New GridViewDataErrorEventArgs(ex, loRow, loColumn)
+                    Dim loError As New GridViewDataErrorEventArgs(ex)
                     RaiseEvent DataError(Me, loError)
                     If loError.ThrowException Then Throw
                     Return False
@@ -847,7 +846,7 @@ Namespace Telerik.WinControls.UI
             Dim loTarget As GridViewRowInfo = PositionRow()
             If loTarget Is Nothing AndAlso Rows.Count > 0 Then loTarget = Rows(0)
             SetCurrentRowCore(loTarget)
-            RaiseEvent DataBindingComplete(Me, New GridViewBindingCompleteEventArgs(ListChangedType.Reset))
+            RaiseEvent DataBindingComplete(Me, New GridViewBindingCompleteEventArgs())
             Invalidate()
         End Sub
 
@@ -960,7 +959,7 @@ Namespace Telerik.WinControls.UI
                     If IsInEditMode AndAlso e.ListChangedType = ListChangedType.Reset Then CloseEditor()
                     RebuildRows(Nothing)
                     FixCurrentRow(e.ListChangedType = ListChangedType.Reset)
-                    If e.ListChangedType = ListChangedType.Reset Then RaiseEvent DataBindingComplete(Me, New GridViewBindingCompleteEventArgs(ListChangedType.Reset))
+                    If e.ListChangedType = ListChangedType.Reset Then RaiseEvent DataBindingComplete(Me, New GridViewBindingCompleteEventArgs())
             End Select
             Invalidate()
         End Sub
