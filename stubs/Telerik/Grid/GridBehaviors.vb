@@ -23,13 +23,6 @@ Namespace Telerik.WinControls.UI
             End Get
         End Property
 
-        Public ReadOnly Property GridViewElement As RadGridViewElement
-            Get
-                If _oGrid Is Nothing Then Return Nothing
-                Return _oGrid.GridViewElement
-            End Get
-        End Property
-
         Friend Sub Initialize(ByVal poGrid As RadGridView)
             _oGrid = poGrid
         End Sub
@@ -44,7 +37,7 @@ Namespace Telerik.WinControls.UI
         End Function
 
         ''' <summary>The behaviour of the row type, or of its nearest registered base type.</summary>
-        Public Function GetBehavior(ByVal poRowType As Type) As GridRowBehavior
+        Friend Function GetBehavior(ByVal poRowType As Type) As GridRowBehavior
             Dim loType As Type = poRowType
             While loType IsNot Nothing
                 Dim loBehavior As GridRowBehavior = Nothing
@@ -70,11 +63,11 @@ Namespace Telerik.WinControls.UI
             Return ProcessKey(keys)
         End Function
 
-        Public Overridable Function ProcessKeyUp(ByVal keys As KeyEventArgs) As Boolean
+        Friend Overridable Function ProcessKeyUp(ByVal keys As KeyEventArgs) As Boolean
             Return False
         End Function
 
-        Public Overridable Function ProcessKeyPress(ByVal keys As KeyPressEventArgs) As Boolean
+        Friend Overridable Function ProcessKeyPress(ByVal keys As KeyPressEventArgs) As Boolean
             If _oGrid Is Nothing Then Return False
             Return _oGrid.TypeChar(keys.KeyChar)
         End Function
@@ -107,7 +100,7 @@ Namespace Telerik.WinControls.UI
             End Get
         End Property
 
-        Public Overridable Function ProcessKey(ByVal keys As KeyEventArgs) As Boolean
+        Friend Overridable Function ProcessKey(ByVal keys As KeyEventArgs) As Boolean
             If GridControl Is Nothing Then Return False
             Select Case keys.KeyCode
                 Case System.Windows.Forms.Keys.Enter : Return ProcessEnterKey(keys)
@@ -153,18 +146,18 @@ Namespace Telerik.WinControls.UI
             Return True
         End Function
 
-        Protected Overridable Function ProcessEscapeKey(ByVal keys As KeyEventArgs) As Boolean
+        Friend Overridable Function ProcessEscapeKey(ByVal keys As KeyEventArgs) As Boolean
             If GridControl.IsInEditMode Then Return GridControl.CancelEdit()
             Return False
         End Function
 
-        Protected Overridable Function ProcessF2Key(ByVal keys As KeyEventArgs) As Boolean
+        Friend Overridable Function ProcessF2Key(ByVal keys As KeyEventArgs) As Boolean
             If GridControl.IsInEditMode Then Return False
             Return GridControl.BeginEdit()
         End Function
 
         ''' <summary>Delete (not editing) removes the current row as the user's delete.</summary>
-        Protected Overridable Function ProcessDeleteKey(ByVal keys As KeyEventArgs) As Boolean
+        Friend Overridable Function ProcessDeleteKey(ByVal keys As KeyEventArgs) As Boolean
             Dim loGrid As RadGridView = GridControl
             If loGrid.IsInEditMode OrElse Not loGrid.AllowDeleteRow OrElse loGrid.ReadOnly Then Return False
             Dim loRow As GridViewRowInfo = loGrid.CurrentRow
@@ -174,25 +167,25 @@ Namespace Telerik.WinControls.UI
         End Function
 
         ''' <summary>Arrow keys move the current cell while no editor is open (an open editor keeps them).</summary>
-        Protected Overridable Function ProcessUpKey(ByVal keys As KeyEventArgs) As Boolean
+        Friend Overridable Function ProcessUpKey(ByVal keys As KeyEventArgs) As Boolean
             If GridControl.IsInEditMode Then Return False
             GridControl.GridNavigator.SelectPreviousRow(1)
             Return True
         End Function
 
-        Protected Overridable Function ProcessDownKey(ByVal keys As KeyEventArgs) As Boolean
+        Friend Overridable Function ProcessDownKey(ByVal keys As KeyEventArgs) As Boolean
             If GridControl.IsInEditMode Then Return False
             GridControl.GridNavigator.SelectNextRow(1)
             Return True
         End Function
 
-        Protected Overridable Function ProcessLeftKey(ByVal keys As KeyEventArgs) As Boolean
+        Friend Overridable Function ProcessLeftKey(ByVal keys As KeyEventArgs) As Boolean
             If GridControl.IsInEditMode Then Return False
             GridControl.GridNavigator.SelectPreviousColumn()
             Return True
         End Function
 
-        Protected Overridable Function ProcessRightKey(ByVal keys As KeyEventArgs) As Boolean
+        Friend Overridable Function ProcessRightKey(ByVal keys As KeyEventArgs) As Boolean
             If GridControl.IsInEditMode Then Return False
             GridControl.GridNavigator.SelectNextColumn()
             Return True
@@ -249,7 +242,7 @@ Namespace Telerik.WinControls.UI
     Public Class RadGridViewDragDropService
         Inherits Telerik.WinControls.RadDragDropService
 
-        Public Sub New(ByVal poElement As RadGridViewElement)
+        Friend Sub New(ByVal poElement As RadGridViewElement)
             MyBase.New(poElement)
         End Sub
 

@@ -19,11 +19,11 @@ Namespace Telerik.WinControls.UI
         Public Sub New()
         End Sub
 
-        Public Sub New(ByVal pcFieldName As String)
+        Friend Sub New(ByVal pcFieldName As String)
             Me.New(pcFieldName, pcFieldName)
         End Sub
 
-        Public Sub New(ByVal pcName As String, ByVal pcFieldName As String)
+        Friend Sub New(ByVal pcName As String, ByVal pcFieldName As String)
             Name = pcName
             FieldName = pcFieldName
             HeaderText = pcName
@@ -127,12 +127,12 @@ Namespace Telerik.WinControls.UI
         End Function
 
         ''' <summary>The editor the grid asks for (EditorRequired) when a cell of this column is edited.</summary>
-        Public Overridable Function GetDefaultEditorType() As Type
+        Friend Overridable Function GetDefaultEditorType() As Type
             Return GetType(RadTextBoxEditor)
         End Function
 
         ''' <summary>The text a cell shows for the value.</summary>
-        Public Overridable Function FormatValue(ByVal poValue As Object) As String
+        Friend Overridable Function FormatValue(ByVal poValue As Object) As String
             If poValue Is Nothing OrElse poValue Is DBNull.Value Then Return ""
             If Not String.IsNullOrEmpty(FormatString) Then
                 Try
@@ -144,16 +144,16 @@ Namespace Telerik.WinControls.UI
         End Function
 
         ''' <summary>The value stored for the text typed in an editor.</summary>
-        Public Overridable Function ParseValue(ByVal poValue As Object) As Object
+        Friend Overridable Function ParseValue(ByVal poValue As Object) As Object
             Return poValue
         End Function
 
-        Protected Overridable Sub OnColumnPropertyChanged(ByVal e As Telerik.WinControls.RadPropertyChangedEventArgs)
+        Friend Overridable Sub OnColumnPropertyChanged(ByVal e As Telerik.WinControls.RadPropertyChangedEventArgs)
             Dim loGrid As RadGridView = Grid
             If loGrid IsNot Nothing Then loGrid.NotifyColumnPropertyChanged(Me, e)
         End Sub
 
-        Protected Sub Invalidate()
+        Friend Sub Invalidate()
             Dim loGrid As RadGridView = Grid
             If loGrid IsNot Nothing Then loGrid.Invalidate()
         End Sub
@@ -163,13 +163,12 @@ Namespace Telerik.WinControls.UI
         Inherits GridViewColumn
         Public Sub New()
         End Sub
-        Public Sub New(ByVal pcFieldName As String)
+        Friend Sub New(ByVal pcFieldName As String)
             MyBase.New(pcFieldName)
         End Sub
-        Public Sub New(ByVal pcName As String, ByVal pcFieldName As String)
+        Friend Sub New(ByVal pcName As String, ByVal pcFieldName As String)
             MyBase.New(pcName, pcFieldName)
         End Sub
-        Public Property DataType As Type
     End Class
 
     Public Class GridViewTextBoxColumn
@@ -194,13 +193,13 @@ Namespace Telerik.WinControls.UI
             MyBase.New(pcName, pcFieldName)
         End Sub
         Public Property EditMode As EditMode
-        Public Overrides Function GetDefaultEditorType() As Type
+        Friend Overrides Function GetDefaultEditorType() As Type
             Return GetType(RadCheckBoxEditor)
         End Function
         Public Overrides Function GetCellType(ByVal row As GridViewRowInfo) As Type
             Return GetType(GridCheckBoxCellElement)
         End Function
-        Public Overrides Function FormatValue(ByVal poValue As Object) As String
+        Friend Overrides Function FormatValue(ByVal poValue As Object) As String
             If poValue Is Nothing OrElse poValue Is DBNull.Value Then Return "[ ]"
             Return If(CBool(poValue), "[x]", "[ ]")
         End Function
@@ -224,7 +223,7 @@ Namespace Telerik.WinControls.UI
         End Sub
         Public Property AutoCompleteMode As AutoCompleteMode = AutoCompleteMode.None
         Public Property DataSource As Object
-        Public Overrides Function GetDefaultEditorType() As Type
+        Friend Overrides Function GetDefaultEditorType() As Type
             Return GetType(RadDropDownListEditor)
         End Function
     End Class
@@ -239,7 +238,7 @@ Namespace Telerik.WinControls.UI
         Public Sub New(ByVal pcName As String, ByVal pcFieldName As String)
             MyBase.New(pcName, pcFieldName)
         End Sub
-        Public Overrides Function GetDefaultEditorType() As Type
+        Friend Overrides Function GetDefaultEditorType() As Type
             Return GetType(GridBrowseEditor)
         End Function
         Public Overrides Function GetCellType(ByVal row As GridViewRowInfo) As Type
@@ -257,13 +256,13 @@ Namespace Telerik.WinControls.UI
         Public Property Format As DateTimePickerFormat = DateTimePickerFormat.Long
         Public Property CustomFormat As String
         Public Property FilteringMode As GridViewTimeFilteringMode = GridViewTimeFilteringMode.DateTime
-        Public Overrides Function GetDefaultEditorType() As Type
+        Friend Overrides Function GetDefaultEditorType() As Type
             Return GetType(RadDateTimeEditor)
         End Function
         Public Overrides Function GetCellType(ByVal row As GridViewRowInfo) As Type
             Return GetType(GridDateTimeCellElement)
         End Function
-        Public Overrides Function FormatValue(ByVal poValue As Object) As String
+        Friend Overrides Function FormatValue(ByVal poValue As Object) As String
             If String.IsNullOrEmpty(FormatString) AndAlso TypeOf poValue Is DateTime Then
                 Dim lcFormat As String = "D"
                 Select Case Format
@@ -275,7 +274,7 @@ Namespace Telerik.WinControls.UI
             End If
             Return MyBase.FormatValue(poValue)
         End Function
-        Public Overrides Function ParseValue(ByVal poValue As Object) As Object
+        Friend Overrides Function ParseValue(ByVal poValue As Object) As Object
             If TypeOf poValue Is String Then
                 If String.IsNullOrWhiteSpace(CStr(poValue)) Then Return Nothing
                 Dim ldValue As DateTime
@@ -294,10 +293,10 @@ Namespace Telerik.WinControls.UI
         End Sub
         Public Property DecimalPlaces As Integer = 2
         Public Property ThousandsSeparator As Boolean
-        Public Overrides Function GetDefaultEditorType() As Type
+        Friend Overrides Function GetDefaultEditorType() As Type
             Return GetType(GridSpinEditor)
         End Function
-        Public Overrides Function ParseValue(ByVal poValue As Object) As Object
+        Friend Overrides Function ParseValue(ByVal poValue As Object) As Object
             If TypeOf poValue Is String Then
                 If String.IsNullOrWhiteSpace(CStr(poValue)) Then Return Nothing
                 Dim lnValue As Decimal
@@ -332,7 +331,7 @@ Namespace Telerik.WinControls.UI
         Public Sub New(ByVal pcName As String, ByVal pcFieldName As String)
             MyBase.New(pcName, pcFieldName)
         End Sub
-        Public Overrides Function GetDefaultEditorType() As Type
+        Friend Overrides Function GetDefaultEditorType() As Type
             Return GetType(RadMultiColumnComboBoxElement)
         End Function
     End Class
@@ -356,7 +355,7 @@ Namespace Telerik.WinControls.UI
         Public Sub New(ByVal pcName As String, ByVal pcFieldName As String)
             MyBase.New(pcName, pcFieldName)
         End Sub
-        Public Overrides Function FormatValue(ByVal poValue As Object) As String
+        Friend Overrides Function FormatValue(ByVal poValue As Object) As String
             If poValue Is Nothing OrElse poValue Is DBNull.Value Then Return ""
             Return "[image]"
         End Function
@@ -377,13 +376,9 @@ Namespace Telerik.WinControls.UI
 
         Private ReadOnly _oOwner As GridViewTemplate
 
-        Public Sub New(ByVal poOwner As GridViewTemplate)
+        Friend Sub New(ByVal poOwner As GridViewTemplate)
             _oOwner = poOwner
         End Sub
-
-        Public Overloads Function Contains(ByVal pcName As String) As Boolean
-            Return Item(pcName) IsNot Nothing
-        End Function
 
         ''' <summary>The column of that name (Nothing when none).</summary>
         Default Public Overloads ReadOnly Property Item(ByVal pcName As String) As GridViewDataColumn
