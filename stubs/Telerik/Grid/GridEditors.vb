@@ -47,7 +47,7 @@ Namespace Telerik.WinControls.UI
             End Set
         End Property
 
-        Public Property MaxLength As Integer
+        Friend Property MaxLength As Integer
             Get
                 Return TextBoxControl.MaxLength
             End Get
@@ -62,7 +62,6 @@ Namespace Telerik.WinControls.UI
         Inherits Telerik.WinControls.RadItem
 
         Public Event KeyDown As KeyEventHandler
-        Public Event KeyUp As KeyEventHandler
         Public Event KeyPress As KeyPressEventHandler
 
         Public Sub New()
@@ -85,10 +84,6 @@ Namespace Telerik.WinControls.UI
 
         Friend Sub RaiseKeyDown(ByVal e As KeyEventArgs)
             RaiseEvent KeyDown(Me, e)
-        End Sub
-
-        Friend Sub RaiseKeyUp(ByVal e As KeyEventArgs)
-            RaiseEvent KeyUp(Me, e)
         End Sub
 
         Friend Sub RaiseKeyPress(ByVal e As KeyPressEventArgs)
@@ -117,19 +112,9 @@ Namespace Telerik.WinControls.UI
         Inherits Telerik.WinControls.RadItem
 
         Public Event KeyDown As KeyEventHandler
-        Public Event KeyUp As KeyEventHandler
-        Public Event KeyPress As KeyPressEventHandler
 
         Friend Sub RaiseKeyDown(ByVal e As KeyEventArgs)
             RaiseEvent KeyDown(Me, e)
-        End Sub
-
-        Friend Sub RaiseKeyUp(ByVal e As KeyEventArgs)
-            RaiseEvent KeyUp(Me, e)
-        End Sub
-
-        Friend Sub RaiseKeyPress(ByVal e As KeyPressEventArgs)
-            RaiseEvent KeyPress(Me, e)
         End Sub
 
         Public Sub New()
@@ -202,8 +187,6 @@ Namespace Telerik.WinControls.UI
         ''' <summary>The cell element being edited.</summary>
         Public Property OwnerElement As Telerik.WinControls.RadElement
 
-        Public Property IsModified As Boolean
-
         Public Overridable Property Value As Object Implements IInputEditor.Value
             Get
                 Dim loText As RadTextBoxEditorElement = KeyElement
@@ -221,17 +204,16 @@ Namespace Telerik.WinControls.UI
             End Set
         End Property
 
-        Protected Overridable Function FormatForText(ByVal poValue As Object) As String
+        Friend Overridable Function FormatForText(ByVal poValue As Object) As String
             If poValue Is Nothing OrElse poValue Is DBNull.Value Then Return ""
             Return Convert.ToString(poValue, CultureInfo.CurrentCulture)
         End Function
 
-        Protected Overridable Sub OnValueChanged(ByVal e As EventArgs)
+        Friend Overridable Sub OnValueChanged(ByVal e As EventArgs)
             RaiseEvent ValueChanged(Me, e)
         End Sub
 
         Public Overridable Sub BeginEdit() Implements IInputEditor.BeginEdit
-            IsModified = False
         End Sub
 
         Public Overridable Function EndEdit() As Boolean Implements IInputEditor.EndEdit
@@ -269,7 +251,6 @@ Namespace Telerik.WinControls.UI
             Else
                 Return
             End If
-            IsModified = True
             OnValueChanged(EventArgs.Empty)
         End Sub
     End Class
@@ -282,7 +263,7 @@ Namespace Telerik.WinControls.UI
         Inherits BaseGridEditor
     End Class
 
-    Public Class GridSpinEditor
+    Friend Class GridSpinEditor
         Inherits BaseGridEditor
     End Class
 
@@ -312,7 +293,6 @@ Namespace Telerik.WinControls.UI
         Friend Overrides Sub TypeChar(ByVal pcChar As Char)
             If pcChar = " "c Then
                 Value = Not (Value IsNot Nothing AndAlso Value IsNot DBNull.Value AndAlso CBool(Value))
-                IsModified = True
             End If
         End Sub
     End Class
@@ -333,7 +313,7 @@ Namespace Telerik.WinControls.UI
             End Get
         End Property
 
-        Protected Overrides Function FormatForText(ByVal poValue As Object) As String
+        Friend Overrides Function FormatForText(ByVal poValue As Object) As String
             If TypeOf poValue Is DateTime Then Return DirectCast(poValue, DateTime).ToString(CultureInfo.CurrentCulture.DateTimeFormat.ShortDatePattern, CultureInfo.CurrentCulture)
             Return MyBase.FormatForText(poValue)
         End Function

@@ -12,7 +12,7 @@ Namespace Telerik.WinControls.UI
             GridControl = poGrid
         End Sub
 
-        Public ReadOnly Property GridControl As RadGridView
+        Friend ReadOnly Property GridControl As RadGridView
 
         Public ReadOnly Property CurrentColumn As GridViewColumn
             Get
@@ -34,8 +34,6 @@ Namespace Telerik.WinControls.UI
             _oGrid = poGrid
         End Sub
         Private ReadOnly _oGrid As RadGridView
-        Public Property Minimum As Integer
-        Public Property Maximum As Integer = 100
         Public Property Value As Integer
             Get
                 Return _nValue
@@ -57,16 +55,10 @@ Namespace Telerik.WinControls.UI
             HScrollBar = New GridScrollBar(poGrid)
         End Sub
 
-        Public ReadOnly Property GridControl As RadGridView
+        Friend ReadOnly Property GridControl As RadGridView
         Public ReadOnly Property VScrollBar As GridScrollBar
         Public ReadOnly Property HScrollBar As GridScrollBar
         Public Property RowHeight As Integer = 20
-
-        Public ReadOnly Property ViewTemplate As GridViewTemplate
-            Get
-                Return GridControl.MasterTemplate
-            End Get
-        End Property
 
         ''' <summary>The element that shows the row.</summary>
         Public Function GetRowElement(ByVal poRow As GridViewRowInfo) As GridRowElement
@@ -100,7 +92,7 @@ Namespace Telerik.WinControls.UI
 
         Public Property RowInfo As GridViewRowInfo
 
-        Public ReadOnly Property GridControl As RadGridView
+        Friend ReadOnly Property GridControl As RadGridView
             Get
                 If RowInfo Is Nothing Then Return Nothing
                 Return RowInfo.Grid
@@ -113,7 +105,7 @@ Namespace Telerik.WinControls.UI
         Inherits GridRowElement
     End Class
 
-    Public Class GridNewRowElement
+    Friend Class GridNewRowElement
         Inherits GridRowElement
     End Class
 
@@ -144,13 +136,7 @@ Namespace Telerik.WinControls.UI
             End Get
         End Property
 
-        Public ReadOnly Property RowElement As GridRowElement
-            Get
-                Return _oRowElement
-            End Get
-        End Property
-
-        Public ReadOnly Property RowInfo As GridViewRowInfo
+        Friend ReadOnly Property RowInfo As GridViewRowInfo
             Get
                 If _oRowElement Is Nothing Then Return Nothing
                 Return _oRowElement.RowInfo
@@ -161,13 +147,6 @@ Namespace Telerik.WinControls.UI
             Get
                 If _oRowElement Is Nothing Then Return Nothing
                 Return _oRowElement.GridControl
-            End Get
-        End Property
-
-        Public ReadOnly Property ColumnIndex As Integer
-            Get
-                If _oColumn Is Nothing Then Return -1
-                Return _oColumn.Index
             End Get
         End Property
 
@@ -182,11 +161,6 @@ Namespace Telerik.WinControls.UI
                 RowInfo.GetCell(_oColumn).Value = value
             End Set
         End Property
-
-        ''' <summary>Shows the value: sets the content of the element.</summary>
-        Public Sub SetContent()
-            SetContentCore(Value)
-        End Sub
 
         Protected Overridable Sub SetContentCore(ByVal value As Object)
             If _oColumn Is Nothing Then

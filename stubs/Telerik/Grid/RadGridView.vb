@@ -613,11 +613,7 @@ Namespace Telerik.WinControls.UI
                 Case 0
                     If loDate IsNot Nothing Then loDate.RaiseKeyDown(DirectCast(e, KeyEventArgs))
                     If loText IsNot Nothing Then loText.RaiseKeyDown(DirectCast(e, KeyEventArgs))
-                Case 1
-                    If loDate IsNot Nothing Then loDate.RaiseKeyUp(DirectCast(e, KeyEventArgs))
-                    If loText IsNot Nothing Then loText.RaiseKeyUp(DirectCast(e, KeyEventArgs))
                 Case 2
-                    If loDate IsNot Nothing Then loDate.RaiseKeyPress(DirectCast(e, KeyPressEventArgs))
                     If loText IsNot Nothing Then loText.RaiseKeyPress(DirectCast(e, KeyPressEventArgs))
             End Select
         End Sub
@@ -1273,7 +1269,6 @@ Namespace Telerik.WinControls.UI
 
         Protected Overrides Sub OnKeyUp(ByVal e As KeyEventArgs)
             If IsInEditMode Then
-                RaiseEditorKey(_oEditor, 1, e)
                 If IsInEditMode AndAlso TypeOf _oEditor Is BaseInputEditor Then DirectCast(_oEditor, BaseInputEditor).RaiseKeyUp(e)
             End If
             MyBase.OnKeyUp(e)
