@@ -16,11 +16,11 @@ Namespace Telerik.WinControls.UI
         Private _lSelected As Boolean
         Friend _oDataBoundItem As Object
 
-        Public Sub New(ByVal poTemplate As GridViewTemplate)
+        Friend Sub New(ByVal poTemplate As GridViewTemplate)
             ViewTemplate = poTemplate
         End Sub
 
-        Public ReadOnly Property ViewTemplate As GridViewTemplate
+        Friend ReadOnly Property ViewTemplate As GridViewTemplate
 
         Public ReadOnly Property DataBoundItem As Object
             Get
@@ -142,7 +142,7 @@ Namespace Telerik.WinControls.UI
 
     Public Class GridViewDataRowInfo
         Inherits GridViewRowInfo
-        Public Sub New(ByVal poTemplate As GridViewTemplate)
+        Friend Sub New(ByVal poTemplate As GridViewTemplate)
             MyBase.New(poTemplate)
         End Sub
     End Class
@@ -150,14 +150,14 @@ Namespace Telerik.WinControls.UI
     ''' <summary>A data row of a template that has child templates (its children are shown under it).</summary>
     Public Class GridViewHierarchyRowInfo
         Inherits GridViewDataRowInfo
-        Public Sub New(ByVal poTemplate As GridViewTemplate)
+        Friend Sub New(ByVal poTemplate As GridViewTemplate)
             MyBase.New(poTemplate)
         End Sub
     End Class
 
     Public Class GridViewSummaryRowInfo
         Inherits GridViewRowInfo
-        Public Sub New(ByVal poTemplate As GridViewTemplate)
+        Friend Sub New(ByVal poTemplate As GridViewTemplate)
             MyBase.New(poTemplate)
         End Sub
     End Class
@@ -169,7 +169,7 @@ Namespace Telerik.WinControls.UI
     Public Class GridViewNewRowInfo
         Inherits GridViewRowInfo
 
-        Public Sub New(ByVal poTemplate As GridViewTemplate)
+        Friend Sub New(ByVal poTemplate As GridViewTemplate)
             MyBase.New(poTemplate)
         End Sub
 
@@ -218,7 +218,7 @@ Namespace Telerik.WinControls.UI
             ColumnInfo = poColumn
         End Sub
 
-        Public ReadOnly Property RowInfo As GridViewRowInfo
+        Friend ReadOnly Property RowInfo As GridViewRowInfo
         Public ReadOnly Property ColumnInfo As GridViewColumn
         Public Property Tag As Object
         Public Property [ReadOnly] As Boolean
@@ -322,7 +322,7 @@ Namespace Telerik.WinControls.UI
             Return Items.IndexOf(poRow)
         End Function
 
-        Public Function Contains(ByVal poRow As GridViewRowInfo) As Boolean
+        Friend Function Contains(ByVal poRow As GridViewRowInfo) As Boolean
             Return Items.Contains(poRow)
         End Function
 
@@ -356,10 +356,6 @@ Namespace Telerik.WinControls.UI
             If Grid IsNot Nothing Then Return Grid.DeleteRow(poRow)
             Return Items.Remove(poRow)
         End Function
-
-        Public Sub RemoveAt(ByVal pnIndex As Integer)
-            Remove(Items(pnIndex))
-        End Sub
 
         ''' <summary>The user's add: the new row becomes current, ready for typing.</summary>
         Public Function AddNew() As GridViewRowInfo

@@ -23,7 +23,7 @@ Namespace Telerik.WinControls.UI
         End Sub
 
         Public ReadOnly Property Columns As GridViewColumnCollection
-        Public ReadOnly Property Rows As GridViewRowCollection
+        Friend ReadOnly Property Rows As GridViewRowCollection
         Public ReadOnly Property Templates As GridViewTemplateCollection
         Public ReadOnly Property EventDispatcher As EventDispatcher
 
@@ -74,16 +74,16 @@ Namespace Telerik.WinControls.UI
         Public Property AllowDeleteRow As Boolean = True
         Public Property [ReadOnly] As Boolean
         Public Property AutoSizeColumnsMode As GridViewAutoSizeColumnsMode = GridViewAutoSizeColumnsMode.None
-        Public Property AutoGenerateColumns As Boolean = True
+        Friend Property AutoGenerateColumns As Boolean = True
         Public Property EnableGrouping As Boolean = True
-        Public Property EnableFiltering As Boolean
-        Public Property EnableSorting As Boolean = True
-        Public Property EnableCustomSorting As Boolean
-        Public Property EnableCustomGrouping As Boolean
+        Friend Property EnableFiltering As Boolean
+        Friend Property EnableSorting As Boolean = True
+        Friend Property EnableCustomSorting As Boolean
+        Friend Property EnableCustomGrouping As Boolean
         Public Property ShowHeaderCellButtons As Boolean
         Public Property ShowFilteringRow As Boolean = True
-        Public Property ShowGroupedColumns As Boolean
-        Public Property AllowRowReorder As Boolean
+        Friend Property ShowGroupedColumns As Boolean
+        Friend Property AllowRowReorder As Boolean
         Public Property NewRowText As String
 
         Friend ReadOnly Property IsInitializing As Boolean
@@ -109,7 +109,7 @@ Namespace Telerik.WinControls.UI
     Public Class MasterGridViewTemplate
         Inherits GridViewTemplate
 
-        Public Sub New(ByVal poOwner As RadGridView)
+        Friend Sub New(ByVal poOwner As RadGridView)
             Owner = poOwner
         End Sub
 
@@ -190,11 +190,9 @@ Namespace Telerik.WinControls.UI
     ''' <summary>The master view of a grid: it holds the new row of the master template.</summary>
     Public Class GridViewInfo
         Friend Sub New(ByVal poTemplate As GridViewTemplate)
-            ViewTemplate = poTemplate
             TableAddNewRow = New GridViewNewRowInfo(poTemplate)
         End Sub
 
-        Public ReadOnly Property ViewTemplate As GridViewTemplate
         Public ReadOnly Property TableAddNewRow As GridViewNewRowInfo
     End Class
 

@@ -14,11 +14,8 @@ Namespace Telerik.WinControls.UI
         Public Event ValueChanged As EventHandler Implements IInputEditor.ValueChanged
 
         Public Property AutoSizeDropDownToBestFit As Boolean
-        Public Property AutoCompleteMode As AutoCompleteMode = AutoCompleteMode.None
-        Public Property DropDownStyle As RadDropDownStyle = RadDropDownStyle.DropDown
-
-        ''' <summary>The grid of the drop-down (set by the owning control).</summary>
-        Public Property EditorControl As RadGridView
+        Friend Property AutoCompleteMode As AutoCompleteMode = AutoCompleteMode.None
+        Friend Property DropDownStyle As RadDropDownStyle = RadDropDownStyle.DropDown
 
         Public Property Value As Object Implements IInputEditor.Value
             Get
@@ -55,7 +52,6 @@ Namespace Telerik.WinControls.UI
         Private _oPopup As ToolStripDropDown
         Private _nSelected As Integer = -1
 
-        Public Event SelectedIndexChanged As EventHandler
         Public Event SelectedValueChanged As EventHandler
 
         Public Sub New()
@@ -65,7 +61,6 @@ Namespace Telerik.WinControls.UI
             _oGrid.AllowDeleteRow = False
             _oGrid.Size = New Size(320, 180)
             _oElement = New RadMultiColumnComboBoxElement()
-            _oElement.EditorControl = _oGrid
             RootElement.Children.Add(_oElement)
             _oText = New TextBox() With {.Dock = DockStyle.Fill, .BorderStyle = BorderStyle.FixedSingle}
             _oButton = New Button() With {.Dock = DockStyle.Right, .Width = 20, .Text = "v", .TabStop = False}
@@ -77,12 +72,6 @@ Namespace Telerik.WinControls.UI
             Size = New Size(160, 22)
             DropDownStyle = RadDropDownStyle.DropDown
         End Sub
-
-        Public ReadOnly Property MultiColumnComboBoxElement As RadMultiColumnComboBoxElement
-            Get
-                Return _oElement
-            End Get
-        End Property
 
         ''' <summary>The grid that lists the items.</summary>
         Public ReadOnly Property EditorControl As RadGridView
@@ -134,7 +123,7 @@ Namespace Telerik.WinControls.UI
             End Set
         End Property
 
-        Public ReadOnly Property SelectedItem As Object
+        Friend ReadOnly Property SelectedItem As Object
             Get
                 If _nSelected < 0 Then Return Nothing
                 Return _oGrid.Rows(_nSelected).DataBoundItem
@@ -180,7 +169,6 @@ Namespace Telerik.WinControls.UI
             _oText.Text = If(loDisplay Is Nothing, "", Convert.ToString(loDisplay))
             _oElement.Text = _oText.Text
             If llChanged Then
-                RaiseEvent SelectedIndexChanged(Me, EventArgs.Empty)
                 RaiseEvent SelectedValueChanged(Me, EventArgs.Empty)
             End If
         End Sub
@@ -193,7 +181,7 @@ Namespace Telerik.WinControls.UI
             End If
         End Sub
 
-        Public Sub ShowDropDown()
+        Friend Sub ShowDropDown()
             If _oPopup Is Nothing Then
                 _oPopup = New ToolStripDropDown() With {.Padding = Padding.Empty}
                 Dim loHost As New ToolStripControlHost(_oGrid) With {.Margin = Padding.Empty, .AutoSize = False, .Size = _oGrid.Size}
@@ -205,7 +193,7 @@ Namespace Telerik.WinControls.UI
             _oPopup.Show(Me, New Point(0, Height))
         End Sub
 
-        Public Sub CloseDropDown()
+        Friend Sub CloseDropDown()
             If _oPopup IsNot Nothing Then _oPopup.Close()
         End Sub
 
