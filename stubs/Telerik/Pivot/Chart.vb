@@ -29,7 +29,7 @@ Namespace Global.Telerik.Charting
     End Enum
 
     ''' <summary>A value of a series at a category.</summary>
-    Public Class CategoricalDataPoint
+    Friend Class CategoricalDataPoint
         Public Sub New()
         End Sub
         Public Sub New(ByVal pnValue As Double?, ByVal poCategory As Object)
@@ -53,8 +53,7 @@ Namespace Global.Telerik.WinControls.UI
 
     Public Class ChartSeries
         Inherits Telerik.WinControls.RadElement
-        Public Property LegendTitle As String
-        Public ReadOnly Property DataPoints As New List(Of CategoricalDataPoint)
+        Friend ReadOnly Property DataPoints As New List(Of CategoricalDataPoint)
     End Class
 
     Public Class CartesianSeries
@@ -62,11 +61,11 @@ Namespace Global.Telerik.WinControls.UI
         Public Property CombineMode As ChartSeriesCombineMode = ChartSeriesCombineMode.Cluster
     End Class
 
-    Public Class BarSeries
+    Friend Class BarSeries
         Inherits CartesianSeries
     End Class
 
-    Public Class LineSeries
+    Friend Class LineSeries
         Inherits CartesianSeries
     End Class
 
@@ -74,7 +73,6 @@ Namespace Global.Telerik.WinControls.UI
         Inherits Telerik.WinControls.RadElement
         Public Property AxisType As AxisType = AxisType.First
         Public Property LabelFitMode As AxisLabelFitMode
-        Public Property Title As String
     End Class
 
     Public Class LinearAxis
@@ -89,7 +87,6 @@ Namespace Global.Telerik.WinControls.UI
     ''' <summary>The plot area of a chart with its axes.</summary>
     Public Class CartesianArea
         Public ReadOnly Property Axes As New List(Of CartesianAxis)
-        Public Property ShowGrid As Boolean
     End Class
 
     Public Class ChartLegendElement
@@ -170,7 +167,6 @@ Namespace Global.Telerik.WinControls.UI
             For Each loData In _oProvider.GetSeries()
                 Dim loSeries As CartesianSeries = If(_oProvider.GeneratedSeriesType = GeneratedSeriesType.Bar, New BarSeries, CType(New LineSeries, CartesianSeries))
                 loSeries.Name = loData.Name
-                loSeries.LegendTitle = loData.Name
                 For i = 0 To loData.Categories.Count - 1
                     loSeries.DataPoints.Add(New CategoricalDataPoint(loData.Values(i), loData.Categories(i)))
                 Next

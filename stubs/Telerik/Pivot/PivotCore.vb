@@ -10,7 +10,7 @@ Namespace Global.Telerik.Pivot.Core
         Columns
     End Enum
 
-    Public Enum AggregateFunctions
+    Friend Enum AggregateFunctions
         Sum
         Count
         Average
@@ -21,9 +21,9 @@ Namespace Global.Telerik.Pivot.Core
     ''' <summary>A field of the data placed on the rows, the columns or the filter area.</summary>
     Public Class PropertyGroupDescription
         Public Property PropertyName As String
-        Public Property CustomName As String
+        Friend Property CustomName As String
 
-        Public ReadOnly Property DisplayName As String
+        Friend ReadOnly Property DisplayName As String
             Get
                 If String.IsNullOrEmpty(CustomName) Then Return PropertyName
                 Return CustomName
@@ -32,22 +32,15 @@ Namespace Global.Telerik.Pivot.Core
     End Class
 
     ''' <summary>A field of the filter area; this stand-in keeps the field but filters nothing.</summary>
-    Public Class PropertyFilterDescription
+    Friend Class PropertyFilterDescription
         Inherits PropertyGroupDescription
     End Class
 
     ''' <summary>A field whose values are aggregated into the cells.</summary>
     Public Class PropertyAggregateDescription
         Public Property PropertyName As String
-        Public Property CustomName As String
-        Public Property AggregateFunction As AggregateFunctions = AggregateFunctions.Sum
-
-        Public ReadOnly Property DisplayName As String
-            Get
-                If Not String.IsNullOrEmpty(CustomName) Then Return CustomName
-                Return AggregateFunction.ToString() & " of " & PropertyName
-            End Get
-        End Property
+        Friend Property CustomName As String
+        Friend Property AggregateFunction As AggregateFunctions = AggregateFunctions.Sum
 
         ''' <summary>The aggregate of the given values (Nothing and DBNull left out; Count
         ''' counts the rest, the others take the numeric ones).</summary>
@@ -86,9 +79,9 @@ Namespace Global.Telerik.Pivot.Core
         End Sub
 
         Public ReadOnly Property RowGroupDescriptions As New ObservableCollection(Of PropertyGroupDescription)
-        Public ReadOnly Property ColumnGroupDescriptions As New ObservableCollection(Of PropertyGroupDescription)
+        Friend ReadOnly Property ColumnGroupDescriptions As New ObservableCollection(Of PropertyGroupDescription)
         Public ReadOnly Property AggregateDescriptions As New ObservableCollection(Of PropertyAggregateDescription)
-        Public ReadOnly Property FilterDescriptions As New ObservableCollection(Of PropertyFilterDescription)
+        Friend ReadOnly Property FilterDescriptions As New ObservableCollection(Of PropertyFilterDescription)
 
         Public Property ItemsSource As Object
             Get

@@ -12,17 +12,13 @@ Namespace Global.Telerik.WinControls.UI.Export
 
     Public Class ExcelPivotCellExportingEventArgs
         Inherits EventArgs
-        Public Sub New(ByVal poCell As PivotExcelCell, ByVal pcDataType As String, ByVal pnRow As Integer, ByVal pnColumn As Integer)
+        Friend Sub New(ByVal poCell As PivotExcelCell, ByVal pcDataType As String)
             Cell = poCell
             DataType = pcDataType
-            RowIndex = pnRow
-            ColumnIndex = pnColumn
         End Sub
         Public ReadOnly Property Cell As PivotExcelCell
         ''' <summary>"Number" or "String".</summary>
         Public ReadOnly Property DataType As String
-        Public ReadOnly Property RowIndex As Integer
-        Public ReadOnly Property ColumnIndex As Integer
     End Class
 
     Public Delegate Sub ExcelPivotCellExportingEventHandler(ByVal sender As Object, ByVal e As ExcelPivotCellExportingEventArgs)
@@ -59,7 +55,7 @@ Namespace Global.Telerik.WinControls.UI.Export
                     Dim loValue = loRows(lnRow)(lnColumn)
                     Dim llNumber = lnRow > 0 AndAlso IsNumber(loValue)
                     Dim loCell As New PivotExcelCell With {.Text = Convert.ToString(loValue, If(llNumber, CultureInfo.InvariantCulture, CultureInfo.CurrentCulture))}
-                    Dim loArgs As New ExcelPivotCellExportingEventArgs(loCell, If(llNumber, "Number", "String"), lnRow, lnColumn)
+                    Dim loArgs As New ExcelPivotCellExportingEventArgs(loCell, If(llNumber, "Number", "String"))
                     RaiseEvent PivotExcelCellFormatting(Me, loArgs)
                     Dim loCellElement As New XElement(ss + "Cell", New XElement(ss + "Data", New XAttribute(ss + "Type", loArgs.DataType), If(loCell.Text, "")))
                     If lnRow = 0 AndAlso ExportVisualSettings Then loCellElement.Add(New XAttribute(ss + "StyleID", "header"))

@@ -18,7 +18,7 @@ Namespace Global.Telerik.WinForms.Documents.Model
         Public Sub New()
         End Sub
 
-        Public Sub New(ByVal pcText As String)
+        Friend Sub New(ByVal pcText As String)
             Text = pcText
         End Sub
 
@@ -36,7 +36,7 @@ Namespace Global.Telerik.WinForms.Documents.Model
     End Class
 
     ''' <summary>A merge field: mail merge puts the record's PropertyPath value in its place.</summary>
-    Public Class MergeField
+    Friend Class MergeField
         Inherits Inline
 
         Public Sub New()
@@ -131,7 +131,7 @@ Namespace Global.Telerik.WinForms.Documents.Model
             Return loResult
         End Function
 
-        Public ReadOnly Property CurrentItem As Object
+        Friend ReadOnly Property CurrentItem As Object
             Get
                 Dim loItems = Items()
                 If _nPosition < loItems.Count Then Return loItems(_nPosition)
@@ -144,10 +144,6 @@ Namespace Global.Telerik.WinForms.Documents.Model
             _nPosition += 1
             Return True
         End Function
-
-        Public Sub MoveToFirst()
-            _nPosition = 0
-        End Sub
     End Class
 
     ''' <summary>A document: sections of paragraphs. Mail merge fills its merge fields.</summary>
