@@ -25,7 +25,7 @@ Namespace Global.Telerik.WinControls.UI
 
     Public Class StateChangedEventArgs
         Inherits EventArgs
-        Public Sub New(ByVal peToggleState As ToggleState)
+        Friend Sub New(ByVal peToggleState As ToggleState)
             ToggleState = peToggleState
         End Sub
         Public ReadOnly Property ToggleState As ToggleState

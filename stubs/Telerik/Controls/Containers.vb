@@ -66,7 +66,7 @@ Namespace Global.Telerik.WinControls.UI
         Friend Property TextAlignment As ContentAlignment = ContentAlignment.TopLeft
         Friend Property BorderVisible As Boolean
         Friend Property TextWrap As Boolean = True
-        Public Property Image As Image
+        Friend Property Image As Image
         Friend Property ImageAlignment As ContentAlignment = ContentAlignment.MiddleLeft
 
         <Browsable(True), DefaultValue(True)>

@@ -148,7 +148,6 @@ Namespace Global.Telerik.WinControls.UI
         Private _eDropDownStyle As RadDropDownStyle = RadDropDownStyle.DropDown
 
         Public Event SelectedIndexChanged As EventHandler
-        Public Event SelectedValueChanged As EventHandler
 
         Public Sub New()
             _oItems = New RadListDataItemCollection()
@@ -156,7 +155,6 @@ Namespace Global.Telerik.WinControls.UI
             _oCombo.DropDownStyle = ComboBoxStyle.DropDown
             AddHandler _oItems.Changed, AddressOf Items_Changed
             AddHandler _oCombo.SelectedIndexChanged, AddressOf Combo_SelectedIndexChanged
-            AddHandler _oCombo.SelectedValueChanged, Sub(s, e) RaiseEvent SelectedValueChanged(Me, EventArgs.Empty)
             AddHandler _oCombo.TextChanged, Sub(s, e) OnTextChanged(EventArgs.Empty)
         End Sub
 
@@ -395,12 +393,9 @@ Namespace Global.Telerik.WinControls.UI
 
         Private ReadOnly _oElement As RadDropDownListElement
 
-        Public Event SelectedValueChanged As EventHandler
-
         Public Sub New()
             _oElement = CreateDropDownListElement()
             RootElement.Children.Add(_oElement)
-            AddHandler _oElement.SelectedValueChanged, Sub(s, e) RaiseEvent SelectedValueChanged(Me, e)
             AddHandler _oElement.TextChanged, Sub(s, e) OnTextChanged(e)
             HostControl(_oElement.HostedControl)
             Size = New Size(125, 20)
@@ -567,12 +562,9 @@ Namespace Global.Telerik.WinControls.UI
 
         Private ReadOnly _oList As ListBox
 
-        Public Event SelectedValueChanged As EventHandler
-
         Public Sub New()
             _oList = New ListBox()
             _oList.IntegralHeight = False
-            AddHandler _oList.SelectedValueChanged, Sub(s, e) RaiseEvent SelectedValueChanged(Me, e)
             HostControl(_oList)
             Size = New Size(120, 95)
         End Sub

@@ -11,7 +11,6 @@ Namespace Global.Telerik.WinControls.UI
 
         Private _oElementTree As ComponentThemableElementTree
         Private _nInitCount As Integer
-        Private _cThemeClassName As String
 
         ''' <summary>Raised at EndInit (the outermost one when calls nest).</summary>
         Public Event Initialized As EventHandler
@@ -30,16 +29,6 @@ Namespace Global.Telerik.WinControls.UI
         End Property
 
         Public Property ThemeName As String
-
-        Public Overridable Property ThemeClassName As String
-            Get
-                If _cThemeClassName Is Nothing Then Return Me.GetType().FullName
-                Return _cThemeClassName
-            End Get
-            Set(value As String)
-                _cThemeClassName = value
-            End Set
-        End Property
 
         Public Overridable Sub BeginInit() Implements ISupportInitialize.BeginInit
             _nInitCount += 1

@@ -306,7 +306,7 @@ Namespace Global.Telerik.WinControls.UI
             End Set
         End Property
 
-        Public Sub Clear()
+        Friend Sub Clear()
             Text = ""
         End Sub
 

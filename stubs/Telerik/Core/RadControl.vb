@@ -52,7 +52,7 @@ Namespace Global.Telerik.WinControls
         Friend Event PropertyChanged As PropertyChangedEventHandler
         Public Event MouseDown As MouseEventHandler
         Public Event MouseUp As MouseEventHandler
-        Public Event TextChanged As EventHandler
+        Friend Event TextChanged As EventHandler
 
         Public Sub New()
             _oChildren = New RadElementCollection(Me)

@@ -72,7 +72,7 @@ Namespace Telerik.WinControls.UI
             Return _oGrid.TypeChar(keys.KeyChar)
         End Function
 
-        Public Overridable Function OnMouseDown(ByVal e As MouseEventArgs) As Boolean
+        Friend Overridable Function OnMouseDown(ByVal e As MouseEventArgs) As Boolean
             If _oGrid Is Nothing Then Return False
             Dim loRow As GridViewRowInfo = _oGrid.GetRowAtPoint(e.Location)
             If loRow Is Nothing Then Return False
@@ -191,7 +191,7 @@ Namespace Telerik.WinControls.UI
             Return True
         End Function
 
-        Public Overridable Function OnMouseDown(ByVal e As MouseEventArgs) As Boolean
+        Friend Overridable Function OnMouseDown(ByVal e As MouseEventArgs) As Boolean
             If e.Button = MouseButtons.Left Then Return OnMouseDownLeft(e)
             Return False
         End Function
