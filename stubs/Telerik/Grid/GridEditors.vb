@@ -255,26 +255,22 @@ Namespace Telerik.WinControls.UI
         End Sub
     End Class
 
-    Public Class BaseGridEditor
+    Public Class RadTextBoxEditor
         Inherits BaseInputEditor
     End Class
 
-    Public Class RadTextBoxEditor
-        Inherits BaseGridEditor
-    End Class
-
     Friend Class GridSpinEditor
-        Inherits BaseGridEditor
+        Inherits BaseInputEditor
     End Class
 
     Public Class RadDropDownListEditor
-        Inherits BaseGridEditor
+        Inherits BaseInputEditor
         Public Sub New()
         End Sub
     End Class
 
     Public Class RadCheckBoxEditor
-        Inherits BaseGridEditor
+        Inherits BaseInputEditor
 
         Public Sub New()
         End Sub
@@ -298,7 +294,7 @@ Namespace Telerik.WinControls.UI
     End Class
 
     Public Class RadDateTimeEditor
-        Inherits BaseGridEditor
+        Inherits BaseInputEditor
 
         Public Sub New()
         End Sub
@@ -320,7 +316,7 @@ Namespace Telerik.WinControls.UI
     End Class
 
     Public Class GridBrowseEditor
-        Inherits BaseGridEditor
+        Inherits BaseInputEditor
 
         Public Sub New()
         End Sub

@@ -210,7 +210,7 @@ Namespace Telerik.WinControls.UI
         End Sub
     End Class
 
-    Public Class GridCheckBoxCellElement
+    Friend Class GridCheckBoxCellElement
         Inherits GridDataCellElement
         Public Sub New(ByVal column As GridViewColumn, ByVal row As GridRowElement)
             MyBase.New(column, row)
