@@ -352,9 +352,7 @@ Namespace Global.Telerik.WinControls.UI
     End Class
 
     Public Enum StripViewButtons
-        None = 0
         Scroll = 1
-        Close = 2
         Auto = 8
     End Enum
 

@@ -115,7 +115,6 @@ Namespace Global.Telerik.WinControls.UI
     End Class
 
     Public Enum HeaderNavigationMode
-        None
         Zoom
         Auto
     End Enum

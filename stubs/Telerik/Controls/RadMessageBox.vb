@@ -6,13 +6,13 @@ Namespace Global.Telerik.WinControls
 
     ''' <summary>Ids of the message box texts.</summary>
     Public NotInheritable Class RadMessageStringID
-        Public Const OKButton As String = "OKButton"
-        Public Const CancelButton As String = "CancelButton"
+        Friend Const OKButton As String = "OKButton"
+        Friend Const CancelButton As String = "CancelButton"
         Public Const YesButton As String = "YesButton"
-        Public Const NoButton As String = "NoButton"
-        Public Const AbortButton As String = "AbortButton"
-        Public Const RetryButton As String = "RetryButton"
-        Public Const IgnoreButton As String = "IgnoreButton"
+        Friend Const NoButton As String = "NoButton"
+        Friend Const AbortButton As String = "AbortButton"
+        Friend Const RetryButton As String = "RetryButton"
+        Friend Const IgnoreButton As String = "IgnoreButton"
     End Class
 
     ''' <summary>Button texts of the message box; the default texts are English.</summary>

@@ -47,9 +47,7 @@ Namespace Global.Telerik.WinControls.Layouts
 
     Public Enum Dock
         Left
-        Top
         Right
-        Bottom
     End Enum
 
     ''' <summary>An element that docks its children to its sides.</summary>

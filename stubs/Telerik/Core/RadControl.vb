@@ -8,7 +8,6 @@ Namespace Global.Telerik.WinControls
 
     Public Enum ElementVisibility
         Visible
-        Hidden
         Collapsed
     End Enum
 
@@ -247,7 +246,6 @@ Namespace Global.Telerik.WinControls
     Public Delegate Sub TextChangingEventHandler(ByVal sender As Object, ByVal e As TextChangingEventArgs)
 
     Public Enum DisplayStyle
-        None
         Text
         Image
         ImageAndText

@@ -34,7 +34,6 @@ Namespace Global.Telerik.WinControls.UI.Docking
 
     <Flags>
     Public Enum AllowedDockState
-        None = 0
         Docked = 1
         TabbedDocument = 2
         Hidden = 4
@@ -50,7 +49,6 @@ Namespace Global.Telerik.WinControls.UI.Docking
     <Flags>
     Public Enum DocumentStripButtons
         None = 0
-        Close = 1
         All = 1
     End Enum
 

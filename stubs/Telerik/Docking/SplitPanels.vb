@@ -8,9 +8,7 @@ Namespace Global.Telerik.WinControls.UI
 
     Public Enum TabStripAlignment
         [Default]
-        Top
         Bottom
-        Left
         Right
     End Enum
 

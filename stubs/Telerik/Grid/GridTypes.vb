@@ -7,7 +7,6 @@ Namespace Telerik.WinControls
     Public Enum RadGridViewBeginEditMode
         BeginEditOnKeystroke
         BeginEditOnKeystrokeOrF2
-        BeginEditOnF2
         BeginEditProgrammatically
     End Enum
 
@@ -28,8 +27,6 @@ Namespace Telerik.WinControls.UI
 
     Public Enum RadGridViewNewRowEnterKeyMode
         None
-        EnterMovesToNextCell
-        EnterMovesToNextRow
         EnterMovesToLastAddedRow
     End Enum
 
@@ -224,13 +221,13 @@ Namespace Telerik.WinControls.UI.Localization
 
     ''' <summary>String ids the grid asks its provider for.</summary>
     Public NotInheritable Class RadGridStringId
-        Public Const NoDataText As String = "NoDataText"
+        Friend Const NoDataText As String = "NoDataText"
         Public Const AddNewRowString As String = "AddNewRowString"
-        Public Const ClearValueMenuItem As String = "ClearValueMenuItem"
-        Public Const ColumnChooserMenuItem As String = "ColumnChooserMenuItem"
-        Public Const HideMenuItem As String = "HideMenuItem"
-        Public Const ConditionalFormattingMenuItem As String = "ConditionalFormattingMenuItem"
-        Public Const PinMenuItem As String = "PinMenuItem"
+        Friend Const ClearValueMenuItem As String = "ClearValueMenuItem"
+        Friend Const ColumnChooserMenuItem As String = "ColumnChooserMenuItem"
+        Friend Const HideMenuItem As String = "HideMenuItem"
+        Friend Const ConditionalFormattingMenuItem As String = "ConditionalFormattingMenuItem"
+        Friend Const PinMenuItem As String = "PinMenuItem"
         Public Const DeleteRowMenuItem As String = "DeleteRowMenuItem"
         Private Sub New()
         End Sub

@@ -6,14 +6,12 @@ Imports Telerik.Charting
 Namespace Global.Telerik.Charting
 
     Public Enum ChartSeriesCombineMode
-        None
         Cluster
         Stack
     End Enum
 
     Public Enum AxisPlotMode
         BetweenTicks
-        OnTicks
         OnTicksPadded
     End Enum
 
@@ -25,7 +23,6 @@ Namespace Global.Telerik.Charting
     Public Enum AxisLabelFitMode
         None
         MultiLine
-        Rotate
     End Enum
 
     ''' <summary>A value of a series at a category.</summary>
@@ -46,9 +43,6 @@ Namespace Global.Telerik.WinControls.UI
 
     Public Enum LegendPosition
         Right
-        Left
-        Top
-        Bottom
     End Enum
 
     Public Class ChartSeries
