@@ -11,12 +11,11 @@ Namespace Global.Telerik.WinControls.UI
 
         Private _oElementTree As ComponentThemableElementTree
         Private _nInitCount As Integer
-        Private _cThemeClassName As String
 
         ''' <summary>Raised at EndInit (the outermost one when calls nest).</summary>
         Public Event Initialized As EventHandler
 
-        Public ReadOnly Property ElementTree As ComponentThemableElementTree
+        Friend ReadOnly Property ElementTree As ComponentThemableElementTree
             Get
                 If _oElementTree Is Nothing Then _oElementTree = New ComponentThemableElementTree(Me)
                 Return _oElementTree
@@ -31,22 +30,6 @@ Namespace Global.Telerik.WinControls.UI
 
         Public Property ThemeName As String
 
-        Public Overridable Property ThemeClassName As String
-            Get
-                If _cThemeClassName Is Nothing Then Return Me.GetType().FullName
-                Return _cThemeClassName
-            End Get
-            Set(value As String)
-                _cThemeClassName = value
-            End Set
-        End Property
-
-        Public ReadOnly Property IsInitializing As Boolean
-            Get
-                Return _nInitCount > 0
-            End Get
-        End Property
-
         Public Overridable Sub BeginInit() Implements ISupportInitialize.BeginInit
             _nInitCount += 1
         End Sub
@@ -56,7 +39,7 @@ Namespace Global.Telerik.WinControls.UI
             If _nInitCount = 0 Then OnInitialized(EventArgs.Empty)
         End Sub
 
-        Protected Overridable Sub OnInitialized(ByVal e As EventArgs)
+        Friend Overridable Sub OnInitialized(ByVal e As EventArgs)
             RaiseEvent Initialized(Me, e)
         End Sub
     End Class

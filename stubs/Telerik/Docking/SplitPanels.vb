@@ -8,9 +8,7 @@ Namespace Global.Telerik.WinControls.UI
 
     Public Enum TabStripAlignment
         [Default]
-        Top
         Bottom
-        Left
         Right
     End Enum
 
@@ -34,9 +32,9 @@ Namespace Global.Telerik.WinControls.UI
         Inherits SplitPanel
 
         Public Property Orientation As Orientation = Orientation.Vertical
-        Public Property SplitterWidth As Integer = 4
+        Friend Property SplitterWidth As Integer = 4
 
-        Public ReadOnly Property SplitPanels As List(Of SplitPanel)
+        Friend ReadOnly Property SplitPanels As List(Of SplitPanel)
             Get
                 Return Controls.OfType(Of SplitPanel)().ToList()
             End Get
