@@ -311,7 +311,7 @@ Namespace Global.Telerik.WinControls.UI
             End Set
         End Property
 
-        Public ReadOnly Property DisplayFormat As String
+        Friend ReadOnly Property DisplayFormat As String
             Get
                 Select Case _eFormat
                     Case DateTimePickerFormat.Short : Return Culture.DateTimeFormat.ShortDatePattern
