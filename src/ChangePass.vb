@@ -78,9 +78,11 @@ Public Class ChangePass
                     _oSecurityPolicyDTO = R_SecurityPolicyClient.R_GetSecurityPolicy(loSecurityPolicyDTO)
                     ' The identity and policy fields on the returned DTO are overwritten with the
                     ' local trimmed values before it is passed to R_UpdatePassword.
-                    _oSecurityPolicyDTO.CCOMPANY_ID = _cCompanyId.Trim
-                    _oSecurityPolicyDTO.CUSER_ID = _cUserId.Trim
-                    _oSecurityPolicyDTO.cSecurityAndAccountPolicy = _cSecurityAndAccountPolicy
+                    If _oSecurityPolicyDTO IsNot Nothing Then
+                        _oSecurityPolicyDTO.CCOMPANY_ID = _cCompanyId.Trim
+                        _oSecurityPolicyDTO.CUSER_ID = _cUserId.Trim
+                        _oSecurityPolicyDTO.cSecurityAndAccountPolicy = _cSecurityAndAccountPolicy
+                    End If
 
                     'Validate new password with security policy
                     If _oSecurityPolicyDTO IsNot Nothing Then
