@@ -996,7 +996,7 @@ Public Class R_GridViewLookUpColumn
     End Property
 
     <Category("Sollania Form Title"),
-  DefaultValue(False)>
+  DefaultValue(CType(Nothing, String))>
     Public Property R_Title() As String
         Get
             Return _Title
