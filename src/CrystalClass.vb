@@ -457,10 +457,12 @@ Public Class CrystalClass
         Dim loReportObj As Object
         Dim loForm As R_CrystalForm
         Dim loPrintDialog As System.Windows.Forms.PrintDialog
+        Dim loOriginalReport As ReportDocument = loReport
+        Dim llShown As Boolean = False
 
         Try
             ' A cancel, an error added to the list or an exception in the handler ends the run
-            ' here, with no message from this class.
+            ' here. Errors are shown on R_ReportForm or rethrown.
             If Not _Prepare() Then
                 Exit Try
             End If
@@ -468,23 +470,24 @@ Public Class CrystalClass
             ' R_CrystalOption, when set, overrides R_CrystalOutput.
             If _CrystalOption IsNot Nothing Then leOutput = _CrystalOption.R_OutputOption
 
-            ' Set on the document created above, before the instantiate handler runs. Any
+            _InstantiateReport(loReport)
+
+            ' Set on the document from the instantiate handler. Any
             ' ReportLanguage other than these three leaves the locale unset here.
-            If R_GlobalVar.ReportLanguage = eCulture.English Then
+            If loReport IsNot Nothing AndAlso R_GlobalVar.ReportLanguage = eCulture.English Then
                 loReport.ReportClientDocument.PreferredViewingLocaleID = DataDefModel.CeLocale.ceLocaleEnglish
                 loReport.ReportClientDocument.LocaleID = DataDefModel.CeLocale.ceLocaleEnglish
                 loReport.ReportClientDocument.ProductLocaleID = DataDefModel.CeLocale.ceLocaleEnglish
-            ElseIf R_GlobalVar.ReportLanguage = eCulture.Indonesian Then
+            ElseIf loReport IsNot Nothing AndAlso R_GlobalVar.ReportLanguage = eCulture.Indonesian Then
                 loReport.ReportClientDocument.PreferredViewingLocaleID = DataDefModel.CeLocale.ceLocaleIndonesian
                 loReport.ReportClientDocument.LocaleID = DataDefModel.CeLocale.ceLocaleIndonesian
                 loReport.ReportClientDocument.ProductLocaleID = DataDefModel.CeLocale.ceLocaleIndonesian
-            ElseIf R_GlobalVar.ReportLanguage = eCulture.Japanese Then
+            ElseIf loReport IsNot Nothing AndAlso R_GlobalVar.ReportLanguage = eCulture.Japanese Then
                 loReport.ReportClientDocument.PreferredViewingLocaleID = DataDefModel.CeLocale.ceLocaleJapanese
                 loReport.ReportClientDocument.LocaleID = DataDefModel.CeLocale.ceLocaleJapanese
                 loReport.ReportClientDocument.ProductLocaleID = DataDefModel.CeLocale.ceLocaleJapanese
             End If
 
-            _InstantiateReport(loReport)
             ' The handler may replace the document through ByRef or set it to Nothing, which fails
             ' with EFC012.
             If loReport IsNot Nothing Then
@@ -497,12 +500,13 @@ Public Class CrystalClass
                         If loReport.Subreports.Count > 0 Then
                             For Each loSubReport In loReport.Subreports
                                 loSubData = Nothing
+                                loSubLanguageData = Nothing
                                 ' A subreport without tables gets no data handler call. Formats
                                 ' are still applied to every subreport at the end of the loop.
                                 If loSubReport.Database.Tables.Count > 0 Then
                                     _GetDataForSubReport(loSubData, loSubReport.Name)
                                     loSubReport.SetDataSource(loSubData)
-                                    If loSubReport.Database.Tables.Count > 0 Then
+                                    If loSubReport.Database.Tables.Count > 1 Then
                                         _SetSubLanguageData(loSubLanguageData, loSubReport.Name)
                                         If loSubLanguageData IsNot Nothing Then
                                             ' An empty list from the handler fails with EFC008.
@@ -552,6 +556,7 @@ Public Class CrystalClass
                                     _SettingReportFormat(loReport, "")
                                     DirectCast(loForm, R_IFormBase)._InitFromMaster(loReportObj, R_eFormModel.Print, _oButton, Nothing)
                                     loForm.Show()
+                                    llShown = True
                                 End If
 
                             Case R_eCrystalOutputOption.Print
@@ -583,6 +588,7 @@ Public Class CrystalClass
                                         Else
                                             RaiseEvent R_PrintDialogResult(DialogResult.Cancel)
                                         End If
+                                        loPrintDialog.Dispose()
                                     Else
                                         ' Prints one uncollated copy. Page 0 to 0 prints every
                                         ' page on the report's current printer.
@@ -624,6 +630,13 @@ Public Class CrystalClass
             loEx.Add(ex)
         End Try
 
+        If loOriginalReport IsNot loReport Then
+            loOriginalReport.Dispose()
+        ElseIf Not llShown Then
+            loOriginalReport.Close()
+            loOriginalReport.Dispose()
+        End If
+
         If loEx.Haserror Then
             If _oParentForm IsNot Nothing Then
                 _oParentForm.R_DisplayException(loEx)
@@ -653,6 +666,7 @@ Public Class CrystalClass
             loEx.Add(ex)
         End Try
 
+        If loEx.Haserror Then If _oParentForm IsNot Nothing Then _oParentForm.R_DisplayException(loEx) Else loEx.ThrowExceptionIfErrors()
         Return llReturn
     End Function
 

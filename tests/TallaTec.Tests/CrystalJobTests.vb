@@ -279,7 +279,8 @@ Public Class CrystalJobTests
 
     <Fact>
     Public Sub PrepareStopsTheRunAndErrorsGoToTheCallerWithoutAReportForm()
-        ' A handler that cancels, or adds an error, stops the report silently.
+        ' A handler that cancels stops the report silently; one that adds an error stops it too,
+        ' and the error goes to the caller.
         Dim loCls As New CrystalClass With {.R_ReportForm = Nothing}
         Dim lnData As Integer = 0
         Dim llCancel As Boolean = True
@@ -289,7 +290,8 @@ Public Class CrystalJobTests
         AddHandler loCls.R_GetData, Sub(ByRef poData As Object) lnData += 1
         loCls.R_GetReport()
         llCancel = False
-        loCls.R_GetReport()
+        Dim loPrepareEx = Assert.Throws(Of R_Common.R_Exception)(Sub() loCls.R_GetReport())
+        Assert.Equal("Closed period", loPrepareEx.ErrorList(0).ErrDescp)
         Assert.Equal(0, lnData)
 
         ' With R_ReportForm Nothing the errors are thrown to the caller (no data: EFC006).
