@@ -7,13 +7,14 @@ Public Class R_CrystalButton
     Private _CrystalOption As R_CrystalOption
     ''' <summary>
     ''' Every setter below copies its value into _CrystalCls, but these field initializers do not.
-    ''' Until a setter runs, _CrystalCls keeps its own values. The designer does not write a setter
+    ''' Until a setter runs, _CrystalCls keeps its own values, except the three strings that the
+    ''' constructor copies. The designer does not write a setter
     ''' call for a value equal to its DefaultValue, so such a setter may never run.
     ''' </summary>
     Private _CrystalOutput As R_eCrystalOutputOption = R_eCrystalOutputOption.View
     Private _lShowReportWithNoData As Boolean = True
-    Private _cNodataMessage As String = ""
-    Private _cReportTitle As String
+    Private _cNodataMessage As String = "No data to display"
+    Private _cReportTitle As String = "R_FormBase"
     Private _eText As R_eText.R_TextCrystalButton = R_eText.R_TextCrystalButton.Print
     ''' <summary>
     ''' Declared WithEvents so the Handles clauses below can relay its events. One instance serves
@@ -23,7 +24,7 @@ Public Class R_CrystalButton
     Private _ShowExportButton As Boolean
     Private _ShowPrintButton As Boolean
     Private _EnableDrillDown As Boolean
-    Private _cPdfFileName As String
+    Private _cPdfFileName As String = "R_FormBase"
     Private _ShowPrinterOption As Boolean
 
 #Region "Properties"
@@ -294,6 +295,9 @@ Public Class R_CrystalButton
         ' This call is required by the designer.
         InitializeComponent()
         ' Add any initialization after the InitializeComponent() call.
+        Me._CrystalCls.R_NoDataMessage = Me._cNodataMessage
+        Me._CrystalCls.R_ReportTitle = Me._cReportTitle
+        Me._CrystalCls.R_UserAndFileName = Me._cPdfFileName
     End Sub
 
     ''' <summary>
