@@ -42,8 +42,10 @@ Public Class R_CrystalForm
     Private Sub R_CrystalForm_R_FormClosing(ByRef e As Object) Handles Me.R_FormClosing
         ' The form closes and disposes the report it was given, so the caller must not use that
         ' ReportDocument after the form closes.
-        CType(_gloParam, ReportDocument).Close()
-        CType(_gloParam, ReportDocument).Dispose()
+        If TypeOf _gloParam Is ReportDocument Then
+            CType(_gloParam, ReportDocument).Close()
+            CType(_gloParam, ReportDocument).Dispose()
+        End If
 
 
     End Sub
