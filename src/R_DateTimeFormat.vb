@@ -296,8 +296,8 @@ Public Class R_DateTimeFormat
         lcValue = oTmp(0).ToLower
         _HourEnumValue = R_GetHourEnum(lcValue)
 
-        ' Minutes, seconds and the tt marker are looked for only in the part between the first and
-        ' second colon.
+        ' Minutes are looked for in the part between the first and second colon. Seconds and the
+        ' tt marker are looked for in everything after the first colon.
         If Not String.IsNullOrEmpty(oTmp(1)) Then
             ' In "h:mm tt" that part is "mm tt", so the space-separated token holding m is used.
             If oTmp(1).Contains(" ") Then
@@ -308,16 +308,17 @@ Public Class R_DateTimeFormat
                 _MinuteEnumValue = R_GetMinuteEnum(oTmp(1))
 
             End If
+            Dim lcAfterHour As String = String.Join(" ", oTmp, 1, oTmp.Length - 1)
             ' When no s is found in this part, the seconds format keeps its previous value.
-            If oTmp(1).ToLower.Contains("s") Then
-                lcValue = (From x In oTmp(1).Split(" ") Where x.ToLower.Contains("s") Select x).FirstOrDefault _
+            If lcAfterHour.ToLower.Contains("s") Then
+                lcValue = (From x In lcAfterHour.Split(" ") Where x.ToLower.Contains("s") Select x).FirstOrDefault _
                     .ToString.ToLower
 
                 _SecondEnumValue = R_GetSecondEnum(lcValue)
             End If
             ' A t here marks an AM/PM designator, so the clock is half-day. "HH:mm" has none and
             ' gives FullDay.
-            If oTmp(1).ToLower.Contains("t") Then
+            If lcAfterHour.ToLower.Contains("t") Then
                 _TimeBaseEnumValue = R_TimeBaseFormat.HalfDay
             Else
                 _TimeBaseEnumValue = R_TimeBaseFormat.FullDay
