@@ -96,7 +96,7 @@ Partial Public Class R_Detail
 
             ' Option Compare Text makes this case-insensitive, so "v" also counts as view and
             ' leaves sub-details unlocked.
-            If (lcAccessDetail <> "V") Then
+            If (lcAccessDetail <> "V") AndAlso loFormTarget IsNot Nothing Then
                 DirectCast(Me.FindForm, R_FormBase).R_LockUnlockSubDetail(R_eLockUnlock.Lock)
             End If
             If loFormTarget IsNot Nothing Then
@@ -117,6 +117,7 @@ Partial Public Class R_Detail
                         ' reused, and only the not-found path builds and initialises a new one, so
                         ' parameters from a later click do not reach an already open detail.
                         loDocumentWindowTarget = loRad.DockWindows("DockWindow" & lcNameForm & "Detail")
+                        If loFormTarget.Parent IsNot loDocumentWindowTarget Then loFormTarget.Dispose()
                     Catch ex As Collections.Generic.KeyNotFoundException
                         loDocumentWindowTarget = New R_DocumentWindow
                         loDocumentWindowTarget.Name = "DockWindow" & lcNameForm & "Detail"
@@ -180,6 +181,8 @@ Partial Public Class R_Detail
                     Me.FindForm.Enabled = False 'tambahan supaya form tidak di klik lagi
                     Me.FindForm.ResumeLayout(True)
                 End With
+            Else
+                Me.FindForm.ResumeLayout(True)
             End If
 
 
@@ -187,6 +190,7 @@ Partial Public Class R_Detail
             ' Errors are collected and shown by the calling form instead of leaving the click
             ' handler.
             loEx.Add(ex)
+            If Me.FindForm IsNot Nothing Then Me.FindForm.ResumeLayout(True)
         End Try
         If loEx.Haserror Then
             DirectCast(Me.FindForm, R_FormBase).R_DisplayException(loEx)
