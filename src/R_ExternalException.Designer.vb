@@ -41,7 +41,7 @@ Public Class R_ExternalException
 
         Catch ex As Exception
             lcErrDesc = "Exception Error: " + ex.Message
-            loException = New R_Error(pcClassErrNo, "N/A")
+            loException = New R_Error(pcClassErrNo, lcErrDesc)
         End Try
 
         Return loException
