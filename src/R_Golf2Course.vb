@@ -136,6 +136,15 @@ Public Class R_Golf2Course
         ''remove flight
         Me.R_RemoveFlight(eWhichFlight.AllFlight)
 
+        Me.L_IsCadyRequest = False
+        Me.L_IsGolfCartRequest = False
+        Me.L_NumberOfCaddy = 0
+        Me.L_NumberOfCart = 0
+        Me.R_IsCadyRequest = False
+        Me.R_IsGolfCartRequest = False
+        Me.R_NumberOfCaddy = 0
+        Me.R_NumberOfCart = 0
+
         ' With no time zone, both panels stay empty but the tee time label is still updated above.
         If (Not poFlight2Course.TimeZone = R_GolfFlight.eTimeZone.None) Then
             ''left flight
@@ -159,9 +168,9 @@ Public Class R_Golf2Course
 
                 Me.pnlLeftFlight.Controls.Add(loFlight)
 
-                ' The L_ and R_ request fields are written only in these two blocks. A side
-                ' skipped on this call (no time zone, or maintenance) keeps the values from the
-                ' previous call, and pnlTeeTime_Paint still reads them.
+                ' The L_ and R_ request fields are cleared above and set in these two blocks. A
+                ' side skipped on this call (no time zone, or maintenance) stays cleared, so
+                ' pnlTeeTime_Paint draws no marker for it.
                 Me.L_IsCadyRequest = poFlight2Course.LeftFlight.IsCadyRequest
                 Me.L_IsGolfCartRequest = poFlight2Course.LeftFlight.IsGolfCartRequest
                 Me.L_NumberOfCaddy = poFlight2Course.LeftFlight.NumberOfCaddy
