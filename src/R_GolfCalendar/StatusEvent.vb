@@ -30,6 +30,8 @@ Public Class StatusEvent
         c.EventTextColor = EventTextColor
         c.SeqNo = SeqNo
         c.TooltipEnabled = TooltipEnabled
+        c.Reserved = Reserved
+        c.Available = Available
         Return c
     End Function
     ''' <summary>
