@@ -636,6 +636,9 @@ Public Class R_GolfFlight
 
             e.Graphics.FillRectangle(Brushes.White, 0, lnHg, DirectCast(sender, R_SelectedPanel).Width, lnLineHg)
             e.Graphics.DrawString(lcAgentId, loDefFont, loBrush, loRectangleAgentId, format)
+            format.Dispose()
+            loBrush.Dispose()
+            loDefFont.Dispose()
         End If
     End Sub
 
@@ -1300,6 +1303,7 @@ Public Class R_GolfFlight
                             If loSelectTarget.ShowDialog(Me) = Windows.Forms.DialogResult.Cancel Then
                                 loSelectTarget._oPlayers.Clear()
                                 loSelectTarget._oSelectedPlayers.Clear()
+                                loSelectTarget.Dispose()
                                 loSelectTarget = Nothing
                                 Exit Sub
                             Else
@@ -1322,6 +1326,7 @@ Public Class R_GolfFlight
                                     Next
 
                                 End If
+                                loSelectTarget.Dispose()
                             End If
                         End If
                     End If
