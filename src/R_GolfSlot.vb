@@ -676,21 +676,24 @@ Public Class R_GolfSlot
                 End Select
             End If
 
-            Select Case R_NumberOfHoles
-                Case R_GolfSlot.eNumberOfHoles.Holes_9
-                    Me.lblReservationNo.Text += "9"
+            If R_ReservationStatus <> R_GolfSlot.eReservationStatus.None Then
+                Select Case R_NumberOfHoles
+                    Case R_GolfSlot.eNumberOfHoles.Holes_9
+                        Me.lblReservationNo.Text += "9"
 
-                Case R_GolfSlot.eNumberOfHoles.Holes_18
-                    Me.lblReservationNo.Text += "18"
+                    Case R_GolfSlot.eNumberOfHoles.Holes_18
+                        Me.lblReservationNo.Text += "18"
 
 
-                    ' The start hole is shown only for 18-hole bookings with a positive sequence.
-                    ' Those are also the only cases that add the closing bracket.
-                    If R_ReservationStatus <> R_GolfSlot.eReservationStatus.None AndAlso Me.R_HoleSequence > 0 Then
-                        Me.lblReservationNo.Text += "-" & Me.R_HoleSequence.ToString.Trim & ")"
-                    End If
+                        ' The start hole is shown only for 18-hole bookings with a positive sequence.
+                        ' The closing bracket is added for every booked tile.
+                        If R_ReservationStatus <> R_GolfSlot.eReservationStatus.None AndAlso Me.R_HoleSequence > 0 Then
+                            Me.lblReservationNo.Text += "-" & Me.R_HoleSequence.ToString.Trim
+                        End If
 
-            End Select
+                End Select
+                Me.lblReservationNo.Text += ")"
+            End If
         End If
 
 
@@ -721,21 +724,21 @@ Public Class R_GolfSlot
         ' Passport, member, card and player names apply only to Regular bookings. Other types show
         ' just the rate, reserver and event lines.
         If _ReservationType = eReservationType.Regular Then
-            lcToolTips += R_Common.R_Utility.R_GetMessage("LanreNixResources", "TT_PassportNo", System.Threading.Thread.CurrentThread.CurrentUICulture, "TallaTec_msgrsc").Trim & vbTab & " : " & _PassportNo.Trim & vbLf
+            lcToolTips += R_Common.R_Utility.R_GetMessage("LanreNixResources", "TT_PassportNo", System.Threading.Thread.CurrentThread.CurrentUICulture, "TallaTec_msgrsc").Trim & vbTab & " : " & If(_PassportNo, "").Trim & vbLf
         End If
 
-        lcToolTips += R_Common.R_Utility.R_GetMessage("LanreNixResources", "TT_Rate", System.Threading.Thread.CurrentThread.CurrentUICulture, "TallaTec_msgrsc").Trim & vbTab & " : " & RateCode.Trim & "-" & _RateName.Trim & vbLf
+        lcToolTips += R_Common.R_Utility.R_GetMessage("LanreNixResources", "TT_Rate", System.Threading.Thread.CurrentThread.CurrentUICulture, "TallaTec_msgrsc").Trim & vbTab & " : " & RateCode.Trim & "-" & If(_RateName, "").Trim & vbLf
         lcToolTips += R_Common.R_Utility.R_GetMessage("LanreNixResources", "TT_RateType", System.Threading.Thread.CurrentThread.CurrentUICulture, "TallaTec_msgrsc").Trim & vbTab & " : " & lcRateType.Trim & vbLf
 
         If _ReservationType = eReservationType.Regular Then
-            lcToolTips += R_Common.R_Utility.R_GetMessage("LanreNixResources", "TT_MemberId", System.Threading.Thread.CurrentThread.CurrentUICulture, "TallaTec_msgrsc").Trim & vbTab & " : " & _MemberId.Trim & vbLf
-            lcToolTips += R_Common.R_Utility.R_GetMessage("LanreNixResources", "TT_DiscCardNo", System.Threading.Thread.CurrentThread.CurrentUICulture, "TallaTec_msgrsc").Trim & vbTab & " : " & _DiscountCardNo.Trim & vbLf
-            lcToolTips += R_Common.R_Utility.R_GetMessage("LanreNixResources", "TT_PlayerFirstName", System.Threading.Thread.CurrentThread.CurrentUICulture, "TallaTec_msgrsc").Trim & vbTab & " : " & _PlayerFirstName.Trim & vbLf
-            lcToolTips += R_Common.R_Utility.R_GetMessage("LanreNixResources", "TT_PlayerLastName", System.Threading.Thread.CurrentThread.CurrentUICulture, "TallaTec_msgrsc").Trim & vbTab & " : " & _PlayerLastName.Trim & vbLf
+            lcToolTips += R_Common.R_Utility.R_GetMessage("LanreNixResources", "TT_MemberId", System.Threading.Thread.CurrentThread.CurrentUICulture, "TallaTec_msgrsc").Trim & vbTab & " : " & If(_MemberId, "").Trim & vbLf
+            lcToolTips += R_Common.R_Utility.R_GetMessage("LanreNixResources", "TT_DiscCardNo", System.Threading.Thread.CurrentThread.CurrentUICulture, "TallaTec_msgrsc").Trim & vbTab & " : " & If(_DiscountCardNo, "").Trim & vbLf
+            lcToolTips += R_Common.R_Utility.R_GetMessage("LanreNixResources", "TT_PlayerFirstName", System.Threading.Thread.CurrentThread.CurrentUICulture, "TallaTec_msgrsc").Trim & vbTab & " : " & If(_PlayerFirstName, "").Trim & vbLf
+            lcToolTips += R_Common.R_Utility.R_GetMessage("LanreNixResources", "TT_PlayerLastName", System.Threading.Thread.CurrentThread.CurrentUICulture, "TallaTec_msgrsc").Trim & vbTab & " : " & If(_PlayerLastName, "").Trim & vbLf
         End If
 
-        lcToolTips += R_Common.R_Utility.R_GetMessage("LanreNixResources", "TT_ReservedBy", System.Threading.Thread.CurrentThread.CurrentUICulture, "TallaTec_msgrsc").Trim & vbTab & " : " & _ReservedBy.Trim & vbLf
-        lcToolTips += R_Common.R_Utility.R_GetMessage("LanreNixResources", "TT_EventName", System.Threading.Thread.CurrentThread.CurrentUICulture, "TallaTec_msgrsc").Trim & vbTab & " : " & _EventName.Trim
+        lcToolTips += R_Common.R_Utility.R_GetMessage("LanreNixResources", "TT_ReservedBy", System.Threading.Thread.CurrentThread.CurrentUICulture, "TallaTec_msgrsc").Trim & vbTab & " : " & If(_ReservedBy, "").Trim & vbLf
+        lcToolTips += R_Common.R_Utility.R_GetMessage("LanreNixResources", "TT_EventName", System.Threading.Thread.CurrentThread.CurrentUICulture, "TallaTec_msgrsc").Trim & vbTab & " : " & If(_EventName, "").Trim
 
 
         ' The text is rebuilt on every hover, so it always matches the current fields.
