@@ -75,6 +75,7 @@ Public Class R_Inquiry
                 Dim loDocumentWindowTarget As R_DocumentWindow
                 Try
                     loDocumentWindowTarget = loRad.DockWindows("DockWindow" & lcNameForm.Trim())
+                    loFormTarget.Dispose()
                 Catch ex As Collections.Generic.KeyNotFoundException
                     loDocumentWindowTarget = New R_DocumentWindow
                     loDocumentWindowTarget.Name = "DockWindow" & lcNameForm.Trim()
