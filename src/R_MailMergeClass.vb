@@ -119,7 +119,7 @@ Class R_MailMergeClass
         Try
 
             ' If a R_Prepare handler sets the cancel flag or adds an error, nothing further runs.
-            ' No message is shown here, because this method's own exception list stays empty.
+            ' Errors from the handler are shown by _Prepare; a cancel alone shows no message.
             If Not _Prepare() Then
                 Exit Try
             End If
@@ -169,6 +169,7 @@ Class R_MailMergeClass
                                 R_RadMessageBox.Show(R_Utility.R_GetMessage(GetType(LanreNixResources.Resources_Dummy_Class), "_MergedSuccess", Nothing, "TallaTec_msgrsc"), R_Utility.R_GetMessage(GetType(LanreNixResources.Resources_Dummy_Class), "_Info", Nothing, "TallaTec_msgrsc"), MessageBoxButtons.OK)
                             End If
 
+                            loMailMergeForm.Dispose()
                             ' This event is raised whether or not the preview was confirmed.
                             RaiseEvent R_After_Open_Form()
                         End If
@@ -264,6 +265,10 @@ Class R_MailMergeClass
             loException.Add(ex)
         End Try
 
+        If loException.Haserror Then
+            _oParentForm.R_DisplayException(loException)
+        End If
+
         Return llRtn
     End Function
 
@@ -285,15 +290,14 @@ Class R_MailMergeClass
             loRichEditor.Document = loXamlImporter.Import(poDocByte)
             loRichEditor.Document.MailMergeDataSource.ItemsSource = poData
 
-            If Not _SplitFile Then
-                ' True starts each record on a new page in the single merged document.
-                Dim loDocument = loRichEditor.Document.MailMerge(True)
-                loRichEditorHelper.Document = loDocument
-                loRichEditorHelper.Print(True)
+            ' True starts each record on a new page in the single merged document, also when the
+            ' files were split.
+            Dim loDocument = loRichEditor.Document.MailMerge(True)
+            loRichEditorHelper.Document = loDocument
+            loRichEditorHelper.Print(True)
 
-            End If
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub

@@ -140,9 +140,10 @@ Public Class MailMergeJobTests
             loHost.Show()
             loOption.rrrbPrint.PerformClick()
             Assert.Equal(R_eMailMergeOutputOption.Print, loOption.R_OutputOption)
-            ' Print saves the file first (no preview, no message).
+            ' Print saves the file first (no preview, no message box). With no printer installed
+            ' here, the failed print is reported on the form.
             Using loBoxes = Modal.MessageBoxes(DialogResult.OK), loViews = Modal.Forms(Of R_MailMergeForm)()
-                loHost.Button.PerformClick()
+                Assert.Equal({"No printers are installed."}, Errors(Sub() loHost.Button.PerformClick()))
                 Assert.Empty(loBoxes.Texts)
                 Assert.Empty(loViews.Seen)
             End Using
