@@ -218,7 +218,7 @@ Partial Public Class R_MoveResizeRoomButton
 				loControl.Height = e.Y - _oCursorStartPoint.Y + _oCurrentControlStartSize.Height
 			Else
 				' A resize with no edge flagged ends at once, as on mouse up.
-				StopDragOrResizing(loControl, EventArgs.Empty)
+				StopDragOrResizing(loControl, e)
 			End If
 		ElseIf _IsMoving = True Then
 			' Location changes only on every second MouseMove while moving, because this flag
@@ -273,7 +273,9 @@ Partial Public Class R_MoveResizeRoomButton
 			End Select
 		End If
 		If _CanChangeRoomNumber = True Then
+			_oRoomButtonsCollection.Remove(_StringToKey(_oActiveRoomButton.R_RoomNumber))
 			_oActiveRoomButton.R_RoomNumber = _MnuTxtRoomNo.Text
+			_oRoomButtonsCollection(_StringToKey(_oActiveRoomButton.R_RoomNumber)) = _oActiveRoomButton
 		End If
 		' OK closes the popup through the Cancel button's handler.
 		_MnuBtnCancel.PerformClick()
@@ -320,6 +322,8 @@ Partial Public Class R_MoveResizeRoomButton
 			RemoveHandler loControl.MouseDown, AddressOf StartMovingOrResizing
 			RemoveHandler loControl.MouseUp, AddressOf StopDragOrResizing
 			RemoveHandler loControl.MouseMove, AddressOf MoveControl
+			RemoveHandler loControl.MouseHover, AddressOf RoomButtonMouseHover
+			RemoveHandler loControl.MouseLeave, AddressOf RoomButtonMouseLeave
 			loControl = Nothing
 		Next
 		_oRoomButtonsCollection.Clear()
@@ -566,6 +570,7 @@ Partial Public Class R_MoveResizeRoomButton
 			If disposing Then
 				DisposeRoomControls()
 				DisposeContextMenu()
+				DisposeToolTip()
 			End If
 		End If
 		' Set even when not disposing, so a second Dispose call does nothing.
