@@ -215,6 +215,7 @@ Public Partial Class R_Mover
                 ' Rows can reach this grid only through the mover.
                 _SourceGrid.AllowAddNewRow = False
                 _SourceGrid.AutoSizeColumnsMode = GridViewAutoSizeColumnsMode.Fill
+                AddHandler _SourceGrid.DataBindingComplete, AddressOf _DataBindingSourceComplete
             End If
 
             If _TargetGrid Is Nothing Then
@@ -223,10 +224,8 @@ Public Partial Class R_Mover
                 _TargetGrid.AllowAddNewRow = False
                 _TargetGrid.ShowGroupPanel = False
                 _TargetGrid.AutoSizeColumnsMode = GridViewAutoSizeColumnsMode.Fill
+                AddHandler _TargetGrid.DataBindingComplete, AddressOf _DataBindingTargetComplete
             End If
-
-            AddHandler _SourceGrid.DataBindingComplete, AddressOf _DataBindingSourceComplete
-            AddHandler _TargetGrid.DataBindingComplete, AddressOf _DataBindingTargetComplete
 
             Me.rrbAddAll.ButtonElement.ToolTipText = "Right All"
             Me.rrbAdd.ButtonElement.ToolTipText = "Right"
@@ -239,6 +238,9 @@ Public Partial Class R_Mover
     ''' This must keep the same rule as EnableDisableButton, for the source side only.
     ''' </summary>
     Private Sub _DataBindingSourceComplete(sender As Object, e As GridViewBindingCompleteEventArgs)
+        If _SourceGrid.DataSource Is Nothing Then
+            Exit Sub
+        End If
         If _SourceGrid.DataSource.Count <= 0 Then
             Me.rrbAdd.Enabled = False
             Me.rrbAddAll.Enabled = False
@@ -249,6 +251,9 @@ Public Partial Class R_Mover
     End Sub
 
     Private Sub _DataBindingTargetComplete(sender As Object, e As GridViewBindingCompleteEventArgs)
+        If _TargetGrid.DataSource Is Nothing Then
+            Exit Sub
+        End If
         If _TargetGrid.DataSource.Count <= 0 Then
             Me.rrbRemove.Enabled = False
             Me.rrbRemoveAll.Enabled = False
