@@ -38,7 +38,7 @@ Public Class R_MoverUnbound
     Private Sub swapRows(ByVal range As mode)
 
         Dim i, iPos As Integer
-        Dim sTmp As List(Of String)
+        Dim sTmp As List(Of Object)
         Dim iSelectedRow As Integer = -1
         'search selectrow
         For i = 0 To (_GridUnbound.Rows.Count - 1)
@@ -51,7 +51,7 @@ Public Class R_MoverUnbound
 
         If iSelectedRow <> -1 Then
             'first storage row before swap
-            sTmp = New List(Of String)
+            sTmp = New List(Of Object)
             For iCol As Integer = 0 To _GridUnbound.Columns.Count - 1 Step 1
                 sTmp.Add(_GridUnbound.Rows(iSelectedRow).Cells(iCol).Value)
 
@@ -94,7 +94,7 @@ Public Class R_MoverUnbound
     ''' Rotates rows between the selected row and the target end. For A,B,C,D with C selected, top
     ''' gives C,A,B,D; with B selected, bottom gives A,C,D,B.
     ''' </summary>
-    Private Sub reshuffleRows(ByVal sTmp As List(Of String), ByVal iSelectedRow As Integer, ByVal Range As mode)
+    Private Sub reshuffleRows(ByVal sTmp As List(Of Object), ByVal iSelectedRow As Integer, ByVal Range As mode)
         Dim iFirst, iLast, i, iCurRow As Integer
 
         If Range = mode.top Then
