@@ -50,30 +50,33 @@ Public Class R_MoverUpDown
 
         _SourceGrid.BeginUpdate()
         _TargetGrid.BeginUpdate()
+        Try
 
-        ' Walks a copy of the rows backwards, so they arrive in the other grid reversed: rows A,
-        ' B, C are appended as C, B, A.
-        For lcount = poListEntity.Count - 1 To 0 Step -1
+            ' Walks a copy of the rows backwards, so they arrive in the other grid reversed: rows A,
+            ' B, C are appended as C, B, A.
+            For lcount = poListEntity.Count - 1 To 0 Step -1
 
-            Dim ploEntity As GridViewRowInfo = poListEntity(lcount)
-            ' Only data rows carry an item, so group and other non-data rows are skipped.
-            If TypeOf ploEntity Is GridViewDataRowInfo Then
-                ' An item that was removed and now comes back cancels out instead of being listed
-                ' in both collections.
-                If _oCollectionRemove.Contains(ploEntity.DataBoundItem) Then
-                    _oCollectionRemove.Remove(ploEntity.DataBoundItem)
-                Else
-                    _oCollectionAdd.Add(ploEntity.DataBoundItem)
+                Dim ploEntity As GridViewRowInfo = poListEntity(lcount)
+                ' Only data rows carry an item, so group and other non-data rows are skipped.
+                If TypeOf ploEntity Is GridViewDataRowInfo Then
+                    ' An item that was removed and now comes back cancels out instead of being listed
+                    ' in both collections.
+                    If _oCollectionRemove.Contains(ploEntity.DataBoundItem) Then
+                        _oCollectionRemove.Remove(ploEntity.DataBoundItem)
+                    Else
+                        _oCollectionAdd.Add(ploEntity.DataBoundItem)
+                    End If
+
+                    _SourceGrid.DataSource.Remove(ploEntity.DataBoundItem)
+                    _TargetGrid.DataSource.Add(ploEntity.DataBoundItem)
+
                 End If
+            Next
 
-                _SourceGrid.DataSource.Remove(ploEntity.DataBoundItem)
-                _TargetGrid.DataSource.Add(ploEntity.DataBoundItem)
-
-            End If
-        Next
-
-        _SourceGrid.EndUpdate(True)
-        _TargetGrid.EndUpdate(True)
+        Finally
+            _SourceGrid.EndUpdate(True)
+            _TargetGrid.EndUpdate(True)
+        End Try
         ' Row counts have changed, so each button is set again from its grid.
         EnableDisableButton()
     End Sub
@@ -83,27 +86,30 @@ Public Class R_MoverUpDown
 
         _SourceGrid.BeginUpdate()
         _TargetGrid.BeginUpdate()
+        Try
 
-        For lcount = poListEntity.Count - 1 To 0 Step -1
+            For lcount = poListEntity.Count - 1 To 0 Step -1
 
-            Dim ploEntity As GridViewRowInfo = poListEntity(lcount)
-            If TypeOf ploEntity Is GridViewDataRowInfo Then
-                ' An item that was added and now goes back cancels out instead of being listed in
-                ' both collections.
-                If _oCollectionAdd.Contains(ploEntity.DataBoundItem) Then
-                    _oCollectionAdd.Remove(ploEntity.DataBoundItem)
-                Else
-                    _oCollectionRemove.Add(ploEntity.DataBoundItem)
+                Dim ploEntity As GridViewRowInfo = poListEntity(lcount)
+                If TypeOf ploEntity Is GridViewDataRowInfo Then
+                    ' An item that was added and now goes back cancels out instead of being listed in
+                    ' both collections.
+                    If _oCollectionAdd.Contains(ploEntity.DataBoundItem) Then
+                        _oCollectionAdd.Remove(ploEntity.DataBoundItem)
+                    Else
+                        _oCollectionRemove.Add(ploEntity.DataBoundItem)
+                    End If
+
+                    _TargetGrid.DataSource.Remove(ploEntity.DataBoundItem)
+                    _SourceGrid.DataSource.Add(ploEntity.DataBoundItem)
+
                 End If
+            Next
 
-                _TargetGrid.DataSource.Remove(ploEntity.DataBoundItem)
-                _SourceGrid.DataSource.Add(ploEntity.DataBoundItem)
-
-            End If
-        Next
-
-        _SourceGrid.EndUpdate(True)
-        _TargetGrid.EndUpdate(True)
+        Finally
+            _SourceGrid.EndUpdate(True)
+            _TargetGrid.EndUpdate(True)
+        End Try
         EnableDisableButton()
     End Sub
 
@@ -220,6 +226,7 @@ Public Class R_MoverUpDown
     End Sub
 
     Private Sub _DataBindingSourceComplete(sender As System.Object, e As Telerik.WinControls.UI.GridViewBindingCompleteEventArgs)
+        If _SourceGrid.DataSource Is Nothing Then Exit Sub
         If _SourceGrid.DataSource.Count <= 0 Then
             rrbAdd.Enabled = False
             rrbAddAll.Enabled = False
@@ -230,6 +237,7 @@ Public Class R_MoverUpDown
     End Sub
 
     Private Sub _DataBindingTargetComplete(sender As System.Object, e As Telerik.WinControls.UI.GridViewBindingCompleteEventArgs)
+        If _TargetGrid.DataSource Is Nothing Then Exit Sub
         If _TargetGrid.DataSource.Count <= 0 Then
             rrbRemove.Enabled = False
             rrbRemoveAll.Enabled = False
