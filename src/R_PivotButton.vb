@@ -20,7 +20,7 @@ Public Class R_PivotButton
 
     Dim _cNodataMessage As String = ""
     <System.ComponentModel.Browsable(True), _
-System.ComponentModel.DefaultValue("No data to display"), _
+System.ComponentModel.DefaultValue(""), _
 System.ComponentModel.Bindable(False), _
 System.ComponentModel.Description("This message will appear if R_ShowReportWithNoData = false and report data count = 0"), _
 System.ComponentModel.Category("Sollania PivotGrid")> _
@@ -82,6 +82,7 @@ System.ComponentModel.Category("Sollania PivotGrid")> _
                     CType(lFrm, R_IFormBase)._InitFromMaster(loPivot, R_eFormModel.Pivot, Me, Nothing)
                     lFrm.WindowState = FormWindowState.Maximized
                     lFrm.ShowDialog()
+                    lFrm.Dispose()
 
                     ' ShowDialog blocks, so this event fires only after the pivot window closes.
                     RaiseEvent R_After_Open_Form()
@@ -293,6 +294,10 @@ System.ComponentModel.Category("Sollania PivotGrid")> _
             llRtn = False
             loEx.Add(ex)
         End Try
+
+        If loEx.Haserror Then
+            DirectCast(Me.FindForm(), R_FormBase).R_DisplayException(loEx)
+        End If
 
         Return llRtn
     End Function
