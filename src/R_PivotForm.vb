@@ -137,6 +137,12 @@ Public Class R_PivotForm
             loEx.Add(ex)
         Catch ex As Exception
             loEx.Add(ex)
+        Finally
+            If loClient.State = CommunicationState.Faulted Then
+                loClient.Abort()
+            Else
+                loClient.Close()
+            End If
         End Try
 
         ' Errors are gathered and shown once, after the Try.
@@ -228,8 +234,9 @@ Public Class R_PivotForm
 
     Private Sub rrbExportToExcel_Click(sender As Object, e As EventArgs) Handles rrbExportToExcel.Click
 
-        _ExportToExcel()
-        R_RadMessageBox.Show(GetResources("_ExportExcelCompleted"))
+        If _ExportToExcel() IsNot Nothing Then
+            R_RadMessageBox.Show(GetResources("_ExportExcelCompleted"))
+        End If
 
     End Sub
 
@@ -519,6 +526,12 @@ Public Class R_PivotForm
             loEx.Add(ex)
         Catch ex As Exception
             loEx.Add(ex)
+        Finally
+            If loClient.State = CommunicationState.Faulted Then
+                loClient.Abort()
+            Else
+                loClient.Close()
+            End If
         End Try
 
         If loEx.Haserror Then R_DisplayException(loEx)
@@ -574,6 +587,12 @@ Public Class R_PivotForm
             loEx.Add(ex)
         Catch ex As Exception
             loEx.Add(ex)
+        Finally
+            If loClient.State = CommunicationState.Faulted Then
+                loClient.Abort()
+            Else
+                loClient.Close()
+            End If
         End Try
 
         If loEx.Haserror Then R_DisplayException(loEx)
@@ -644,6 +663,12 @@ Public Class R_PivotForm
             loEx.Add(ex)
         Catch ex As Exception
             loEx.Add(ex)
+        Finally
+            If loClient.State = CommunicationState.Faulted Then
+                loClient.Abort()
+            Else
+                loClient.Close()
+            End If
         End Try
 
         If loEx.Haserror Then R_DisplayException(loEx)
@@ -685,6 +710,12 @@ Public Class R_PivotForm
             loEx.Add(ex)
         Catch ex As Exception
             loEx.Add(ex)
+        Finally
+            If loClient.State = CommunicationState.Faulted Then
+                loClient.Abort()
+            Else
+                loClient.Close()
+            End If
         End Try
 
         If loEx.Haserror Then R_DisplayException(loEx)
