@@ -96,6 +96,12 @@ Public Class R_PivotFormSave
             loEx.Add(ex)
         Catch ex As Exception
             loEx.Add(ex)
+        Finally
+            If loPivotService.State = CommunicationState.Faulted Then
+                loPivotService.Abort()
+            Else
+                loPivotService.Close()
+            End If
         End Try
 
         If loEx.Haserror = True Then
