@@ -32,6 +32,12 @@ Public Class R_PivotTemplateDropDownListUC
             loEx.Add(ex)
         Catch ex As Exception
             loEx.Add(ex)
+        Finally
+            If loProxy.State = ServiceModel.CommunicationState.Faulted Then
+                loProxy.Abort()
+            Else
+                loProxy.Close()
+            End If
         End Try
 
         ' Errors from all three Catch blocks come back here as one R_Exception. On failure the
@@ -47,6 +53,7 @@ Public Class R_PivotTemplateDropDownListUC
     Public Function R_SetCurrentData(ByVal poPivotPar As R_Common.R_PivotPar) As R_Common.R_PivotPar
         ' Matches on CTEMPLATE_ID because that is the ValueMember. poPivotPar must not be Nothing.
         R_RadDropDownList1.SelectedValue = poPivotPar.CTEMPLATE_ID
+        Return R_GetCurrentData()
     End Function
 
     Friend Sub _UpdateCurrentData(ByVal plBroadcast As Boolean)
