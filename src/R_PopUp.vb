@@ -67,12 +67,14 @@ Public Class R_PopUp
         ' may replace it.
         Dim lcAccess As String = "A,U,D,P,V"
         Dim loEx As New R_Common.R_Exception
+        Dim llLocked As Boolean = False
 
         Try
             ' With locking on, the host form must be an R_FormBase and an R_IFormAccess, and its
             ' R_AccessDetail replaces the default access.
             If _lWithLock Then
                 CType(Me.FindForm(), R_FormBase).R_LockUnlockSubDetail(TallaTec.R_eLockUnlock.Lock)
+                llLocked = True
                 lcAccess = CType(Me.FindForm, R_IFormAccess).R_AccessDetail
             End If
 
@@ -113,6 +115,7 @@ Public Class R_PopUp
                     CType(poParent, Form).ShowDialog()
                     CType(Me.FindForm(), Form).Location = location
                     If _lWithLock Then
+                        llLocked = False
                         CType(Me.FindForm(), R_FormBase).R_LockUnlockSubDetail(TallaTec.R_eLockUnlock.Unlock)
                     End If
 
@@ -127,6 +130,7 @@ Public Class R_PopUp
                     ' and the host stays disabled.
                     Me.FindForm.Enabled = False
                     CType(poParent, Form).Show()
+                    llLocked = False
                 End If
             End If
 
@@ -134,6 +138,14 @@ Public Class R_PopUp
             loEx.Add(ex)
 
         End Try
+
+        If llLocked Then
+            Try
+                CType(Me.FindForm(), R_FormBase).R_LockUnlockSubDetail(TallaTec.R_eLockUnlock.Unlock)
+            Catch ex As Exception
+                loEx.Add(ex)
+            End Try
+        End If
 
         ' Any exception from the steps above is collected and shown through the host form instead
         ' of propagating.
