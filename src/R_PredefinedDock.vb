@@ -73,11 +73,11 @@ Public Class R_PredefinedDock
         End Get
         Set(value As R_Conductor)
             ' Only one of the two conductor sources may be set. While the grid source is set, the
-            ' value is dropped, and a warning appears only if _Conductor already holds one.
+            ' value is dropped, and a warning appears if a conductor was given.
             If _ConductorGrid Is Nothing Then
                 _Conductor = value
             Else
-                If _Conductor IsNot Nothing Then
+                If value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If
@@ -96,7 +96,7 @@ Public Class R_PredefinedDock
             If _Conductor Is Nothing Then
                 _ConductorGrid = value
             Else
-                If _ConductorGrid IsNot Nothing Then
+                If value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If
