@@ -383,13 +383,15 @@ Public Class R_ProcessAndUploadClient
                 End If
             End While
 
-            ' Kept for RunWorkerCompleted, which decides the event from it.
-            Me._CompleteStatus = loCurrentStatus.lFinish
+            If loCurrentStatus IsNot Nothing Then
+                ' Kept for RunWorkerCompleted, which decides the event from it.
+                Me._CompleteStatus = loCurrentStatus.lFinish
 
-            ' A run that ends before its last step is still shown at 100. For example, a run
-            ' cancelled at step 2 of 5 still fills the bar.
-            If loCurrentStatus.IStep < Me._FinalStep Then
-                _BackgroundWorker.ReportProgress(100, loCurrentStatus.ProcessStatus)
+                ' A run that ends before its last step is still shown at 100. For example, a run
+                ' cancelled at step 2 of 5 still fills the bar.
+                If loCurrentStatus.IStep < Me._FinalStep Then
+                    _BackgroundWorker.ReportProgress(100, loCurrentStatus.ProcessStatus)
+                End If
             End If
 
         Catch ex As Exception
