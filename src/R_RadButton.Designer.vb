@@ -17,6 +17,7 @@ Partial Public Class R_RadButton
 
         ' This call is required by the designer.
         InitializeComponent()
+        MyBase.ButtonElement.ForeColor = _FontColor
 
     End Sub
 

@@ -33,12 +33,12 @@ Partial Public Class R_RadButton
         Set(ByVal value As R_Conductor)
 
             ' Only one conductor kind may be held. While a grid conductor is set, the value is
-            ' dropped, and the warning appears only when a conductor is also already held. Setting
+            ' dropped, and the warning appears when the new value is not Nothing. Setting
             ' the grid source to Nothing first frees this slot.
             If _ConductorGrid Is Nothing = True Then
                 _Conductor = value
             Else
-                If _Conductor Is Nothing = False Then
+                If value Is Nothing = False Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If
@@ -58,7 +58,7 @@ Partial Public Class R_RadButton
             If _Conductor Is Nothing = True Then
                 _ConductorGrid = value
             Else
-                If _ConductorGrid Is Nothing = False Then
+                If value Is Nothing = False Then
                     MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If
@@ -355,7 +355,7 @@ Partial Public Class R_RadButton
 
     ''' <summary>
     ''' This must match the DefaultValue string below so the designer omits an unchanged colour. The
-    ''' initial value reaches ButtonElement only when the setter runs.
+    ''' constructor gives the initial value to ButtonElement.
     ''' </summary>
     Private _FontColor As Color = Color.FromArgb(CType((CType(21, Byte)), Integer), CType((CType(66, Byte)), Integer), CType((CType(139, Byte)), Integer))
     <System.ComponentModel.Browsable(True), _
@@ -405,11 +405,12 @@ System.ComponentModel.DefaultValue(GetType(Color), "191, 219, 255")> _
 
             MyBase.OnClick(e)
         Catch ex As Exception
-            ' An exception from a Click handler stops here and is not rethrown. The Finally block
+            ' An exception from a Click handler stops here, is shown, and is not rethrown. The Finally block
             ' resets the cursor either way.
             If Not Me.FindForm Is Nothing Then
                 Me.FindForm.Cursor = Cursors.Default
             End If
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "Error")
         Finally
             If Not Me.FindForm Is Nothing Then
                 Me.FindForm.Cursor = Cursors.Default
