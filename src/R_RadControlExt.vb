@@ -39,10 +39,13 @@ Module R_RadControlExt
                     Dim lcResourceCultureInfo As System.Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentUICulture
                     Dim lcResourceMenager As System.Resources.ResourceManager = New System.Resources.ResourceManager(lcParentFormNameSpace + "." + lcResourceFile, lcTypePath.Assembly)
                     lcResourceMenager.IgnoreCase = True
-                    ' GetString returns Nothing for a missing key, which replaces the designer
+                    ' GetString returns Nothing for a missing key, which keeps the designer
                     ' text. A missing resource file throws and is ignored below, which leaves the
                     ' text as it was.
-                    poControl.Text = lcResourceMenager.GetString(lcResourceId.Trim(), lcResourceCultureInfo)
+                    Dim lcResourceText As String = lcResourceMenager.GetString(lcResourceId.Trim(), lcResourceCultureInfo)
+                    If lcResourceText IsNot Nothing Then
+                        poControl.Text = lcResourceText
+                    End If
                 End If
             End If
         Catch ex As System.Resources.MissingManifestResourceException
