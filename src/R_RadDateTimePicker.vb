@@ -38,7 +38,7 @@ Partial Public Class R_RadDateTimePicker
             If _ConductorGrid Is Nothing Then
                 _Conductor = value
             Else
-                If _Conductor IsNot Nothing Then
+                If value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If
@@ -57,7 +57,7 @@ Partial Public Class R_RadDateTimePicker
             If _Conductor Is Nothing Then
                 _ConductorGrid = value
             Else
-                If _ConductorGrid IsNot Nothing Then
+                If value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If
@@ -365,13 +365,17 @@ Partial Public Class R_RadDateTimePicker
         Try
             If Not String.IsNullOrWhiteSpace(Me.Text) Then
                 If Not _IsPeriod Then
-                    ' The text must match the short or long pattern of R_GlobalVar.CultureFormat
-                    ' exactly, matching the Format setting. Any parse failure shows "Invalid date"
-                    ' and cancels validation, so focus stays in the control.
+                    ' The text must match the short, long or time pattern of R_GlobalVar.CultureFormat,
+                    ' or CustomFormat, exactly, matching the Format setting. Any parse failure shows
+                    ' "Invalid date" and cancels validation, so focus stays in the control.
                     Dim ldDate As DateTime = DateTime.ParseExact(Me.Text, If(Me.Format = Windows.Forms.DateTimePickerFormat.Short,
                                                                                         R_GlobalVar.CultureFormat.DateTimeFormat.ShortDatePattern,
-                                                                                        R_GlobalVar.CultureFormat.DateTimeFormat.LongDatePattern),
-                                                                       System.Globalization.CultureInfo.CurrentCulture)
+                                                                                        If(Me.Format = Windows.Forms.DateTimePickerFormat.Time,
+                                                                                        R_GlobalVar.CultureFormat.DateTimeFormat.LongTimePattern,
+                                                                                        If(Me.Format = Windows.Forms.DateTimePickerFormat.Custom,
+                                                                                        Me.CustomFormat,
+                                                                                        R_GlobalVar.CultureFormat.DateTimeFormat.LongDatePattern))),
+                                                                       R_GlobalVar.CultureFormat.DateTimeFormat)
                 Else
                     Try
                         ' The first CustomFormat character decides whether the first typed segment
