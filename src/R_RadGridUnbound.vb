@@ -90,7 +90,10 @@ Public Class R_RadGridUnbound
                         loValue = loProperty.GetValue(loItem)
                         ' The list holds String, so each property value is converted to String
                         ' before the row is added.
-                        loResultList.Add(loValue)
+                        Select Case loProperty.PropertyType.Name
+                            Case "String", "Int32", "DateTime", "Boolean", "Decimal"
+                                loResultList.Add(loValue)
+                        End Select
                     End If
 
                 Next loProperty
@@ -155,7 +158,9 @@ Public Class R_RadGridUnbound
             ' fails the cast and is caught below.
             loSourceRow = DirectCast(DirectCast(DirectCast(e.DragInstance, SnapshotDragItem).Item, GridDataRowElement).RowInfo, GridViewDataRowInfo)
             loTargetRow = DirectCast(DirectCast(e.HitTarget, GridDataRowElement).RowInfo, GridViewDataRowInfo)
-            loBelowRow = Me.Rows(DirectCast(e.HitTarget, GridDataRowElement).RowInfo.Index)
+            If loTargetRow.Index + 1 < Me.Rows.Count Then
+                loBelowRow = Me.Rows(loTargetRow.Index + 1)
+            End If
 
             ' e.Handled is passed ByRef, so a handler that sets plCancel to True cancels the drop.
             RaiseEvent R_PreviewDragDrop(e.Handled, loSourceRow, loTargetRow, loBelowRow)
