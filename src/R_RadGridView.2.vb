@@ -344,7 +344,7 @@ DefaultValue(False)>
         End Set
     End Property
 
-    <DefaultValue(False)>
+    <DefaultValue(GetType(GridViewAutoSizeColumnsMode), "Fill")>
     Public Property R_AutoSizeColumnsMode() As GridViewAutoSizeColumnsMode
         Get
             Return MyBase.AutoSizeColumnsMode
@@ -709,7 +709,7 @@ Browsable(True)>
             If R_GridType = R_eGridType.Navigator Then
 
                 If _Conductor IsNot Nothing Then
-                    If loListEntity.count <= 0 Then
+                    If loListEntity Is Nothing OrElse loListEntity.count <= 0 Then
                         _Conductor.R_EmptyEntity()
                     End If
                     If Me.CurrentRow Is Nothing Then
@@ -837,11 +837,10 @@ Browsable(True)>
                                 oPropertyOldData = loPropInfo.GetValue(poOldData, Nothing)
                                 oPropertyNewData = loPropInfo.GetValue(poNewData, Nothing)
 
-                                ' This is a late-bound comparison under Option Compare Text, so
-                                ' strings that differ only in case count as equal. For example,
-                                ' "abc" against "ABC" is unchanged. Nothing compared with "" or
-                                ' with 0 is also treated as equal.
-                                If oPropertyOldData <> oPropertyNewData Then
+                                ' Values are compared with Object.Equals, so strings that differ
+                                ' only in case count as changed, and Nothing differs from "" and
+                                ' from 0.
+                                If Not Object.Equals(oPropertyOldData, oPropertyNewData) Then
                                     llIsDifferents = True
                                     Exit For
                                 End If
@@ -1565,11 +1564,13 @@ Browsable(True)>
             Dim loError As New R_Exception
 
             If e.KeyCode = Keys.Escape Then
+                Dim llKeepEditing As Boolean = False
                 Try
                     If _lDisableCancelConfirmation = False Then
                         Dim lcMsg As String = R_Utility.R_GetMessage(GetType(Resources_Dummy_Class), "CancelConf", System.Threading.Thread.CurrentThread.CurrentUICulture, "TallaTec_msgrsc")
                         Dim lcTitle As String = R_Utility.R_GetMessage(GetType(Resources_Dummy_Class), "CancelHeader", System.Threading.Thread.CurrentThread.CurrentUICulture, "TallaTec_msgrsc")
                         If R_RadMessageBox.Show(lcMsg, lcTitle, MessageBoxButtons.YesNo) = DialogResult.No Then
+                            llKeepEditing = True
                             Exit Try
                         End If
                     End If
@@ -1610,9 +1611,9 @@ Browsable(True)>
 
                     Dim loForm As R_FormBase = Me._oForm
 
-                    ' This runs even after the user answers No, because Exit Try still enters
-                    ' Finally. It unlocks only when a lock is recorded.
-                    If loForm.R_AlreadyLocked Then
+                    ' Finally still runs after the user answers No, but then nothing is unlocked.
+                    ' It unlocks only when a lock is recorded.
+                    If loForm.R_AlreadyLocked AndAlso Not llKeepEditing Then
                         If _ConductorGrid IsNot Nothing Then
                             If _ConductorGrid.R_IsHeader Then
                                 If loForm.R_FindWithLock Then
@@ -1653,7 +1654,7 @@ Browsable(True)>
                         'Do Nothing
                     End If
                     loForm = Nothing
-                    _SetIsActivePredefined(False)
+                    If Not llKeepEditing Then _SetIsActivePredefined(False)
                 End Try
             End If
 
@@ -2317,7 +2318,7 @@ Browsable(True)>
 
                 ' When the data source becomes empty and only the add row remains, the current row
                 ' is cleared, so the add row is not entered by itself.
-                If CurrentRow.RowElementType.Name = "GridNewRowElement" And DirectCast(Me.DataSource, BindingSource).Count = 0 Then
+                If CurrentRow IsNot Nothing AndAlso CurrentRow.RowElementType.Name = "GridNewRowElement" AndAlso DirectCast(Me.DataSource, BindingSource).Count = 0 Then
                     Me.CurrentRow = Nothing
                 End If
 
@@ -2347,12 +2348,14 @@ Browsable(True)>
             Dim loError As New R_Exception
 
             If e.KeyCode = Keys.Escape Then
+                Dim llKeepEditing As Boolean = False
                 Try
                     If _lDisableCancelConfirmation = False Then
                         Dim lcMsg As String = R_Utility.R_GetMessage(GetType(Resources_Dummy_Class), "CancelConf", System.Threading.Thread.CurrentThread.CurrentUICulture, "TallaTec_msgrsc")
                         Dim lcTitle As String = R_Utility.R_GetMessage(GetType(Resources_Dummy_Class), "CancelHeader", System.Threading.Thread.CurrentThread.CurrentUICulture, "TallaTec_msgrsc")
 
                         If R_RadMessageBox.Show(lcMsg, lcTitle, MessageBoxButtons.YesNo) = DialogResult.No Then
+                            llKeepEditing = True
                             Exit Try
                         End If
                     End If
@@ -2388,7 +2391,7 @@ Browsable(True)>
 
                     Dim loForm As R_FormBase = Me._oForm
 
-                    If loForm.R_AlreadyLocked Then
+                    If loForm.R_AlreadyLocked AndAlso Not llKeepEditing Then
                         If _ConductorGrid IsNot Nothing Then
                             If _ConductorGrid.R_IsHeader Then
                                 If loForm.R_FindWithLock Then
@@ -2429,7 +2432,7 @@ Browsable(True)>
                         'Do Nothing
                     End If
                     loForm = Nothing
-                    _SetIsActivePredefined(False)
+                    If Not llKeepEditing Then _SetIsActivePredefined(False)
                 End Try
             End If
 

@@ -301,9 +301,24 @@ Public Class GridJobTests
             f.Grid.CurrentRow = f.Row("B02")
             Assert.DoesNotContain("save Edit", f.Log)
             Assert.Equal("Ann", f.Store(0).CNAME)
+            ' a change of case only is a change, and is saved
+            f.Grid.CurrentRow = f.Row("A01")
+            f.Type("CNAME", "ANN")
+            f.Grid.CurrentRow = f.Row("B02")
+            Assert.Contains("save Edit", f.Log)
+            Assert.Equal("ANN", f.Store(0).CNAME)
 
-            ' Esc on an edited row restores the record read at the start of the edit
+            ' Esc answered No keeps the edit and its lock; Esc on an edited row restores the
+            ' record read at the start of the edit
             f.Type("CNAME", "Bobby")
+            f.Grid.R_DisableCancelConfirmation = False
+            Using b = Modal.MessageBoxes(DialogResult.No)
+                f.Grid.Press(Keys.Escape)
+                Assert.NotEmpty(b.Texts)
+            End Using
+            Assert.Equal(R_eGridMode.Edit, f.Grid.R_GridMode)
+            Assert.Equal("Lock B02", f.Locks.Last())
+            f.Grid.R_DisableCancelConfirmation = True
             f.Grid.Press(Keys.Escape)
             Assert.Equal("Bob", CType(f.Row("B02").DataBoundItem, GridItem).CNAME)
             Assert.Equal(R_eGridMode.Normal, f.Grid.R_GridMode)
