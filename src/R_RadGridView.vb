@@ -253,6 +253,8 @@ Public Class R_GridViewDateTimeEditor
                     End If
                 End If
             End If
+
+            MyBase.OnKeyDown(e)
         Catch ex As Exception
             loEx.Add(ex)
         End Try
