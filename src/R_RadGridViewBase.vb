@@ -302,7 +302,7 @@ Public MustInherit Class R_RadGridViewBase
     ''' <value>column auto size mode</value>
     ''' <returns>column auto size mode</returns>
     ''' <remarks></remarks>
-    <DefaultValue(False)>
+    <DefaultValue(GetType(GridViewAutoSizeColumnsMode), "Fill")>
     Public Shadows Property R_AutoSizeColumnsMode As GridViewAutoSizeColumnsMode
         Get
             Return MyBase.AutoSizeColumnsMode
