@@ -322,7 +322,8 @@ Partial Public Class R_RadGridViewDragDrop
     Private Sub R_RadGridViewDragDrop_FilterChanging(sender As Object, e As Telerik.WinControls.UI.GridViewCollectionChangingEventArgs) Handles MyBase.FilterChanging
         ' Selection is cleared only when OldStartingIndex is -1 and the current row is the first
         ' row.
-        If e.OldStartingIndex = -1 And CType(sender, R_RadGridViewDragDrop).CurrentRow.Index = 0 Then
+        If e.OldStartingIndex = -1 AndAlso CType(sender, R_RadGridViewDragDrop).CurrentRow IsNot Nothing _
+                AndAlso CType(sender, R_RadGridViewDragDrop).CurrentRow.Index = 0 Then
             CType(sender, R_RadGridViewDragDrop).ClearSelection() 'Note : aneh pada bagian OldStartingIndex klo bisa ngasi nilai diawal 0
         End If
     End Sub
@@ -359,11 +360,14 @@ Partial Public Class R_RadGridViewDragDrop
         e.Handled = True  ' pada saat gambar drag 
 
         Dim item As Telerik.WinControls.RadItem = DirectCast(e.HitTarget, Telerik.WinControls.RadItem)
-        Dim targetGrid As R_RadGridViewDragDrop = DirectCast(item.ElementTree.Control, R_RadGridViewDragDrop)
+        Dim targetGrid As R_RadGridViewDragDrop = TryCast(item.ElementTree.Control, R_RadGridViewDragDrop)
         If IsNothing(targetGrid) Then
             Return
         End If
         Dim sourceGrid As R_RadGridViewDragDrop = DirectCast(rowElement.ElementTree.Control, R_RadGridViewDragDrop)
+        If targetGrid Is sourceGrid Then
+            Return
+        End If
         ' Drops on the table body or a summary row target the end of the grid.
         Dim lnTargetIndex As Integer = targetGrid.RowCount
 
