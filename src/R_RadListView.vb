@@ -405,7 +405,11 @@ Partial Public Class R_RadListView
         If piInsertIndex > -1 Then
             For liCounter = 0 To poSelected.Count - 1
                 laSelectedListViewItem = poSelected(liCounter)
+                Dim liOldIndex As Integer = poSourceList.IndexOf(laSelectedListViewItem.DataBoundItem)
                 poSourceList.Remove(laSelectedListViewItem.DataBoundItem)
+                If poSourceList Is poTargetList AndAlso liOldIndex > -1 AndAlso liOldIndex < piInsertIndex Then
+                    piInsertIndex -= 1
+                End If
                 poTargetList.Insert(piInsertIndex, laSelectedListViewItem.DataBoundItem)
                 ' Advancing the index keeps the selection order. For example, three items inserted
                 ' at 2 land at 2, 3 and 4.
@@ -420,6 +424,7 @@ Partial Public Class R_RadListView
         Dim laSelected As List(Of ListViewDataItem)
         Dim loRadGridViewTarget As R_RadListView
         Dim loRadGridViewSource As R_RadListView
+        Dim llBeganUpdate As Boolean = False
 
         Try
             Dim gridRowElement As GridDataRowElement = TryCast(e.HitTarget, GridDataRowElement)
@@ -465,9 +470,9 @@ Partial Public Class R_RadListView
                     Dim rowInfo As BaseListViewVisualItem = detailCellElement.RowElement
                     Dim laSelected2 As List(Of ListViewDataItem) = loRadGridViewSource.SelectedItems.ToList()
 
-                    ' Controls are judged the same by Name, not by reference. A match reorders
+                    ' Controls are judged the same by reference. A match reorders
                     ' within the source's own list.
-                    If loRadGridViewTarget.Name = loRadGridViewSource.Name Then
+                    If loRadGridViewTarget Is loRadGridViewSource Then
 
                         ' The row's position among the view items is used as an index into
                         ' DataSource, which assumes both share the same order.
@@ -512,6 +517,7 @@ Partial Public Class R_RadListView
                 Else
                     e.Handled = True
                     _RadGridView.BeginUpdate()
+                    llBeganUpdate = True
 
 
                     'when gridtable or gridrow element, datasource by Grid property
@@ -555,6 +561,7 @@ Partial Public Class R_RadListView
                     End If
 
                     _RadGridView.EndUpdate(True)
+                    llBeganUpdate = False
                 End If
 
             Else
@@ -567,7 +574,7 @@ Partial Public Class R_RadListView
         Finally
             ' Finally also runs on the Exit Sub cancel paths taken after BeginUpdate, so the grid
             ' leaves update mode on every exit.
-            If _RadGridView IsNot Nothing Then
+            If llBeganUpdate AndAlso _RadGridView IsNot Nothing Then
                 _RadGridView.EndUpdate(True)
             End If
         End Try
