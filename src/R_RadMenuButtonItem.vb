@@ -56,7 +56,7 @@ Public Class R_RadMenuButtonItem
             If _ConductorGrid Is Nothing Then
                 _Conductor = loConductor
             Else
-                If _Conductor IsNot Nothing Then
+                If loConductor IsNot Nothing Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If
@@ -74,7 +74,7 @@ Public Class R_RadMenuButtonItem
             If _Conductor Is Nothing Then
                 _ConductorGrid = loConductor
             Else
-                If _ConductorGrid IsNot Nothing Then
+                If loConductor IsNot Nothing Then
                     MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If
@@ -289,6 +289,7 @@ Public Class R_RadMenuButtonItem
             If R_FormParent IsNot Nothing Then
                 R_FormParent.Cursor = Cursors.Default
             End If
+            Throw
         Finally
             ' Runs even when a click handler throws, so the form never keeps the wait cursor after
             ' a click.
@@ -301,6 +302,7 @@ Public Class R_RadMenuButtonItem
 #End Region
 
     Public Sub New()
+        Me.ButtonElement.ForeColor = _FontColor
         If Not Me.DesignMode Then
             ' Turns off the item's own border drawing at run time. In the designer the border
             ' stays visible.
@@ -313,6 +315,7 @@ Public Class R_RadMenuButtonItem
 
     Public Sub New(pcText As String)
         MyBase.New(pcText)
+        Me.ButtonElement.ForeColor = _FontColor
 
         If Not Me.DesignMode Then
             Dim llla As Telerik.WinControls.Primitives.BorderPrimitive = TryCast(Children.Where(Function(x) TypeOf (x) Is Telerik.WinControls.Primitives.BorderPrimitive).FirstOrDefault, Telerik.WinControls.Primitives.BorderPrimitive)
