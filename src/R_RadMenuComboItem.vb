@@ -41,7 +41,7 @@ Public Class R_RadMenuComboItem
             If _ConductorGrid Is Nothing Then
                 _Conductor = poValue
             Else
-                If _Conductor IsNot Nothing Then
+                If poValue IsNot Nothing Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If
@@ -59,7 +59,7 @@ Public Class R_RadMenuComboItem
             If _Conductor Is Nothing Then
                 _ConductorGrid = poValue
             Else
-                If _ConductorGrid IsNot Nothing Then
+                If poValue IsNot Nothing Then
                     MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If
