@@ -81,7 +81,7 @@ Public Class R_RadMenuDetailItem
             RaiseEvent R_Access_Detail_Form(lctmpstr)
 
             ' With Option Compare Text, both "V" and "v" skip locking the parent's sub-detail.
-            If lctmpstr <> "V" Then
+            If lctmpstr <> "V" AndAlso loDetailForm IsNot Nothing Then
                 Me.R_FormParent.R_LockUnlockSubDetail(R_eLockUnlock.Lock)
             End If
 
@@ -101,11 +101,12 @@ Public Class R_RadMenuDetailItem
 
                 ' The parent stays disabled while the detail tab is open.
                 Me.R_FormParent.Enabled = False
-                Me.R_FormParent.ResumeLayout(True)
             End If
 
         Catch ex As Exception
             loEx.Add(ex)
+        Finally
+            Me.R_FormParent.ResumeLayout(True)
         End Try
 
         ' Rethrows to the Click handler, which displays the errors.
@@ -128,6 +129,7 @@ Public Class R_RadMenuDetailItem
             ' KeyNotFoundException builds a new window. An existing one is reused, and
             ' poTargetForm is not added.
             loDocCurrent = DirectCast(loDockForm.DockWindows("DockWindow" & lcFormName & "Detail"), R_DocumentWindow)
+            If poTargetForm.Parent IsNot loDocCurrent Then poTargetForm.Dispose()
         Catch ex As System.Collections.Generic.KeyNotFoundException
             loDocCurrent = New R_DocumentWindow()
 
