@@ -85,11 +85,11 @@ Public Class R_RadMenuItem
         Set(ByVal value As R_Conductor)
             ' The form conductor and the grid conductor exclude each other. The value is stored
             ' only while no grid conductor is set. Otherwise it is dropped, and the warning
-            ' appears only if a form conductor is already held.
+            ' appears when a conductor was given.
             If _ConductorGrid Is Nothing Then
                 _Conductor = value
             Else
-                If _Conductor IsNot Nothing Then
+                If value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Warning")
                 End If
             End If
@@ -109,7 +109,7 @@ Public Class R_RadMenuItem
             If _Conductor Is Nothing Then
                 _ConductorGrid = value
             Else
-                If _ConductorGrid IsNot Nothing Then
+                If value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Warning")
                 End If
             End If
