@@ -110,6 +110,7 @@ Partial Public Class R_RadMenuPopupItem
         ' by the parent's detail access.
         Dim lcAccess As String = "A,U,D,P,V"
         Dim loEx As R_Exception
+        Dim llLocked As Boolean = False
 
         loEx = New R_Exception
         Try
@@ -122,6 +123,7 @@ Partial Public Class R_RadMenuPopupItem
                 ' The lock is taken before the access is read and before any handler runs. This
                 ' lets R_AccessDetail and the handlers see the locked state.
                 R_FormParent.R_LockUnlockSubDetail(R_eLockUnlock.Lock)
+                llLocked = True
                 lcAccess = CType(R_FormParent, R_IFormAccess).R_AccessDetail
             End If
 
@@ -150,6 +152,7 @@ Partial Public Class R_RadMenuPopupItem
                 If _IsShowDialog Then
                     CType(loNewInstance, Windows.Forms.Form).Owner = CType(R_FormParent, Windows.Forms.Form)
                     CType(loNewInstance, Windows.Forms.Form).ShowDialog()
+                    llLocked = False
                     If _lWithLock = True Then
                         R_FormParent.R_LockUnlockSubDetail(R_eLockUnlock.Unlock)
                     End If
@@ -166,6 +169,7 @@ Partial Public Class R_RadMenuPopupItem
                         .Enabled = False
                     End With
                     loNewInstance.Show()
+                    llLocked = False
 
                 End If
             End If
@@ -175,6 +179,14 @@ Partial Public Class R_RadMenuPopupItem
             ' Errors are collected instead of propagating out of the click handler, and are then
             ' shown through the parent form.
             loEx.Add(ex)
+        Finally
+            If llLocked Then
+                Try
+                    R_FormParent.R_LockUnlockSubDetail(R_eLockUnlock.Unlock)
+                Catch ex As Exception
+                    loEx.Add(ex)
+                End Try
+            End If
         End Try
 
         If loEx.Haserror Then
