@@ -67,11 +67,7 @@ Public Class R_RadPasswordBox
         ' Any character counts here, so whitespace-only text shows the icon, unlike the blank
         ' check in TextChanging.
         Dim length = CType(sender, RadTextBoxItem).Text.Count
-        If length > 0 Then
-            buttonElement.Image = My.Resources.eyeICON.GetThumbnailImage(18, 18, Nothing, Nothing)
-        Else
-            buttonElement.Image = Nothing
-        End If
+        ShowEyeIcon(length > 0)
 
     End Sub
     Private Sub buttonElement_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
@@ -79,12 +75,22 @@ Public Class R_RadPasswordBox
     End Sub
 
     Private Sub R_RadPasswordBox_TextChanging(sender As Object, e As TextChangingEventArgs) Handles Me.TextChanging
-        If Not String.IsNullOrWhiteSpace(e.NewValue) Then
-            buttonElement.Image = My.Resources.eyeICON.GetThumbnailImage(18, 18, Nothing, Nothing)
+        ShowEyeIcon(Not String.IsNullOrWhiteSpace(e.NewValue))
+
+
+    End Sub
+
+    Private Sub ShowEyeIcon(ByVal plShow As Boolean)
+        If plShow Then
+            If buttonElement.Image Is Nothing Then
+                Using loIcon As Image = My.Resources.eyeICON
+                    buttonElement.Image = loIcon.GetThumbnailImage(18, 18, Nothing, Nothing)
+                End Using
+            End If
         Else
+            Dim loOld As Image = buttonElement.Image
             buttonElement.Image = Nothing
+            If loOld IsNot Nothing Then loOld.Dispose()
         End If
-
-
     End Sub
 End Class
