@@ -23,7 +23,8 @@ Public Class R_RadPivotLocalization
         If (goListPivotList IsNot Nothing) Then
             ' Telerik passes the constant's value, and Option Compare Text makes this match
             ' case-insensitive. The field name then forms the resource key.
-            lcPivotName = goListPivotList.Where(Function(x) x.Description = id).FirstOrDefault.Code
+            Dim loPivot As PivotStringCollection = goListPivotList.Where(Function(x) x.Description = id).FirstOrDefault
+            lcPivotName = If(loPivot Is Nothing, Nothing, loPivot.Code)
             If Not (String.IsNullOrWhiteSpace(lcPivotName)) Then
                 Return R_Common.R_Utility.R_GetMessage(GetType(LanreNixResources.Resources_Dummy_Class), "Pivot" & lcPivotName, lculture, "TallaTec_msgrsc")
             End If
