@@ -65,7 +65,7 @@ Public Class R_RadRadioButton
             If _ConductorGrid Is Nothing Then
                 _Conductor = Value
             Else
-                If Not _Conductor Is Nothing Then
+                If Not Value Is Nothing Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If
@@ -81,7 +81,7 @@ Public Class R_RadRadioButton
             If _Conductor Is Nothing Then
                 _ConductorGrid = Value
             Else
-                If Not _ConductorGrid Is Nothing Then
+                If Not Value Is Nothing Then
                     MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If
