@@ -69,7 +69,7 @@ Public Class R_RadScrollablePanel
             If _ConductorGrid Is Nothing Then
                 _Conductor = Value
             Else
-                If Not _Conductor Is Nothing Then
+                If Not Value Is Nothing Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If
