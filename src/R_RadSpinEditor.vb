@@ -299,14 +299,16 @@ Public Class R_RadSpinEditor
     End Sub
 
     Private Sub SpinElement_TextChanging(sender As Object, e As Telerik.WinControls.TextChangingEventArgs)
-        If DirectCast(sender, RadTextBoxItem).Text.Length >= 25 Then
+        If e.NewValue.Length >= 25 Then
             ' The count is set only when DecimalPlaces > 0, so an editor without decimals never
             ' triggers the LostFocus reset.
             If Me.DecimalPlaces > 0 Then
                 ' Text length minus the decimals and their separator. For example, 28 characters
                 ' with 2 decimals gives 28 − 3 = 25.
-                _iCount = DirectCast(sender, RadTextBoxItem).Text.Length - (Me.DecimalPlaces + 1)
+                _iCount = e.NewValue.Length - (Me.DecimalPlaces + 1)
             End If
+        Else
+            _iCount = 0
         End If
     End Sub
 End Class

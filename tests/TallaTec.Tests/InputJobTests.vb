@@ -307,6 +307,15 @@ Public Class InputJobTests
                 Leave(loForm.Other)
                 Assert.Equal(1234.5D, loCulture.Value)
                 Assert.Equal("1,234.500", loCulture.Text)
+
+                ' a number typed far too long and then typed again keeps the value typed last
+                Enter(loCulture)
+                Hosted(loCulture).SelectAll()
+                TypeText(Hosted(loCulture), New String("9"c, 35))
+                Hosted(loCulture).SelectAll()
+                TypeText(Hosted(loCulture), "12.5")
+                Leave(loForm.Other)
+                Assert.Equal(12.5D, loCulture.Value)
             End Using
         End Using
     End Sub
