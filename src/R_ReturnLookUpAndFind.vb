@@ -57,8 +57,10 @@ Partial Public Class R_ReturnLookUpAndFind
                     ElseIf loForm._getFormModel() = R_eFormModel.LookUpGrid Then
                         loForm._getGridLookUp().R_OnReturn_LookUp(_BindingSource.Current)
                     End If
-                Catch ex As Exception
+                Catch ex As InvalidCastException When loForm Is Nothing
                     MsgBox("Form must inherit from R_FormBase")
+                Catch ex As Exception
+                    MsgBox(ex.Message)
                 Finally
                     ' Whether the return succeeded or failed, the lookup form always closes.
                     Me.FindForm.Close()
