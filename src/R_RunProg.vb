@@ -116,6 +116,7 @@ Partial Public Class R_RunProg
 
                             CreateProgram(poTargetForm, loAccessData, liResult)
                         Catch ex As KeyNotFoundException
+                            loDockWindowParent = Nothing
                             Dim llResult As Boolean = True
                             poTargetForm._ValidationOpenForm(llResult, loEx)
                             If llResult = False Then
@@ -129,7 +130,9 @@ Partial Public Class R_RunProg
                     Finally
                         ' This activates either the window just created by CreateProgram or the
                         ' one found by the lookup.
-                        goRadDock.ActiveWindow = loDockWindowParent
+                        If loDockWindowParent IsNot Nothing Then
+                            goRadDock.ActiveWindow = loDockWindowParent
+                        End If
                     End Try
 
 
