@@ -55,20 +55,21 @@ Public Class R_ScanButton
         Dim loEx As New R_Common.R_Exception
 
         Try
-            Dim loFormScan As New R_ScanForm
-            If (loFormScan IsNot Nothing) Then
-                loFormScan.Owner = Me.FindForm
-                ' The form needs this reference to store the image before it closes with OK.
-                loFormScan.goScanButton = Me
-                loFormScan.StartPosition = FormStartPosition.CenterScreen
-                Dim loDlg As DialogResult = loFormScan.ShowDialog()
-                If (loDlg = Windows.Forms.DialogResult.OK) Then
-                    ' Raises whatever sSetImageData last stored. The field is not reset on
-                    ' each click.
-                    RaiseEvent R_GetResult(_oImageData)
-                End If
+            Using loFormScan As New R_ScanForm
+                If (loFormScan IsNot Nothing) Then
+                    loFormScan.Owner = Me.FindForm
+                    ' The form needs this reference to store the image before it closes with OK.
+                    loFormScan.goScanButton = Me
+                    loFormScan.StartPosition = FormStartPosition.CenterScreen
+                    Dim loDlg As DialogResult = loFormScan.ShowDialog()
+                    If (loDlg = Windows.Forms.DialogResult.OK) Then
+                        ' Raises whatever sSetImageData last stored. The field is not reset on
+                        ' each click.
+                        RaiseEvent R_GetResult(_oImageData)
+                    End If
 
-            End If
+                End If
+            End Using
 
         Catch ex As TwainDotNet.TwainException
             ' Only a TWAIN Failure is turned into message EFC044. Other codes, or a missing
