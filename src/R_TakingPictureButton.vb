@@ -56,20 +56,21 @@ Public Class R_TakingPictureButton
         Dim loEx As New R_Common.R_Exception
 
         Try
-            Dim loFormTakingPicture As New R_TakingPictureForm
-            If (loFormTakingPicture IsNot Nothing) Then
-                loFormTakingPicture.Owner = Me.FindForm
-                ' The form needs this reference to store the image before it closes with OK.
-                loFormTakingPicture.goTakingPictureButton = Me
-                loFormTakingPicture.StartPosition = FormStartPosition.CenterScreen
-                Dim loDlg As DialogResult = loFormTakingPicture.ShowDialog()
-                If (loDlg = Windows.Forms.DialogResult.OK) Then
-                    ' Raises whatever sSetImageData last stored. The field is not reset on
-                    ' each click.
-                    RaiseEvent R_GetResult(_oImageData)
-                End If
+            Using loFormTakingPicture As New R_TakingPictureForm
+                If (loFormTakingPicture IsNot Nothing) Then
+                    loFormTakingPicture.Owner = Me.FindForm
+                    ' The form needs this reference to store the image before it closes with OK.
+                    loFormTakingPicture.goTakingPictureButton = Me
+                    loFormTakingPicture.StartPosition = FormStartPosition.CenterScreen
+                    Dim loDlg As DialogResult = loFormTakingPicture.ShowDialog()
+                    If (loDlg = Windows.Forms.DialogResult.OK) Then
+                        ' Raises whatever sSetImageData last stored. The field is not reset on
+                        ' each click.
+                        RaiseEvent R_GetResult(_oImageData)
+                    End If
 
-            End If
+                End If
+            End Using
 
         Catch ex As Exception
             ' Unlike the scan button, there is no TWAIN-specific mapping, so every error is
