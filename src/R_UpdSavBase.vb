@@ -87,6 +87,7 @@ Partial Public MustInherit Class R_UpdSavBase
             MyBase.OnClick(e)
         Catch ex As Exception
             Me.FindForm.Cursor = System.Windows.Forms.Cursors.Default
+            Throw
         Finally
             If Me.FindForm IsNot Nothing Then
                 Me.FindForm.Cursor = System.Windows.Forms.Cursors.Default
