@@ -91,6 +91,9 @@ Public Class R_View
                 ' that name is only activated. A missing one throws KeyNotFoundException, which
                 ' builds a new tab.
                 ldoc = DirectCast(lForm.DockWindows("DockWindow" + lcFormCaption.Trim), R_DocumentWindow)
+                If loForm.Parent IsNot ldoc Then
+                    loForm.Dispose()
+                End If
             Catch ex As KeyNotFoundException
 
                 ldoc = New R_DocumentWindow()
