@@ -36,12 +36,11 @@ Public Class R_RadAutoCompleteBox
         Set(ByVal Value As R_Conductor)
 
             ' The conductor source and the grid source are exclusive. While the grid source is
-            ' set, this value is dropped, and a warning appears only if a conductor was also
-            ' already held.
+            ' set, this value is dropped, and a warning appears when a conductor was given.
             If _ConductorGrid Is Nothing Then
                 _Conductor = Value
             Else
-                If _Conductor IsNot Nothing Then
+                If Value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If
@@ -56,11 +55,11 @@ Public Class R_RadAutoCompleteBox
         End Get
         Set(value As R_ConductorGrid)
             ' Mirror of R_ConductorSource. While a conductor is set, this value is dropped, and a
-            ' warning appears only if a grid source was also already held.
+            ' warning appears when a grid source was given.
             If _Conductor Is Nothing Then
                 _ConductorGrid = value
             Else
-                If _ConductorGrid IsNot Nothing Then
+                If value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If

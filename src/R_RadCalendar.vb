@@ -29,11 +29,11 @@ Partial Public Class R_RadCalendar
         Set(ByVal value As R_Conductor)
 
             ' Only one conductor kind may be held. While a grid conductor is set, the value is
-            ' dropped, with a warning only when a conductor is also already held.
+            ' dropped, with a warning when a conductor was given.
             If _ConductorGrid Is Nothing = True Then
                 _Conductor = value
             Else
-                If _Conductor Is Nothing = False Then
+                If value Is Nothing = False Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If
@@ -52,7 +52,7 @@ Partial Public Class R_RadCalendar
             If _Conductor Is Nothing = True Then
                 _ConductorGrid = value
             Else
-                If _ConductorGrid Is Nothing = False Then
+                If value Is Nothing = False Then
                     MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If

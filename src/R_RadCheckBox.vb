@@ -52,11 +52,11 @@ Public Class R_RadCheckBox
         End Get
         Set(value As R_Conductor)
             ' The plain conductor is accepted only while no grid conductor exists. Otherwise the
-            ' value is dropped, warning only when a plain conductor is already set.
+            ' value is dropped, with a warning when a plain conductor was given.
             If _ConductorGrid Is Nothing Then
                 _Conductor = value
             Else
-                If _Conductor IsNot Nothing Then
+                If value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation, "Warning")
                     Exit Property
                 End If
@@ -74,7 +74,7 @@ Public Class R_RadCheckBox
             If _Conductor Is Nothing Then
                 _ConductorGrid = value
             Else
-                If _ConductorGrid IsNot Nothing Then
+                If value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.Exclamation, "Warning")
                     Exit Property
                 End If

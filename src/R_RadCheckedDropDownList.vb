@@ -31,12 +31,11 @@ Public Class R_RadCheckedDropDownList
         End Get
         Set(value As R_Conductor)
             ' The plain conductor is stored only while no grid conductor is set. Otherwise the
-            ' value is dropped, and the warning appears only when a plain conductor is also
-            ' already present.
+            ' value is dropped, and the warning appears when a plain conductor was given.
             If _ConductorGrid Is Nothing Then
                 _Conductor = value
             Else
-                If _Conductor IsNot Nothing Then
+                If value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation, "Warning")
                     Exit Property
                 End If
@@ -53,7 +52,7 @@ Public Class R_RadCheckedDropDownList
             If _Conductor Is Nothing Then
                 _ConductorGrid = value
             Else
-                If _ConductorGrid IsNot Nothing Then
+                If value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.Exclamation, "Warning")
                     Exit Property
                 End If

@@ -48,11 +48,11 @@ Partial Public Class R_RadColorBox
         End Get
         Set(value As R_Conductor)
             ' The plain conductor is kept only while no grid conductor is set. Otherwise the value
-            ' is dropped, with a warning only if a plain conductor is also present.
+            ' is dropped, with a warning when a plain conductor was given.
             If _ConductorGrid Is Nothing Then
                 _Conductor = value
             Else
-                If _Conductor IsNot Nothing Then
+                If value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation, "Warning")
                     Exit Property
                 End If
@@ -69,7 +69,7 @@ Partial Public Class R_RadColorBox
             If _Conductor Is Nothing Then
                 _ConductorGrid = value
             Else
-                If _ConductorGrid IsNot Nothing Then
+                If value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.Exclamation, "Warning")
                     Exit Property
                 End If

@@ -50,10 +50,10 @@ Public MustInherit Class R_RadGridViewBase
     Public Property R_ConductorSource() As R_Conductor Implements R_IEnableConductor.R_ConductorSource
         Set(value As R_Conductor)
             ' A plain conductor is taken only when no grid conductor is set. With only a grid
-            ' conductor present the value is ignored without a message.
+            ' conductor present the value is ignored, with a warning when one was given.
             If _ConductorGrid Is Nothing Then
                 _Conductor = value
-            ElseIf _Conductor IsNot Nothing Then
+            ElseIf value IsNot Nothing Then
                 MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", vbOKOnly + vbExclamation, "Warning")
             End If
         End Set

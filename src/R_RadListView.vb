@@ -49,11 +49,11 @@ Partial Public Class R_RadListView
         End Get
         Set(ByVal loValue As R_Conductor)
             ' A conductor is kept only while no conductor grid is set. Otherwise the value is
-            ' dropped, and the warning shows only if a conductor is already stored.
+            ' dropped, and the warning shows when a conductor was given.
             If _ConductorGrid Is Nothing Then
                 _Conductor = loValue
             Else
-                If _Conductor IsNot Nothing Then
+                If loValue IsNot Nothing Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "Warning")
                 End If
             End If
@@ -71,7 +71,7 @@ Partial Public Class R_RadListView
             If _Conductor Is Nothing Then
                 _ConductorGrid = loValue
             Else
-                If _ConductorGrid IsNot Nothing Then
+                If loValue IsNot Nothing Then
                     MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "Warning")
                 End If
             End If

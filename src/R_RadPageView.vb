@@ -35,7 +35,7 @@ Public Class R_RadPageView
             If Me._ConductorGrid Is Nothing Then
                 Me._Conductor = value
             Else
-                If Not Me._Conductor Is Nothing Then
+                If Not value Is Nothing Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If
@@ -54,7 +54,7 @@ Public Class R_RadPageView
             If Me._Conductor Is Nothing Then
                 Me._ConductorGrid = value
             Else
-                If Not Me._ConductorGrid Is Nothing Then
+                If Not value Is Nothing Then
                     MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If

@@ -39,11 +39,11 @@ Public Class R_RadPanel
         End Get
         Set(ByVal value As TallaTec.R_Conductor)
             ' A conductor is stored only while no grid source is set. Otherwise the value is
-            ' dropped, and the warning appears only if _Conductor already holds one.
+            ' dropped, and the warning appears when a conductor was given.
             If Me._ConductorGrid Is Nothing Then
                 _Conductor = value
             Else
-                If _Conductor IsNot Nothing Then
+                If value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", _
                         MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Warning")
                 End If
@@ -63,7 +63,7 @@ Public Class R_RadPanel
             If _Conductor Is Nothing Then
                 _ConductorGrid = value
             Else
-                If _ConductorGrid IsNot Nothing Then
+                If value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", _
                         MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Warning")
                 End If

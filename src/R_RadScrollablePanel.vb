@@ -84,7 +84,7 @@ Public Class R_RadScrollablePanel
             If _Conductor Is Nothing Then
                 _ConductorGrid = Value
             Else
-                If Not _ConductorGrid Is Nothing Then
+                If Not Value Is Nothing Then
                     MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If

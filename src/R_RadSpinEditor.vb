@@ -33,11 +33,11 @@ Public Class R_RadSpinEditor
         End Get
         Set(ByVal value As R_Conductor)
 
-            ' The value is kept only while no grid source is set; otherwise it is silently
-            ' dropped.
+            ' The value is kept only while no grid source is set; otherwise it is dropped, with a
+            ' warning when a conductor was given.
             If _ConductorGrid Is Nothing Then
                 _Conductor = value
-            ElseIf _Conductor IsNot Nothing Then
+            ElseIf value IsNot Nothing Then
                 MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation, "Warning")
             End If
 
@@ -53,11 +53,11 @@ Public Class R_RadSpinEditor
         End Get
         Set(ByVal value As R_ConductorGrid)
 
-            ' The value is kept only while no conductor source is set; otherwise it is silently
-            ' dropped.
+            ' The value is kept only while no conductor source is set; otherwise it is dropped,
+            ' with a warning when a grid source was given.
             If _Conductor Is Nothing Then
                 _ConductorGrid = value
-            ElseIf _ConductorGrid IsNot Nothing Then
+            ElseIf value IsNot Nothing Then
                 MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.Exclamation, "Warning")
             End If
 

@@ -39,10 +39,10 @@ Public Class R_RadTextBox
         Set(ByVal value As R_Conductor)
 
             ' Same rule as the spin editor: the value is kept only while no grid source is set;
-            ' otherwise it is silently dropped.
+            ' otherwise it is dropped, with a warning when a conductor was given.
             If _ConductorGrid Is Nothing Then
                 _Conductor = value
-            ElseIf _Conductor IsNot Nothing Then
+            ElseIf value IsNot Nothing Then
                 MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation, "Warning")
             End If
 
@@ -60,7 +60,7 @@ Public Class R_RadTextBox
 
             If _Conductor Is Nothing Then
                 _ConductorGrid = value
-            ElseIf _ConductorGrid IsNot Nothing Then
+            ElseIf value IsNot Nothing Then
                 MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.Exclamation, "Warning")
             End If
 
