@@ -31,9 +31,11 @@ Module R_RadItemExt
                     Dim lcResourceCultureInfo As System.Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentUICulture
                     Dim lcResourceMenager As System.Resources.ResourceManager = New System.Resources.ResourceManager(lcParentFormNameSpace + "." + lcResourceFile, lcTypePath.Assembly)
                     lcResourceMenager.IgnoreCase = True
-                    ' A missing key sets Text to Nothing, while a missing resource file keeps the
-                    ' current text.
-                    poControl.Text = lcResourceMenager.GetString(lcResourceId.Trim(), lcResourceCultureInfo)
+                    ' A missing key or a missing resource file keeps the current text.
+                    Dim lcResourceText As String = lcResourceMenager.GetString(lcResourceId.Trim(), lcResourceCultureInfo)
+                    If lcResourceText IsNot Nothing Then
+                        poControl.Text = lcResourceText
+                    End If
                 End If
 
             End If
