@@ -92,7 +92,7 @@ Public Class R_RadMenuButtonItem
         Set(ByVal value As Boolean)
             ' Held as Object so the same Collect call reaches either conductor type through late
             ' binding.
-            Dim llla As Object = Nothing
+            Dim loConductor As Object = Nothing
 
             ' The conductor source must be assigned before this flag; otherwise a warning is shown
             ' and the value is not stored. Setting False only clears the flag, and nothing is
@@ -100,11 +100,11 @@ Public Class R_RadMenuButtonItem
             If _Conductor IsNot Nothing OrElse _ConductorGrid IsNot Nothing Then
 
                 If _Conductor IsNot Nothing Then
-                    llla = _Conductor
+                    loConductor = _Conductor
                 Else
-                    llla = _ConductorGrid
+                    loConductor = _ConductorGrid
                 End If
-                If llla IsNot Nothing Then
+                If loConductor IsNot Nothing Then
 
                     ' ADD and OTHER exclude each other. This check is made before the new value is
                     ' stored.
@@ -112,7 +112,7 @@ Public Class R_RadMenuButtonItem
 
                         _ADD = value
                         If _ADD = True Then
-                            llla.CollectADD(Me)
+                            loConductor.CollectADD(Me)
                         End If
                     Else
                         MsgBox("You cannot set EnableADD Value as [TRUE] if you already set EnableOTHER property", MsgBoxStyle.Exclamation, "Warning")
@@ -133,22 +133,22 @@ Public Class R_RadMenuButtonItem
             Return _EDIT
         End Get
         Set(ByVal value As Boolean)
-            Dim llla As Object = Nothing
+            Dim loConductor As Object = Nothing
             If _Conductor IsNot Nothing OrElse _ConductorGrid IsNot Nothing Then
 
                 If _Conductor IsNot Nothing Then
-                    llla = _Conductor
+                    loConductor = _Conductor
                 Else
-                    llla = _ConductorGrid
+                    loConductor = _ConductorGrid
                 End If
-                If llla IsNot Nothing Then
+                If loConductor IsNot Nothing Then
 
                     ' EDIT and OTHER exclude each other, the same way ADD and OTHER do.
                     If R_EnableOTHER = False Then
 
                         _EDIT = value
                         If _EDIT = True Then
-                            llla.CollectEDIT(Me)
+                            loConductor.CollectEDIT(Me)
                         End If
                     Else
                         MsgBox("You cannot set EnableEDIT Value as [TRUE] if you already set EnableOTHER property", MsgBoxStyle.Exclamation, "Warning")
@@ -168,21 +168,21 @@ Public Class R_RadMenuButtonItem
             Return _OTHER
         End Get
         Set(ByVal value As Boolean)
-            Dim llla As Object = Nothing
+            Dim loConductor As Object = Nothing
             If _Conductor IsNot Nothing OrElse _ConductorGrid IsNot Nothing Then
 
                 If _Conductor IsNot Nothing Then
-                    llla = _Conductor
+                    loConductor = _Conductor
                 Else
-                    llla = _ConductorGrid
+                    loConductor = _ConductorGrid
                 End If
-                If llla IsNot Nothing Then
+                If loConductor IsNot Nothing Then
 
                     ' OTHER can be stored only while both ADD and EDIT are False.
                     If R_EnableADD = False And R_EnableEDIT = False Then
                         _OTHER = value
                         If _OTHER = True Then
-                            llla.CollectOTHER(Me)
+                            loConductor.CollectOTHER(Me)
                         End If
                     Else
                         MsgBox("You cannot set EnableOTHER Value as [TRUE] if you already set EnableADD or EnableEDIT", MsgBoxStyle.Exclamation, "Warning")
@@ -202,19 +202,19 @@ Public Class R_RadMenuButtonItem
             Return _HASDATA
         End Get
         Set(ByVal value As Boolean)
-            Dim llla As Object = Nothing
+            Dim loConductor As Object = Nothing
             If _Conductor IsNot Nothing OrElse _ConductorGrid IsNot Nothing Then
                 If _Conductor IsNot Nothing Then
-                    llla = _Conductor
+                    loConductor = _Conductor
                 Else
-                    llla = _ConductorGrid
+                    loConductor = _ConductorGrid
                 End If
-                If llla IsNot Nothing Then
+                If loConductor IsNot Nothing Then
                     ' HASDATA has no exclusivity check and can be combined with any other enable
                     ' flag.
                     _HASDATA = value
                     If _HASDATA = True Then
-                        llla.CollectHASDATA(Me)
+                        loConductor.CollectHASDATA(Me)
                     End If
                 End If
             Else
@@ -306,9 +306,9 @@ Public Class R_RadMenuButtonItem
         If Not Me.DesignMode Then
             ' Turns off the item's own border drawing at run time. In the designer the border
             ' stays visible.
-            Dim llla As Telerik.WinControls.Primitives.BorderPrimitive = TryCast(Children.Where(Function(x) TypeOf (x) Is Telerik.WinControls.Primitives.BorderPrimitive).FirstOrDefault, Telerik.WinControls.Primitives.BorderPrimitive)
-            If llla IsNot Nothing Then
-                llla.ShouldPaint = False
+            Dim loBorder As Telerik.WinControls.Primitives.BorderPrimitive = TryCast(Children.Where(Function(x) TypeOf (x) Is Telerik.WinControls.Primitives.BorderPrimitive).FirstOrDefault, Telerik.WinControls.Primitives.BorderPrimitive)
+            If loBorder IsNot Nothing Then
+                loBorder.ShouldPaint = False
             End If
         End If
     End Sub
@@ -318,9 +318,9 @@ Public Class R_RadMenuButtonItem
         Me.ButtonElement.ForeColor = _FontColor
 
         If Not Me.DesignMode Then
-            Dim llla As Telerik.WinControls.Primitives.BorderPrimitive = TryCast(Children.Where(Function(x) TypeOf (x) Is Telerik.WinControls.Primitives.BorderPrimitive).FirstOrDefault, Telerik.WinControls.Primitives.BorderPrimitive)
-            If llla IsNot Nothing Then
-                llla.ShouldPaint = False
+            Dim loBorder As Telerik.WinControls.Primitives.BorderPrimitive = TryCast(Children.Where(Function(x) TypeOf (x) Is Telerik.WinControls.Primitives.BorderPrimitive).FirstOrDefault, Telerik.WinControls.Primitives.BorderPrimitive)
+            If loBorder IsNot Nothing Then
+                loBorder.ShouldPaint = False
             End If
         End If
     End Sub
