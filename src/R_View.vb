@@ -81,29 +81,29 @@ Public Class R_View
             lcFormCaption = loForm.Text.ToString.Trim
 
             'declard to open form in tab
-            Dim ldoc As R_DocumentWindow
+            Dim loDocumentWindow As R_DocumentWindow
 
             ' This assumes the button's form sits exactly four parents below the RadDock. Any
             ' other nesting fails here.
-            Dim lForm = DirectCast(Me.FindForm.Parent.Parent.Parent.Parent, RadDock)
+            Dim loRadDock = DirectCast(Me.FindForm.Parent.Parent.Parent.Parent, RadDock)
             Try
                 ' Tabs are keyed by "DockWindow" plus the trimmed caption. An existing tab with
                 ' that name is only activated. A missing one throws KeyNotFoundException, which
                 ' builds a new tab.
-                ldoc = DirectCast(lForm.DockWindows("DockWindow" + lcFormCaption.Trim), R_DocumentWindow)
-                If loForm.Parent IsNot ldoc Then
+                loDocumentWindow = DirectCast(loRadDock.DockWindows("DockWindow" + lcFormCaption.Trim), R_DocumentWindow)
+                If loForm.Parent IsNot loDocumentWindow Then
                     loForm.Dispose()
                 End If
             Catch ex As KeyNotFoundException
 
-                ldoc = New R_DocumentWindow()
+                loDocumentWindow = New R_DocumentWindow()
 
-                ldoc.Name = "DockWindow" & lcFormCaption.Trim
-                ldoc.Text = lcFormCaption
-                DirectCast(ldoc, R_DocumentWindow).R_Form = loForm
-                ldoc.CloseAction = DockWindowCloseAction.Close
+                loDocumentWindow.Name = "DockWindow" & lcFormCaption.Trim
+                loDocumentWindow.Text = lcFormCaption
+                DirectCast(loDocumentWindow, R_DocumentWindow).R_Form = loForm
+                loDocumentWindow.CloseAction = DockWindowCloseAction.Close
                 ' The count is read before AddDocument, so the new tab gets the next index.
-                DirectCast(ldoc, R_DocumentWindow).R_DocumentIndex = lForm.DockWindows.Count
+                DirectCast(loDocumentWindow, R_DocumentWindow).R_DocumentIndex = loRadDock.DockWindows.Count
 
                 loForm.Owner = Me.FindForm
 
@@ -112,27 +112,27 @@ Public Class R_View
                 DirectCast(loForm, Form).TopLevel = False
 
                 loForm.Dock = DockStyle.Fill
-                ldoc.Controls.Add(loForm)
+                loDocumentWindow.Controls.Add(loForm)
 
                 ' R_Title changes only the tab text. The lookup key still comes from the form
                 ' caption.
                 If Not (String.IsNullOrEmpty(_cTitle)) Then
-                    ldoc.Text = _cTitle
+                    loDocumentWindow.Text = _cTitle
                 End If
 
                 loForm.Show()
-                lForm.AddDocument(ldoc)
+                loRadDock.AddDocument(loDocumentWindow)
 
                 DirectCast(loForm, R_IFormBase)._InitFromMaster(loPar, R_eFormModel.View, Me, Nothing)
 
-                DirectCast(ldoc, TabPanel).TabStrip.TabIndex = 0
+                DirectCast(loDocumentWindow, TabPanel).TabStrip.TabIndex = 0
             Finally
                 ' This runs for both a reused and a new tab.
-                If ldoc IsNot Nothing Then
-                    lForm.ActiveWindow = ldoc
+                If loDocumentWindow IsNot Nothing Then
+                    loRadDock.ActiveWindow = loDocumentWindow
                 End If
             End Try
-            lForm = Nothing
+            loRadDock = Nothing
             ' The calling form is disabled on both paths.
             Me.FindForm.Enabled = False
         End If
