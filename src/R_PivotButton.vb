@@ -59,7 +59,7 @@ System.ComponentModel.Category("Sollania PivotGrid")> _
         Dim loPivot As R_PivotFormPar = Nothing
         Dim loData As Object = Nothing
         Dim loDt As DataTable = New DataTable
-        Dim lFrm As R_PivotForm
+        Dim loPivotForm As R_PivotForm
         Try
 
             If Not _Prepare() Then
@@ -72,17 +72,17 @@ System.ComponentModel.Category("Sollania PivotGrid")> _
             If loData.Count > 0 OrElse _lShowReportWithNoData Then
                 loDt = R_Createtable(loData)
 
-                lFrm = New R_PivotForm
+                loPivotForm = New R_PivotForm
 
-                If Not lFrm Is Nothing Then
-                    lFrm.Owner = Me.FindForm()
-                    lFrm.StartPosition = FormStartPosition.CenterScreen
-                    lFrm.fSetDataToPivot(loDt)
-                    lFrm.R_OwnerForm = Me.FindForm()
-                    CType(lFrm, R_IFormBase)._InitFromMaster(loPivot, R_eFormModel.Pivot, Me, Nothing)
-                    lFrm.WindowState = FormWindowState.Maximized
-                    lFrm.ShowDialog()
-                    lFrm.Dispose()
+                If Not loPivotForm Is Nothing Then
+                    loPivotForm.Owner = Me.FindForm()
+                    loPivotForm.StartPosition = FormStartPosition.CenterScreen
+                    loPivotForm.fSetDataToPivot(loDt)
+                    loPivotForm.R_OwnerForm = Me.FindForm()
+                    CType(loPivotForm, R_IFormBase)._InitFromMaster(loPivot, R_eFormModel.Pivot, Me, Nothing)
+                    loPivotForm.WindowState = FormWindowState.Maximized
+                    loPivotForm.ShowDialog()
+                    loPivotForm.Dispose()
 
                     ' ShowDialog blocks, so this event fires only after the pivot window closes.
                     RaiseEvent R_After_Open_Form()
