@@ -261,18 +261,18 @@ Public Class R_RadAutoCompleteBox
     End Sub
 
     Private Sub R_RadAutoCompleteBox_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Validating
-        Dim lMsg As Boolean = True
+        Dim llValid As Boolean = True
         ' Any exception from R_IsAscii counts as a failure. Cancelling Validating keeps focus in
         ' the box until the text passes.
         If _IsSingleByte Then
             Try
                 If Not R_Common.R_Utility.R_IsAscii(CType(sender, R_RadAutoCompleteBox).Text) Then
-                    lMsg = False
+                    llValid = False
                 End If
             Catch ex As Exception
-                lMsg = False
+                llValid = False
             End Try
-            If Not lMsg Then
+            If Not llValid Then
                 R_RadMessageBox.Show("This field must fill with character.")
                 e.Cancel = True
             End If

@@ -37,12 +37,12 @@ Module R_RadControlExt
                     End If
                     Dim lcResourceFile As String = lcParentFormNameSpace + "_msgrsc"
                     Dim lcResourceCultureInfo As System.Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentUICulture
-                    Dim lcResourceMenager As System.Resources.ResourceManager = New System.Resources.ResourceManager(lcParentFormNameSpace + "." + lcResourceFile, lcTypePath.Assembly)
-                    lcResourceMenager.IgnoreCase = True
+                    Dim loResourceManager As System.Resources.ResourceManager = New System.Resources.ResourceManager(lcParentFormNameSpace + "." + lcResourceFile, lcTypePath.Assembly)
+                    loResourceManager.IgnoreCase = True
                     ' GetString returns Nothing for a missing key, which keeps the designer
                     ' text. A missing resource file throws and is ignored below, which leaves the
                     ' text as it was.
-                    Dim lcResourceText As String = lcResourceMenager.GetString(lcResourceId.Trim(), lcResourceCultureInfo)
+                    Dim lcResourceText As String = loResourceManager.GetString(lcResourceId.Trim(), lcResourceCultureInfo)
                     If lcResourceText IsNot Nothing Then
                         poControl.Text = lcResourceText
                     End If

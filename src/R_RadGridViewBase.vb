@@ -413,7 +413,7 @@ Public MustInherit Class R_RadGridViewBase
     ''' </summary>
     Public Overrides Sub EndInit()
         MyBase.EndInit()
-        Dim lcEx As New R_Common.R_Exception()
+        Dim loEx As New R_Common.R_Exception()
         Try
             _lOriginalAllowGridAdd = AllowAddNewRow
             _lOriginalAllowGridEdit = AllowEditRow
@@ -439,13 +439,13 @@ Public MustInherit Class R_RadGridViewBase
             End If
 
         Catch ex As Exception
-            lcEx.Add(ex)
+            loEx.Add(ex)
         End Try
 
         ' Failures are only reported, not rethrown. _FormOwner needs the grid to sit on an
         ' R_FormBase; on any other form DirectCast throws here.
-        If lcEx.Haserror Then
-            _FormOwner.R_DisplayException(lcEx)
+        If loEx.Haserror Then
+            _FormOwner.R_DisplayException(loEx)
         End If
     End Sub
 

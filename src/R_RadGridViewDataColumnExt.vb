@@ -37,10 +37,10 @@ Module R_RadGridViewDataColumnExt
                 End If
                 lcResourceFile = lcParentFormNameSpace + "_msgrsc"
                 Dim lcResourceCultureInfo As System.Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentUICulture
-                Dim lcResourceMenager As System.Resources.ResourceManager = New System.Resources.ResourceManager(lcParentFormNameSpace + "." + lcResourceFile, lcTypePath.Assembly)
-                lcResourceMenager.IgnoreCase = True
+                Dim loResourceManager As System.Resources.ResourceManager = New System.Resources.ResourceManager(lcParentFormNameSpace + "." + lcResourceFile, lcTypePath.Assembly)
+                loResourceManager.IgnoreCase = True
                 ' A missing key sets HeaderText to Nothing.
-                poControl.HeaderText = lcResourceMenager.GetString(poControlLanguage.R_ResourceId.ToString.Trim(), lcResourceCultureInfo)
+                poControl.HeaderText = loResourceManager.GetString(poControlLanguage.R_ResourceId.ToString.Trim(), lcResourceCultureInfo)
             End If
         Catch ex As System.Resources.MissingManifestResourceException
             'prevent value not found

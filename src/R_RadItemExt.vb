@@ -29,10 +29,10 @@ Module R_RadItemExt
                     End If
                     Dim lcResourceFile As String = lcParentFormNameSpace + "_msgrsc"
                     Dim lcResourceCultureInfo As System.Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentUICulture
-                    Dim lcResourceMenager As System.Resources.ResourceManager = New System.Resources.ResourceManager(lcParentFormNameSpace + "." + lcResourceFile, lcTypePath.Assembly)
-                    lcResourceMenager.IgnoreCase = True
+                    Dim loResourceManager As System.Resources.ResourceManager = New System.Resources.ResourceManager(lcParentFormNameSpace + "." + lcResourceFile, lcTypePath.Assembly)
+                    loResourceManager.IgnoreCase = True
                     ' A missing key or a missing resource file keeps the current text.
-                    Dim lcResourceText As String = lcResourceMenager.GetString(lcResourceId.Trim(), lcResourceCultureInfo)
+                    Dim lcResourceText As String = loResourceManager.GetString(lcResourceId.Trim(), lcResourceCultureInfo)
                     If lcResourceText IsNot Nothing Then
                         poControl.Text = lcResourceText
                     End If
