@@ -78,7 +78,7 @@ Public Class R_ErrorProvider
         Dim loControl As Control
 
         If Not String.IsNullOrWhiteSpace(pcError) Then
-            loControl = _oControl.Where(Function(x) x Is poControl).Select(Function(x) x).FirstOrDefault()
+            loControl = _oControl.Where(Function(x) x Is poControl).FirstOrDefault()
             If loControl Is Nothing Then
                 _oControl.Add(poControl)
             End If

@@ -100,16 +100,16 @@ Public Class R_View
 
                 loDocumentWindow.Name = "DockWindow" & lcFormCaption.Trim
                 loDocumentWindow.Text = lcFormCaption
-                DirectCast(loDocumentWindow, R_DocumentWindow).R_Form = loForm
+                loDocumentWindow.R_Form = loForm
                 loDocumentWindow.CloseAction = DockWindowCloseAction.Close
                 ' The count is read before AddDocument, so the new tab gets the next index.
-                DirectCast(loDocumentWindow, R_DocumentWindow).R_DocumentIndex = loRadDock.DockWindows.Count
+                loDocumentWindow.R_DocumentIndex = loRadDock.DockWindows.Count
 
                 loForm.Owner = Me.FindForm
 
                 ' A form must be borderless and not top-level to be hosted inside the dock window.
                 DirectCast(loForm, Telerik.WinControls.UI.RadFormControlBase).FormBorderStyle = Windows.Forms.FormBorderStyle.None
-                DirectCast(loForm, Form).TopLevel = False
+                loForm.TopLevel = False
 
                 loForm.Dock = DockStyle.Fill
                 loDocumentWindow.Controls.Add(loForm)
