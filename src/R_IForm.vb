@@ -1,3 +1,5 @@
+#Region "<Interface>"
+
 ''' <summary>
 ''' R_FormBase itnerface
 ''' </summary>
@@ -65,3 +67,4 @@ Public Interface R_IFormAccess
     ''' </summary>
     Sub _SetAccess(ByVal pcAccess As String)
 End Interface
+#End Region

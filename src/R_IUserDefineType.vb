@@ -1,3 +1,5 @@
+#Region "<Interface>"
+
 ''' <summary>
 ''' For checkin that object ini userdefine and or not 
 ''' </summary>
@@ -7,3 +9,4 @@ Friend Interface R_IUserDefineType
     ''' </summary>
     Property R_UDT() As String
 End Interface
+#End Region

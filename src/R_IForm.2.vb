@@ -1,3 +1,0 @@
-#Region "<Interface>"
-
-#End Region
