@@ -750,7 +750,7 @@ Public Class R_GolfSlot
     ''' </summary>
     Private Sub tooltip_Popup(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PopupEventArgs)
         Dim s As String = _ToolTip.GetToolTip(e.AssociatedControl)
-        Dim ss() = s.Split(Chr(10))
+        Dim ss() = s.Split(ControlChars.Lf)
         Dim w = 0, h = 0, padding As Integer = 10
         ' Uses the same font as tooltip_Draw, so the measured size matches what is drawn.
         Dim f = Me.Font
@@ -761,11 +761,11 @@ Public Class R_GolfSlot
                 ' The column count comes from the first line. Every later line needs at least that
                 ' many tab fields, or the index throws and the empty Catch leaves the default
                 ' size.
-                Dim firstLine As Single() = New Single(ss(0).Split(Chr(9)).Length - 1) {}
+                Dim firstLine As Single() = New Single(ss(0).Split(ControlChars.Tab).Length - 1) {}
                 Dim lineHeight As Single() = New Single(ss.Length - 1) {}
                 For x As Integer = 0 To firstLine.Length - 1
                     For y As Integer = 0 To ss.Length - 1
-                        Dim s1 As String = ss(y).Split(Chr(9))(x)
+                        Dim s1 As String = ss(y).Split(ControlChars.Tab)(x)
                         Dim siz = g.MeasureString(s1, f)
                         If siz.Width > firstLine(x) Then
                             firstLine(x) = siz.Width
@@ -802,13 +802,13 @@ Public Class R_GolfSlot
         Try
             Dim f = Me.Font
             Dim b As SolidBrush = New SolidBrush(SystemColors.ControlText)
-            Dim ss = e.ToolTipText.Split(Chr(10))
+            Dim ss = e.ToolTipText.Split(ControlChars.Lf)
 
-            Dim firstLine As Single() = New Single(ss(0).Split(Chr(9)).Length - 1) {}
+            Dim firstLine As Single() = New Single(ss(0).Split(ControlChars.Tab).Length - 1) {}
             Dim lineHeight As Single() = New Single(ss.Length - 1) {}
             For x As Integer = 0 To firstLine.Length - 1
                 For y As Integer = 0 To ss.Length - 1
-                    Dim s1 As String = ss(y).Split(Chr(9))(x)
+                    Dim s1 As String = ss(y).Split(ControlChars.Tab)(x)
                     Dim siz = e.Graphics.MeasureString(s1, f)
                     If siz.Width > firstLine(x) Then
                         firstLine(x) = siz.Width
@@ -824,7 +824,7 @@ Public Class R_GolfSlot
             Dim w = e.Bounds.Height - lineHeight.Sum
             Dim padding As Single = (w / 2)
             For y As Integer = 0 To ss.Length - 1
-                Dim s1() = ss(y).Split(Chr(9))
+                Dim s1() = ss(y).Split(ControlChars.Tab)
                 Dim left As Single = 3.0F
                 For x As Integer = 0 To s1.Length - 1
                     e.Graphics.DrawString(s1(x), f, b, left, padding)
