@@ -8,8 +8,8 @@ Public Class R_CrystalButton
     ''' <summary>
     ''' Every setter below copies its value into _CrystalCls, but these field initializers do not.
     ''' Until a setter runs, _CrystalCls keeps its own values, except the three strings that the
-    ''' constructor copies. The designer does not write a setter
-    ''' call for a value equal to its DefaultValue, so such a setter may never run.
+    ''' constructor copies. The designer does not write a setter call for a value equal to its
+    ''' DefaultValue, so such a setter may never run.
     ''' </summary>
     Private _CrystalOutput As R_eCrystalOutputOption = R_eCrystalOutputOption.View
     Private _lShowReportWithNoData As Boolean = True
