@@ -138,11 +138,7 @@ Public Class R_PivotForm
         Catch ex As Exception
             loEx.Add(ex)
         Finally
-            If loClient.State = CommunicationState.Faulted Then
-                loClient.Abort()
-            Else
-                loClient.Close()
-            End If
+            R_CloseServiceClient(loClient)
         End Try
 
         ' Errors are gathered and shown once, after the Try.
@@ -527,11 +523,7 @@ Public Class R_PivotForm
         Catch ex As Exception
             loEx.Add(ex)
         Finally
-            If loClient.State = CommunicationState.Faulted Then
-                loClient.Abort()
-            Else
-                loClient.Close()
-            End If
+            R_CloseServiceClient(loClient)
         End Try
 
         If loEx.Haserror Then R_DisplayException(loEx)
@@ -588,11 +580,7 @@ Public Class R_PivotForm
         Catch ex As Exception
             loEx.Add(ex)
         Finally
-            If loClient.State = CommunicationState.Faulted Then
-                loClient.Abort()
-            Else
-                loClient.Close()
-            End If
+            R_CloseServiceClient(loClient)
         End Try
 
         If loEx.Haserror Then R_DisplayException(loEx)
@@ -664,11 +652,7 @@ Public Class R_PivotForm
         Catch ex As Exception
             loEx.Add(ex)
         Finally
-            If loClient.State = CommunicationState.Faulted Then
-                loClient.Abort()
-            Else
-                loClient.Close()
-            End If
+            R_CloseServiceClient(loClient)
         End Try
 
         If loEx.Haserror Then R_DisplayException(loEx)
@@ -711,11 +695,7 @@ Public Class R_PivotForm
         Catch ex As Exception
             loEx.Add(ex)
         Finally
-            If loClient.State = CommunicationState.Faulted Then
-                loClient.Abort()
-            Else
-                loClient.Close()
-            End If
+            R_CloseServiceClient(loClient)
         End Try
 
         If loEx.Haserror Then R_DisplayException(loEx)

@@ -97,11 +97,7 @@ Public Class R_PivotFormSave
         Catch ex As Exception
             loEx.Add(ex)
         Finally
-            If loPivotService.State = CommunicationState.Faulted Then
-                loPivotService.Abort()
-            Else
-                loPivotService.Close()
-            End If
+            R_CloseServiceClient(loPivotService)
         End Try
 
         If loEx.Haserror = True Then

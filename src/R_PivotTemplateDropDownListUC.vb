@@ -33,11 +33,7 @@ Public Class R_PivotTemplateDropDownListUC
         Catch ex As Exception
             loEx.Add(ex)
         Finally
-            If loProxy.State = ServiceModel.CommunicationState.Faulted Then
-                loProxy.Abort()
-            Else
-                loProxy.Close()
-            End If
+            R_ServiceClientWrapper.R_CloseServiceClient(loProxy)
         End Try
 
         ' Errors from all three Catch blocks come back here as one R_Exception. On failure the

@@ -47,4 +47,15 @@ Public Class R_ServiceClientWrapper
         Return loClient
     End Function
 
+    ''' <summary>
+    ''' Closes a client after its calls, or aborts it when it is faulted, since Close throws then.
+    ''' </summary>
+    Friend Shared Sub R_CloseServiceClient(ByVal poClient As ICommunicationObject)
+        If poClient.State = CommunicationState.Faulted Then
+            poClient.Abort()
+        Else
+            poClient.Close()
+        End If
+    End Sub
+
 End Class
