@@ -844,6 +844,7 @@ Public Class R_Conductor
     Public Sub _CANCEL()
 
         Dim loEx As New R_Exception
+        Dim llKeepEditing As Boolean = False
 
         Try
             Dim loClone As Object = Nothing
@@ -856,6 +857,7 @@ Public Class R_Conductor
                 Dim lcMsgHeader As String = R_Utility.R_GetMessage(GetType(LanreNixResources.Resources_Dummy_Class), "CancelHeader", Threading.Thread.CurrentThread.CurrentUICulture, "TallaTec_msgrsc")
 
                 If R_RadMessageBox.Show(lcMsgbody, lcMsgHeader, MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.No Then
+                    llKeepEditing = True
                     Exit Sub
                 End If
             End If
@@ -864,6 +866,7 @@ Public Class R_Conductor
             RaiseEvent R_BeforeCancel(loClone, _eMode, llCancel)
 
             If llCancel Then
+                llKeepEditing = True
                 Exit Sub
             End If
 
@@ -890,13 +893,14 @@ Public Class R_Conductor
         Catch ex As Exception
             loEx.Add(ex)
         Finally
-            ' Exit Sub inside the Try still runs this Finally block. So when the user answers No,
-            ' or R_BeforeCancel sets the cancel flag, the dock window is still deactivated, the
-            ' lock state is re-applied through _LockException, and R_IsCRUDActive is cleared, even
-            ' though the edit itself is left in place.
-            _SetEnablePredefined(False)
-            _LockException()
-            _oForm.R_IsCRUDActive = False
+            ' Exit Sub inside the Try still runs this Finally block. When the user answers No, or
+            ' R_BeforeCancel sets the cancel flag, the edit stays in place, so the dock window, the
+            ' lock and R_IsCRUDActive are left as they are.
+            If Not llKeepEditing Then
+                _SetEnablePredefined(False)
+                _LockException()
+                _oForm.R_IsCRUDActive = False
+            End If
 
         End Try
 

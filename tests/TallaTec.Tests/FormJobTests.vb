@@ -252,12 +252,16 @@ Public Class FormJobTests
             loForm.conCustomer.R_DisableCancelConfirmation = False
             loForm.btnEdit.PerformClick()
             FormJobForm.TypeInto(loForm.txtName, "changed")
+            loForm.Locks.Clear()
             Using loModal = Modal.MessageBoxes(DialogResult.No)
                 loForm.conCustomer._CANCEL()
                 Assert.Equal({"Cancel the changes made to this record?"}, loModal.Texts.ToArray())
             End Using
             Assert.Equal("changed", loForm.txtName.Text)
             Assert.Equal(R_Conductor.e_Mode.EditMode, loForm.conCustomer.R_Mode)
+            ' The edit goes on: the record stays locked and the form stays in its CRUD state.
+            Assert.Empty(loForm.Locks)
+            Assert.True(loForm.R_IsCRUDActive)
             Using loModal = Modal.MessageBoxes(DialogResult.Yes)
                 loForm.conCustomer._CANCEL()
             End Using
