@@ -183,9 +183,9 @@ Public Class ChangePass
                     _oSecurityPolicyDTO.CUSER_ID = _cUserId
                 End If
                 If Me.txtOld.Visible Then
-                    R_SecurityPolicyClient.R_UpdatePassword(_oSecurityPolicyDTO, R_Utility.HashPassword(txtNew.Text.Trim, _cUserId.ToLower), R_Utility.HashPassword(txtOld.Text.Trim, _cUserId.ToLower))
+                    R_SecurityPolicyClient.R_UpdatePassword(_oSecurityPolicyDTO, R_Utility.HashPassword(txtNew.Text.Trim, _cUserId.Trim.ToLower), R_Utility.HashPassword(txtOld.Text.Trim, _cUserId.Trim.ToLower))
                 Else
-                    R_SecurityPolicyClient.R_UpdatePassword(_oSecurityPolicyDTO, R_Utility.HashPassword(txtNew.Text.Trim, _cUserId.ToLower), "")
+                    R_SecurityPolicyClient.R_UpdatePassword(_oSecurityPolicyDTO, R_Utility.HashPassword(txtNew.Text.Trim, _cUserId.Trim.ToLower), "")
                 End If
 
                 R_RadMessageBox.Show(R_Utility.R_GetMessage(GetType(Resources_Dummy_Class), "ChangePassSuccess", Nothing, "TallaTec_msgrsc"))

@@ -68,6 +68,14 @@ Public Class ChangePassTests
     End Sub
 
     <Fact>
+    Public Sub UserIdPaddedByTheHostIsTrimmedForTheNewPassword()
+        Using loForm = Open("PADUSER   ")
+            Assert.Empty(Submit(loForm, "pad1pass", "renewed9", "renewed9"))
+        End Using
+        R_SecurityPolicyClient.R_LoginValidation("C001", "PADUSER", "renewed9")
+    End Sub
+
+    <Fact>
     Public Sub RequiredEntriesComeFirst()
         Using loForm = Open("ADMIN")
             Assert.Equal({"efc024", "efc025", "efc026"}, Submit(loForm, "", "", "").Select(Function(x) x.ErrNo))
