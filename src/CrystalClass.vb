@@ -335,10 +335,10 @@ Public Class CrystalClass
 
             With loReport
                 If poData Is Nothing Then Throw New Exception(R_ExternalException.R_GetClassError("EFC006", "", "", "").ErrDescp)
-                ' Count is late-bound, so the data must expose a Count member. With zero rows the
-                ' data is not set again, and parameter handlers and culture formats are skipped
-                ' before export.
-                If poData.count > 0 Then
+                ' Count is late-bound, so the data must expose a Count member. Zero rows reach
+                ' here only when the report is shown with no data, and then get the parameters and
+                ' culture formats too.
+                If poData.count > 0 OrElse _lShowReportWithNoData Then
                     .SetDataSource(poData)
                     .Refresh()
                     ' Parameters and formats are applied after Refresh so that they are in effect
@@ -405,7 +405,7 @@ Public Class CrystalClass
 
             With loReport
                 If poData Is Nothing Then Throw New Exception(R_ExternalException.R_GetClassError("EFC006", "", "", "").ErrDescp)
-                If poData.count > 0 Then
+                If poData.count > 0 OrElse _lShowReportWithNoData Then
                     .SetDataSource(poData)
                     .Refresh()
                     _SetParameterForReport(loReport)

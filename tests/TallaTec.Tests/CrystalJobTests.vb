@@ -272,6 +272,16 @@ Public Class CrystalJobTests
                 loHost.Button.PerformClick()
                 Assert.Empty(Application.OpenForms.OfType(Of R_CrystalForm)())
             End Using
+            ' An empty list written to a PDF file anyway still gets its parameters.
+            Dim lcName As String = "ADMIN_Empty_" & Guid.NewGuid().ToString("N")
+            Using loHost As New ReportHost()
+                loHost.Data = New List(Of SalesLine)
+                loHost.Button.R_CrystalOutput = R_eCrystalOutputOption.PDF
+                loHost.Button.R_UserAndFileName = lcName
+                loHost.Button.PerformClick()
+                Assert.Contains("SetParameter", loHost.Events)
+            End Using
+            IO.File.Delete(IO.Path.Combine(IO.Path.GetTempPath(), lcName & ".pdf"))
             Assert.Equal({"Nothing sold", "There is no data to show.", "No report document was given.", "The language data of the report is empty."},
                          loErrors.Seen.Cast(Of R_ErrorForm).Select(Function(f) ErrorTexts(f).Single()).ToArray())
         End Using
