@@ -191,9 +191,8 @@ Public Class R_RoomButton
         Me.Width = Integer.Parse(poRoomProperties.Width, _EnCultureInfo)
         Me.Height = Integer.Parse(poRoomProperties.Height, _EnCultureInfo)
 
-        ' This parse uses the current culture, and the result goes back into a String property. A
-        ' saved "0101" comes back as "101", and empty or non-numeric text throws FormatException.
-        R_RoomNumber = Integer.Parse(poRoomProperties.RoomNumber)
+        ' The number is restored as it was saved, so "0101" and an empty number come back as they are.
+        R_RoomNumber = poRoomProperties.RoomNumber
 
     End Sub
 

@@ -141,6 +141,13 @@ Public Class BoardsRoomTests
                 Assert.Equal(New Rectangle(40, 50, 70, 120), loOther.Bounds)
                 Assert.Equal("201", loOther.R_RoomNumber)
                 Assert.Equal(R_RoomButton.eRoomStatusDirection.TopToDown, loOther.R_RoomStatusDirection)
+                ' A leading zero and an empty number come back unchanged.
+                loProps.RoomNumber = "0101"
+                loOther.SetSizeAndLocation(loProps)
+                Assert.Equal("0101", loOther.R_RoomNumber)
+                loProps.RoomNumber = ""
+                loOther.SetSizeAndLocation(loProps)
+                Assert.Equal("", loOther.R_RoomNumber)
             End Using
             loHost.Close()
         End Using
