@@ -555,15 +555,17 @@ Public Class R_ConductorGrid
     Public Sub EndInit() Implements ISupportInitialize.EndInit
 
         Try
-            ' The owning form is found from the grid. A form that is not an R_FormBase makes the
-            ' cast throw, and the error is shown in a message box.
+            ' The owning form is found from the grid, or else through the first Control in the
+            ' first non-empty collection. A form that is not an R_FormBase makes the cast throw,
+            ' and the error is shown in a message box.
             If _oForm Is Nothing Then
                 If _oGrid IsNot Nothing Then
                     _oForm = DirectCast(_oGrid.FindForm(), R_FormBase)
                 ElseIf _oGridBase IsNot Nothing Then
                     _oForm = DirectCast(_oGridBase.FindForm(), R_FormBase)
                 End If
-            Else
+            End If
+            If _oForm Is Nothing Then
                 If _oColEnableAdd.Count > 0 Then
                     For Each lo In _oColEnableAdd
                         If TypeOf lo Is Control Then
@@ -588,8 +590,8 @@ Public Class R_ConductorGrid
                         End If
                     Next
 
-                ElseIf _oColEnableHasData.Count > 0 Then
-                    For Each lo In _oColEnableHasData
+                ElseIf _oColEnableOther.Count > 0 Then
+                    For Each lo In _oColEnableOther
                         If TypeOf lo Is Control Then
                             _oForm = DirectCast(DirectCast(lo, Control).FindForm(), R_FormBase)
                             Exit For

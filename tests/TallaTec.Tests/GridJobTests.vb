@@ -403,6 +403,23 @@ Public Class GridJobTests
     End Sub
 
     <Fact>
+    Public Sub G1_Rules_HeaderWithoutAGridFindsItsFormThroughItsButtons()
+        For Each llOther In {False, True}
+            Using loForm As New R_FormBase()
+                Dim loConductor As New R_ConductorGrid()
+                Dim loButton As New R_RadButton()
+                CType(loConductor, ComponentModel.ISupportInitialize).BeginInit()
+                loConductor.R_IsHeader = True
+                loButton.R_ConductorGridSource = loConductor
+                If llOther Then loButton.R_EnableOTHER = True Else loButton.R_EnableADD = True
+                loForm.Controls.Add(loButton)
+                CType(loConductor, ComponentModel.ISupportInitialize).EndInit()
+                Assert.Same(loConductor, loForm.R_ConductorHeader)
+            End Using
+        Next
+    End Sub
+
+    <Fact>
     Public Sub G2_BatchGridSavesTheWholeList()
         Dim laErrors As New List(Of String)
         Using f As New GridTestForm(R_eGridType.BatchUpdating), m = Modal.Errors(laErrors, Function(x) x.ErrDescp)
