@@ -132,7 +132,9 @@ Public Class R_CalendarStatus
         End Get
         Set(ByVal value As DateTime)
             _calendarDate = value
+            ' After the first load the new month's data is loaded, as the arrow buttons do.
             If (Me.DesignMode = False AndAlso _FirstLoad) Then
+                _OnLoadData(_calendarDate.ToString("yyyyMM"))
                 Me.Refresh()
             End If
 

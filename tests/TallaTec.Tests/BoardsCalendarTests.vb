@@ -121,6 +121,9 @@ Public Class BoardsCalendarTests
             Assert.Equal(New Date(2026, 4, 1), loHost.Calendar.R_CalendarDate)
             loHost.Calendar._btnLeft.PerformClick()
             Assert.Equal("Data 202603", loHost.Log.Last())
+            ' A date set by the host loads its month too.
+            loHost.Calendar.R_CalendarDate = New Date(2026, 5, 20)
+            Assert.Equal("Data 202605", loHost.Log.Last())
             loHost.Close()
         End Using
     End Sub
