@@ -65,8 +65,8 @@ Public Class R_ScanForm
 
         Try
 
-            ' The form stays disabled until ScanningComplete re-enables it. A TwainException from
-            ' StartScanning re-enables it right here instead.
+            ' The form stays disabled until ScanningComplete re-enables it. A failure to start the
+            ' scan re-enables it right here instead.
             Me.Enabled = False
 
             ' Each scan starts a fresh list, so pages from an earlier scan are dropped.
@@ -94,6 +94,7 @@ Public Class R_ScanForm
 
         Catch Ex As Exception
             lcError.Add(Ex)
+            Me.Enabled = True
         End Try
 
         If lcError.Haserror Then
