@@ -781,6 +781,15 @@ Public Class R_RoomButton
             MyBase.MinimumSize = New Size(_MinSizeWidth, _MinSizeHeight)
         End Set
     End Property
+
+    ''' <summary>
+    ''' CheckVisibility reads the icons' Visible, which is false while the tile or a parent is
+    ''' hidden, so a status set then is checked again once the tile is shown.
+    ''' </summary>
+    Protected Overrides Sub OnVisibleChanged(e As EventArgs)
+        MyBase.OnVisibleChanged(e)
+        If Me.Visible Then CheckVisibility()
+    End Sub
 #End Region
 
     ''' <summary>

@@ -91,7 +91,14 @@ Public Class BoardsRoomTests
     <Fact>
     Public Sub TileShowsItsStatusIconsAndTooltip()
         Using loHost As New RoomHost
+            ' A status set before the floor is shown is shown in full with it.
+            loHost.Rooms.R_InitRoomsState(loHost.Floor, Plan("200"))
+            Dim lo200 = loHost.Rooms.R_GetRoomControl("200")
+            lo200.R_RoomStatus = R_RoomButton.eRoomStatus.Vacant
             loHost.Show()
+            Assert.True(lo200.pnlInspected.Visible)
+            Assert.Equal(String.Join(vbCrLf, {"* Room Status : Vacant", "* Clean", "* Not_Inspected", "* Expected Arrival", "* Discrepancy", "* Smoking", "* Connecting Room", "* Disability Room"}), lo200.R_ToolTip)
+
             loHost.Rooms.R_InitRoomsState(loHost.Floor, Plan("201"))
             Dim loRoom = loHost.Rooms.R_GetRoomControl("201")
             loRoom.R_DirtyStatus = R_RoomButton.eDirtyStatus.Dirty
